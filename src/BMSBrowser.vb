@@ -1,0 +1,3 @@
+Public Class BMSBrowser
+
+End Class

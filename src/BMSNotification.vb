@@ -1,0 +1,45 @@
+Option Strict On
+Option Explicit On 
+
+Imports System.Windows.Forms
+
+
+Public Class BMSNotification
+
+    Public Message As String
+    Public Title As String
+    Public DisplayTime As Integer
+    Public URL As String
+
+    Public Sub New()
+
+    End Sub
+
+    Public Sub ShowNotice()
+
+        ' Runs only on Windows 5.1 or later (6.1 passes, 5.0 does not) and only when no notice is
+        ' already showing.
+        If (Environment.OSVersion.Version.Major > 5 Or (Environment.OSVersion.Version.Major = 5 And Environment.OSVersion.Version.Minor >= 1)) AndAlso gblnNoticeShowing = False Then
+            Try
+                ' Enforces a minimum of 5 seconds and stores it back. For example 12 becomes a
+                ' 12000 ms timer interval.
+                If DisplayTime < 5 Then DisplayTime = 5
+
+                Dim objNotice As New frmNotice
+                objNotice.txtbNotice.Text = Message
+                objNotice.lnkMoreInfo.Tag = URL
+                If Title <> "" Then objNotice.txtbTitle.Text = Title
+                objNotice.tmrDisplay.Interval = DisplayTime * 1000
+                objNotice.Show()
+
+                ' Blocks the caller while pumping messages until gblnNoticeShowing is cleared.
+                Do While gblnNoticeShowing
+                    Application.DoEvents()
+                Loop
+            Catch ex As Exception
+            End Try
+        End If
+
+    End Sub
+
+End Class

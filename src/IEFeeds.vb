@@ -1,0 +1,3 @@
+Public Class IEFeeds
+
+End Class

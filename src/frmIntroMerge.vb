@@ -1,0 +1,43 @@
+Imports PriveTro.modTools
+Imports PriveTro.modMain
+
+Public Class frmIntroMerge
+
+    Public Sub New()
+
+        ' UI culture is set from the stored language before InitializeComponent, because
+        ' ApplyResources reads localized texts for the current UI culture.
+        Dim sysCinfo As System.Globalization.CultureInfo = New System.Globalization.CultureInfo(GetRegistryKey("Language"))
+        System.Threading.Thread.CurrentThread.CurrentUICulture = sysCinfo
+
+        ' This call is required by the Windows Form Designer.
+        InitializeComponent()
+    End Sub
+
+    Private Sub frmMerge_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' mobBookmarks and mobServerBookmarks must be filled before this form loads.
+        lblBookmarks.Text = My.Resources.Language.IntroMerge1 & " " & mobBookmarks.Count.ToString() & " " & My.Resources.Language.IntroMerge2 & " " & mobServerBookmarks.Count.ToString() & " " & My.Resources.Language.IntroMerge3
+        SetWorkingMemory(glngMaxMemory, glngMinMemory)
+    End Sub
+
+    Private Sub btnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOK.Click
+        ' Remembered choice: 1 merge, 2 overwrite local, 3 overwrite server; 0 means ask again
+        ' next time.
+        If ckbDoNotAsk.Checked Then
+            If rbMerge.Checked Then
+                SetIntroMergeFlag(1)
+            ElseIf rbOverwriteLocal.Checked Then
+                SetIntroMergeFlag(2)
+            ElseIf rbOverwriteServer.Checked Then
+                SetIntroMergeFlag(3)
+            End If
+        Else
+            SetIntroMergeFlag(0)
+        End If
+        Close()
+    End Sub
+
+    Private Sub frmIntroMerge_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        SetWorkingMemory(glngMaxMemory, glngMinMemory)
+    End Sub
+End Class

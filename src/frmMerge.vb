@@ -1,0 +1,31 @@
+Imports PriveTro.modTools
+Imports PriveTro.modMain
+
+Public Class frmMerge
+
+    Public Sub New()
+
+        ' Must run before InitializeComponent, so ApplyResources picks texts for the stored
+        ' language.
+        Dim sysCinfo As System.Globalization.CultureInfo = New System.Globalization.CultureInfo(GetRegistryKey("Language"))
+        System.Threading.Thread.CurrentThread.CurrentUICulture = sysCinfo
+
+        ' This call is required by the Windows Form Designer.
+        InitializeComponent()
+    End Sub
+
+    Private Sub frmMerge_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' Only the server count is shown; mobServerBookmarks must be filled before this form
+        ' loads.
+        lblBookmarks.Text = My.Resources.Language.YouHave & " " & mobServerBookmarks.Count.ToString() & " " & My.Resources.Language.BookmarksAlreadyStored
+        SetWorkingMemory(glngMaxMemory, glngMinMemory)
+    End Sub
+
+    Private Sub btnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOK.Click
+        Close()
+    End Sub
+
+    Private Sub frmMerge_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        SetWorkingMemory(glngMaxMemory, glngMinMemory)
+    End Sub
+End Class
