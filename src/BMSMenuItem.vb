@@ -108,15 +108,15 @@ Public Class BMSMenuItem
                     If e.State = (DrawItemState.Selected Or DrawItemState.NoAccelerator) Then
                         If mSubscription = False Then
                             Select Case gintDefaultBrowser
-                                Case Browser.IE
+                                Case BrowserType.IE
                                     LI.Icon = GetEmbeddedIcon("PriveTro.xp_open.ico")
-                                Case Browser.FireFox
+                                Case BrowserType.Firefox
                                     LI.Icon = GetEmbeddedIcon("PriveTro.FF_Folder_Open.ico")
-                                Case Browser.Netscape
+                                Case BrowserType.Netscape
                                     LI.Icon = GetEmbeddedIcon("PriveTro.NS_Folder_Open.ico")
-                                Case Browser.Mozilla
+                                Case BrowserType.Mozilla
                                     LI.Icon = GetEmbeddedIcon("PriveTro.MZ_Folder_Open.ico")
-                                Case Browser.Opera
+                                Case BrowserType.Opera
                                     LI.Icon = GetEmbeddedIcon("PriveTro.OP_Folder_Open.ico")
                                 Case Else
                                     LI.Icon = GetEmbeddedIcon("PriveTro.xp_open.ico")
@@ -127,15 +127,15 @@ Public Class BMSMenuItem
                     Else
                         If mSubscription = False Then
                             Select Case gintDefaultBrowser
-                                Case Browser.IE
+                                Case BrowserType.IE
                                     LI.Icon = GetEmbeddedIcon("PriveTro.xp_closed.ico")
-                                Case Browser.FireFox
+                                Case BrowserType.Firefox
                                     LI.Icon = GetEmbeddedIcon("PriveTro.FF_Folder_Closed.ico")
-                                Case Browser.Netscape
+                                Case BrowserType.Netscape
                                     LI.Icon = GetEmbeddedIcon("PriveTro.NS_Folder_Closed.ico")
-                                Case Browser.Mozilla
+                                Case BrowserType.Mozilla
                                     LI.Icon = GetEmbeddedIcon("PriveTro.MZ_Folder_Closed.ico")
-                                Case Browser.Opera
+                                Case BrowserType.Opera
                                     LI.Icon = GetEmbeddedIcon("PriveTro.OP_Folder_Closed.ico")
                                 Case Else
                                     LI.Icon = GetEmbeddedIcon("PriveTro.xp_closed.ico")
@@ -146,15 +146,15 @@ Public Class BMSMenuItem
                     End If
                 Else
                     Select Case gintDefaultBrowser
-                        Case Browser.IE
+                        Case BrowserType.IE
                             LI.Icon = GetEmbeddedIcon("PriveTro.IE_Bookmark.ico")
-                        Case Browser.FireFox
+                        Case BrowserType.Firefox
                             LI.Icon = GetEmbeddedIcon("PriveTro.webpage.ico")
-                        Case Browser.Netscape
+                        Case BrowserType.Netscape
                             LI.Icon = GetEmbeddedIcon("PriveTro.NS_Bookmark.ico")
-                        Case Browser.Mozilla
+                        Case BrowserType.Mozilla
                             LI.Icon = GetEmbeddedIcon("PriveTro.MZ_Bookmark.ico")
-                        Case Browser.Opera
+                        Case BrowserType.Opera
                             LI.Icon = GetEmbeddedIcon("PriveTro.OP_Bookmark.ico")
                         Case Else
                             LI.Icon = GetEmbeddedIcon("PriveTro.webpage.ico")

@@ -700,12 +700,12 @@ Public Class IEBrowser : Inherits BMSBrowser
             ' The state changes only while the watch is running. Events that arrive after the
             ' state has moved on do not queue another sync, but they still reconfigure the timers.
             Select Case gintState
-                Case SyncStates.SYNCSTATE_WATCH_STARTED
+                Case State.IDLE
                     ' The watch is stopped before the state changes, so the favorites written
                     ' during the sync do not raise these events again.
                     mobIEBrowser.StopWatch()
                     gintSyncTriggeredBy = 1
-                    gintState = SyncStates.SYNCSTATE_goto_DO_SYNCHRONIZE
+                    gintState = State.SYNC
             End Select
             ConfigTimers()
         Else
@@ -721,10 +721,10 @@ Public Class IEBrowser : Inherits BMSBrowser
     Private Sub objIEWatcher_FileDeleted(ByVal FilePath As String) Handles objIEWatcher.FileDeleted
         If gblnAutoSyncSelected Then
             Select Case gintState
-                Case SyncStates.SYNCSTATE_WATCH_STARTED
+                Case State.IDLE
                     mobIEBrowser.StopWatch()
                     gintSyncTriggeredBy = 1
-                    gintState = SyncStates.SYNCSTATE_goto_DO_SYNCHRONIZE
+                    gintState = State.SYNC
             End Select
             ConfigTimers()
         Else
@@ -738,10 +738,10 @@ Public Class IEBrowser : Inherits BMSBrowser
     Private Sub objIEWatcher_FileRenamed(ByVal OldFileName As String, ByVal newFileName As String) Handles objIEWatcher.FileRenamed
         If gblnAutoSyncSelected Then
             Select Case gintState
-                Case SyncStates.SYNCSTATE_WATCH_STARTED
+                Case State.IDLE
                     mobIEBrowser.StopWatch()
                     gintSyncTriggeredBy = 1
-                    gintState = SyncStates.SYNCSTATE_goto_DO_SYNCHRONIZE
+                    gintState = State.SYNC
             End Select
             ConfigTimers()
         Else

@@ -472,7 +472,7 @@ Public Class OPBrowser
             'Dump the MasterOperaBookmarks in the global table (gltBookmarks) to an XBEL file
             'Didnt' have to do this, but it makes for an interesting conversion tool if nothing else
             If (gblnWriteXBELControlFile) Then     'if (gblnWriteXBELControlFile was one, write out the control file)
-                ControlFile.Write(OPBookmarks, Browsers.Opera)
+                ControlFile.Write(OPBookmarks, BrowserType.Opera)
             End If
 
             'Write the necessary Preamble comment;
@@ -501,7 +501,7 @@ Public Class OPBrowser
             System.IO.File.Copy(strFile & ".bms.tmp", strFile, True)
             ' Delete the temporary file
             System.IO.File.Delete(strFile & ".bms.tmp")
-            garrIsBrowserCurrent(Browsers.Opera) = True 'Set the appropriate synched state
+            garrIsBrowserCurrent(BrowserType.Opera) = True 'Set the appropriate synched state
             If AddStack IsNot Nothing Then AddStack.Clear()
             If DeleteStack IsNot Nothing Then DeleteStack.Clear()
             ' Success
@@ -746,15 +746,15 @@ Public Class OPBrowser
             NoMatch = String.Compare(FullPath, OperaBookmarks)
             If NoMatch = 0 Then
                 Select Case gintState
-                    Case Browsers.IE
+                    Case BrowserType.IE
                         'If is running Microsoft IE then skip it
                         'Do Nothing here
-                    Case States.Opera
+                    Case State.IDLE
                         'Determine if bookmark timer is already ticking (run PriveTro first)
                         'bookmark write is handled by timers
                         mobOPBrowser.StopWatch()
-                        gintSyncTriggeredBy = Browsers.Opera
-                        gintState = States.Ready
+                        gintSyncTriggeredBy = BrowserType.Opera
+                        gintState = State.SYNC
                 End Select
                 'Reconfigure Bookmark timer
                 ConfigTimers()

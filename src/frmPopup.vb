@@ -106,7 +106,7 @@ Partial Public Class frmPopup
     ''' list view exists.
     ''' </summary>
     Public Sub New()
-        System.Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo(CStr(GetRegistryKey("Language")))
+        System.Threading.Thread.CurrentThread.CurrentUICulture = New System.Globalization.CultureInfo(CStr(GetRegistryKey("Language")))
         InitializeComponent()
         lvwColumnSorter = New ListViewColumnSorter
         Me.LVSearch.ListViewItemSorter = lvwColumnSorter
@@ -136,7 +136,7 @@ Partial Public Class frmPopup
     ''' controls keep the old language.
     ''' </summary>
     Friend Sub UpdateUICulture()
-        System.Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo(CStr(GetRegistryKey("Language")))
+        System.Threading.Thread.CurrentThread.CurrentUICulture = New System.Globalization.CultureInfo(CStr(GetRegistryKey("Language")))
     End Sub
 
     ''' <summary>

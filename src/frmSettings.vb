@@ -120,14 +120,14 @@ Partial Public Class frmSettings
 
             End If
 
-            ckbInternetExplorer.CheckState = GetBrowserFlag(BrowserType.InternetExplorer)
+            ckbInternetExplorer.CheckState = GetBrowserFlag(BrowserType.IE)
             ckbMozilla.CheckState = GetBrowserFlag(BrowserType.Mozilla)
             ckbNetscape.CheckState = GetBrowserFlag(BrowserType.Netscape)
             ckbOpera.CheckState = GetBrowserFlag(BrowserType.Opera)
             ckbFirefox.CheckState = GetBrowserFlag(BrowserType.Firefox)
 
             ' The folder and picker icons are shown only for browsers enabled for sync.
-            If GetBrowserFlag(BrowserType.InternetExplorer) = CheckState.Checked Then
+            If GetBrowserFlag(BrowserType.IE) = CheckState.Checked Then
                 pbViewIEDir.Visible = True
                 pbViewIE.Visible = True
             End If
@@ -336,7 +336,7 @@ Partial Public Class frmSettings
         Dim DisabledForeColor As System.Drawing.Color = System.Drawing.Color.Gainsboro
         Dim strVersion As String
 
-        strVersion = GetBrowserVersionString(BrowserType.InternetExplorer)
+        strVersion = GetBrowserVersionString(BrowserType.IE)
         ' A browser counts as present if a version is detected or a folder was chosen earlier.
         ' CStr turns a missing value into an empty string, so the Length check works on it.
         If strVersion.Length > 0 Or CStr(GetRegistryKey("IEDir")).Length > 0 Then
@@ -414,7 +414,7 @@ Partial Public Class frmSettings
     Private Sub lklChangeAccount_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lklChangeAccount.LinkClicked
 
         Wizard.ShowLogin()
-        gintState = State.SignedOut
+        gintState = State.LOGIN
         Me.Close()
 
     End Sub
@@ -722,7 +722,7 @@ Partial Public Class frmSettings
                 End If
             End If
             blnBrowsersChanged = True
-            SetBrowserFlag(BrowserType.InternetExplorer, ckbInternetExplorer.CheckState)
+            SetBrowserFlag(BrowserType.IE, ckbInternetExplorer.CheckState)
         End If
 
     End Sub
@@ -828,7 +828,7 @@ Partial Public Class frmSettings
 
                 mobServerBookmarks.Clear()
 
-                Synchronizer.DiffBookmarks(BrowserType.InternetExplorer)
+                Synchronizer.DiffBookmarks(TokenState.SERVERSTALE)
 
                 Server.PostBookmarksToServer(True)
 

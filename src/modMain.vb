@@ -203,7 +203,7 @@ Partial Module modMain
 
 Public Sub Main()
     Try
-        Thread.CurrentThread.CurrentUICulture = New CultureInfo(GetRegistryKey("Language"))
+        Thread.CurrentThread.CurrentUICulture = New CultureInfo(CStr(GetRegistryKey("Language")))
 
         If Check4Updates() = True Then
             ExitApplication()

@@ -1,0 +1,3 @@
+Public Class frmConnect
+    Inherits System.Windows.Forms.Form
+End Class

@@ -1,0 +1,3 @@
+Public Class frmIntro
+    Inherits System.Windows.Forms.Form
+End Class

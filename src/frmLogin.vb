@@ -1,0 +1,3 @@
+Public Class frmLogin
+    Inherits System.Windows.Forms.Form
+End Class

@@ -1,0 +1,3 @@
+Public Class frmReady
+    Inherits System.Windows.Forms.Form
+End Class
