@@ -78,5 +78,16 @@ Public Class BMSWizard
 
     End Function
 
+    ''' <summary>
+    ''' Cancel on any page: every page is hidden and CancelSelected raised.
+    ''' </summary>
+    Friend Sub Cancel()
+        frmStateIntro.Hide()
+        frmStateReady.Hide()
+        frmStateLogin.Hide()
+        frmStateConnect.Hide()
+        RaiseEvent CancelSelected()
+    End Sub
+
 
 End Class

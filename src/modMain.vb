@@ -250,6 +250,8 @@ Public Sub Main()
 
         SetWorkingMemory(glngMaxMemory, glngMinMemory)
 
+        'The state machine's timer thread hands UI work to this control's thread
+        PopupControl.CreateControl()
         HookKeyboard()
 
         'Start Message Pump
@@ -720,13 +722,13 @@ End Sub
                     Else
                         mobNotifyIcon.Icon = GetEmbeddedIcon("PriveTro.SyncDownload.ico")
                     End If
-                    Synchronizer.WriteBookmarks()
-
-                    'Reload the PopupTree which will ReWrite
-                    gintState = State.IDLE
-                    gblnSyncCurrent = True
+                    'Reload the PopupTree first: the browsers are written from it
                     mobNotifyIcon.Text = My.Resources.Language.RefreshingPopupMenus
                     Call LoadPopups()
+                    Synchronizer.WriteBookmarks()
+
+                    gintState = State.IDLE
+                    gblnSyncCurrent = True
 
                     'We are in sync so update SeqNo
                     SetSequenceNumber(gintToken + 1)
@@ -860,6 +862,7 @@ End Sub
             End If
 
             If Not frmStatus Is Nothing Then
+                frmStatus.Dispose()
                 frmStatus = Nothing
             End If
 
@@ -914,6 +917,7 @@ End Sub
             End If
 
             If Not BookTree Is Nothing Then
+                BookTree.Dispose()
                 BookTree = Nothing
             End If
 
