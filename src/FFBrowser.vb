@@ -491,6 +491,51 @@ Public Class FFBrowser
         End Try
     End Function
 
+    'purpose:  To load in all bookmarks of the Firefox profile (bookmarks.html) into
+    '                the RAM based working set, then apply the add/delete banks
+    'parameters: none
+    'returns:  None
+    Public Sub LoadFavorites()
+        Dim reader As StreamReader = Nothing
+        Dim oFF As FFBookmark
+        Dim strKey As String
+        Dim strFile As String = GetFFBookmarksFile()
+
+        Try
+            If System.IO.File.Exists(strFile) = False Then
+                modTools.LogIT(My.Resources.Language.FirefoxBookmarksHTMLFoundMissing & " - " & strFile, System.Diagnostics.EventLogEntryType.Warning)
+                Exit Sub
+            End If
+            reader = System.IO.File.OpenText(strFile)
+            modMain.gstrStatus = My.Resources.Language.LoadingFFFavorites
+            '--- cleared only once the file is open: a file that cannot be read keeps the previous set
+            FFBookmarks.Clear()
+            FFBookmarksTree.Clear()
+
+            While reader.Peek <> -1
+                '--- Parseline keeps the folder stack, fills FFBookmarksTree and the <DD> comments
+                oFF = Parseline(Trim(reader.ReadLine()))
+                If Not oFF Is Nothing AndAlso Not oFF.Name Is Nothing AndAlso Not oFF.URL Is Nothing Then
+                    If oFF.Path = "" Then oFF.Path = "\"
+                    strKey = modTools.AddTrailing(oFF.Path, "\"c) & oFF.Name & oFF.URL
+                    If FFBookmarks.ContainsKey(strKey) = False Then FFBookmarks.Add(strKey, oFF)
+                End If
+            End While
+            reader.Close()
+
+            '--- changes written while Firefox was running wait in the banks
+            If System.IO.File.Exists(GetFFAddBankFile()) And System.IO.File.Exists(GetFFDeleteBankFile()) Then
+                Dim objBanker As New BMSPersist()
+                objBanker.DeSerializeAddDelete(GetFFFavoritesDir())
+                ApplyBank()
+            End If
+        Catch exp As Exception
+            modTools.LogIT("FFBrowser.LoadFavorites - " & exp.ToString(), System.Diagnostics.EventLogEntryType.Warning)
+        Finally
+            If Not reader Is Nothing Then reader.Close()
+        End Try
+    End Sub
+
     Friend Function WriteFavorites() As Boolean
         Dim writestream As StreamWriter = Nothing
         Dim title As String
@@ -683,6 +728,7 @@ Public Class FFBrowser
                         buffer = Microsoft.VisualBasic.Split(ndx.FullPath, "\")
 
                         pathKey = DeleteLeading(ndx.FullPath.Remove(0, buffer(0).length), "\"c)
+                        If InStr(pathKey, "\") = 0 Then pathKey = "\" & pathKey '--- root bookmarks are keyed "\" & Name & URL
 
                         'NB: FF bookmark are stored as: pathKey + URL
 

@@ -665,6 +665,52 @@ Dim foStream As IO.StreamReader
     End Sub
 
     ''' <summary>
+    ''' Loads the bookmarks.html file into the RAM based working set (MZBookmarks and,
+    ''' through Parseline, MZBookmarksTree). A file that cannot be read keeps the previous set.
+    ''' </summary>
+    Public Sub LoadFavorites()
+        Dim foStream As IO.StreamReader = Nothing
+        Dim mzBookmark As MZBookmark
+        Dim strKey As String
+        Dim strMZFavorites As String = GetMZBookmarksFile()
+        Try
+            If Not File.Exists(strMZFavorites) Then
+                LogIT(My.Resources.Language.MozillaBookmarksHTMLFoundMissing + " - " + strMZFavorites, EventLogEntryType.Warning)
+                Exit Sub
+            End If
+            foStream = File.OpenText(strMZFavorites)
+            gstrStatus = My.Resources.Language.LoadingMZFavorites
+            Me.MZBookmarks.Clear()
+            Me.MZBookmarksTree.Clear()
+
+            While foStream.Peek <> -1
+                'Parseline keeps the folder stack, fills MZBookmarksTree and the <DD> comments
+                mzBookmark = Parseline(Trim(foStream.ReadLine()))
+                If Not (mzBookmark Is Nothing) AndAlso Not (mzBookmark.Name Is Nothing) AndAlso Not (mzBookmark.URL Is Nothing) Then
+                    If mzBookmark.Path = "" Then mzBookmark.Path = "\"
+                    strKey = AddTrailing(mzBookmark.Path, "\") + mzBookmark.Name + mzBookmark.URL
+                    If Not Me.MZBookmarks.ContainsKey(strKey) Then Me.MZBookmarks.Add(strKey, mzBookmark)
+                End If
+            End While
+        Catch ex As System.Exception
+            LogIT("MZBrowser.LoadFavorites (Exception) - " + ex.ToString, EventLogEntryType.Warning)
+        Finally
+            If Not (foStream Is Nothing) Then foStream.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Returns the lines of the profile's prefs.js (none when it cannot be read).
+    ''' </summary>
+    Private Function splitPrefsJS() As String()
+        Try
+            Return File.ReadAllLines(AddTrailing(GetMZFavoritesDir, "\") + "prefs.js")
+        Catch ex As System.Exception
+            Return New String() {}
+        End Try
+    End Function
+
+    ''' <summary>
     ''' Creates a bookmark file.
     ''' </summary>
     Friend Function WriteFavorites() As Boolean
@@ -799,6 +845,7 @@ Dim foStream As IO.StreamReader
                         arrFields = (Split(tnode.FullPath, "\"))
                         strPath = DeleteLeading( _
                             tnode.FullPath.Remove(0, CInt(arrFields(0).length)), "\")
+                        If InStr(strPath, "\") = 0 Then strPath = "\" + strPath 'Root bookmarks are keyed "\" + Name + URL
 
                         If MZBookmarks.ContainsKey(strPath + bmSBookmark.URL) Then
                             bmSBookmark = MZBookmarks.Item(strPath + bmSBookmark.URL)

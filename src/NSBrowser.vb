@@ -464,6 +464,51 @@ Public Class NSBrowser
         End Try
     End Function
 
+    'purpose:  To load in all bookmarks of the Netscape profile (bookmarks.html) into
+    '                the RAM based working set, then apply the add/delete banks
+    'parameters: none
+    'returns:  None
+    Public Sub LoadFavorites()
+        Dim filInput As StreamReader = Nothing
+        Dim objBookmark As NSBookmark
+        Dim strKey As String
+        Dim strFile As String = GetNSBookmarksFile()
+
+        Try
+            If Not File.Exists(strFile) Then
+                LogIT(My.Resources.Language.NetscapeBookmarksHTMLFoundMissing & " - " & strFile, EventLogEntryType.Warning)
+                Exit Sub
+            End If
+            filInput = File.OpenText(strFile)
+            gstrStatus = My.Resources.Language.LoadingNSFavorites
+            'Cleared only once the file is open: a file that cannot be read keeps the previous set
+            NSBookmarks.Clear()
+            NSBookmarksTree.Clear()
+
+            While filInput.Peek <> -1
+                'Parseline keeps the folder stack, fills NSBookmarksTree and the <DD> comments
+                objBookmark = Parseline(Trim(filInput.ReadLine()))
+                If Not objBookmark Is Nothing AndAlso Not objBookmark.Name Is Nothing AndAlso Not objBookmark.URL Is Nothing Then
+                    If objBookmark.Path = "" Then objBookmark.Path = "\"
+                    strKey = AddTrailing(objBookmark.Path, "\"c) & objBookmark.Name & objBookmark.URL
+                    If Not NSBookmarks.ContainsKey(strKey) Then NSBookmarks.Add(strKey, objBookmark)
+                End If
+            End While
+            filInput.Close()
+
+            'Changes written while Netscape was running wait in the banks
+            If File.Exists(GetNSAddBankFile()) And File.Exists(GetNSDeleteBankFile()) Then
+                Dim objPersist As New BMSPersist
+                objPersist.DeSerializeAddDelete(GetNSFavoritesDir())
+                ApplyBank()
+            End If
+        Catch excT As Exception
+            LogIT("NSBrowser.LoadFavorites - " & excT.ToString(), EventLogEntryType.Warning)
+        Finally
+            If filInput IsNot Nothing Then filInput.Close()
+        End Try
+    End Sub
+
     Friend Function WriteFavorites() As Boolean
         Dim objXMLfile As StreamWriter = Nothing
         Dim strLine As String
@@ -635,6 +680,7 @@ Public Class NSBrowser
 
                         arrFullPath = Split(objNode.FullPath, "\")
                         strURLPath = DeleteLeading(objNode.FullPath.Remove(0, arrFullPath(0).length), "\"c)
+                        If InStr(strURLPath, "\") = 0 Then strURLPath = "\" & strURLPath 'Root bookmarks are keyed "\" & Name & URL
 
                         If NSBookmarks.ContainsKey(CStr(strURLPath & linkData.URL)) Then
                             objData = CType(NSBookmarks.Item(CStr(strURLPath & linkData.URL)), BMSBookmark)

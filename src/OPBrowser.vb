@@ -313,7 +313,7 @@ Public Class OPBrowser
 
     Private Function GetOPBookmarksFile() As String
         Try
-            Return (GetOPFavoritesDir() & "bookmarks.adr")
+            Return (AddTrailing(GetOPFavoritesDir(), "\"c) & "bookmarks.adr")
         Catch exc As Exception
             Throw exc
         End Try
@@ -459,6 +459,103 @@ Public Class OPBrowser
         End Try
     End Sub
 
+    Public Sub LoadFavorites()
+        '****************************************
+        ' Load the Opera hotlist (bookmarks.adr) into OPBookmarks and OPBookmarksTree
+        '****************************************
+        Dim objStreamReader As System.IO.StreamReader = Nothing
+        Dim strFile As String = GetOPBookmarksFile()
+        Dim stkFolders As New Stack         'Names of the open folders
+        Dim strLine As String
+        Dim strPath As String
+        Dim strKey As String
+        Dim strValue As String
+        Dim arrPath() As Object
+        Dim intBlock As Integer = 0         '0 = none, 1 = #FOLDER, 2 = #URL block being read
+        Dim OPFolderNode As New OPFolder
+        Dim objBookmark As New OPBookmark
+        Try
+            If Not System.IO.File.Exists(strFile) Then
+                LogIT("OPBrowser.LoadFavorites - " & strFile & " not found", EventLogEntryType.Warning)
+                Exit Sub
+            End If
+            objStreamReader = System.IO.File.OpenText(strFile)
+            gstrStatus = My.Resources.Language.LoadingOPFavorites
+            'Cleared only once the file is open: a file that cannot be read keeps the previous set
+            OPBookmarks.Clear()
+            OPBookmarksTree.Clear()
+            'The first line is the hotlist header, WriteFavorites writes it back
+            BookmarksPageTitle = objStreamReader.ReadLine()
+            Do
+                strLine = objStreamReader.ReadLine()
+                'A blank line, the next block, a folder end or the end of file completes the block
+                If intBlock <> 0 AndAlso (strLine Is Nothing OrElse Trim(strLine) = "" OrElse strLine.StartsWith("#") OrElse Trim(strLine) = "-") Then
+                    arrPath = stkFolders.ToArray()
+                    System.Array.Reverse(arrPath)
+                    strPath = Join(arrPath, "\")
+                    If intBlock = 1 Then
+                        'Keyed as WriteMenuNodes looks folders up: the folder path below Favorites
+                        strKey = DeleteLeading(strPath & "\" & OPFolderNode.Name, "\"c)
+                        If Not OPBookmarksTree.ContainsKey(strKey) Then OPBookmarksTree.Add(strKey, OPFolderNode)
+                        stkFolders.Push(OPFolderNode.Name)
+                    ElseIf objBookmark.Name = "" Or objBookmark.URL = "" Then
+                        LogIT(My.Resources.Language.EmptyBookmarkFoundInOperaHotlist & " - " & objBookmark.Name & objBookmark.URL, EventLogEntryType.Information)
+                    Else
+                        If strPath = "" Then strPath = "\"
+                        objBookmark.Path = strPath
+                        strKey = AddTrailing(objBookmark.Path, "\"c) & objBookmark.Name & objBookmark.URL
+                        If Not OPBookmarks.ContainsKey(strKey) Then OPBookmarks.Add(strKey, objBookmark)
+                    End If
+                    intBlock = 0
+                End If
+                If strLine Is Nothing Then Exit Do
+
+                If strLine.StartsWith("#FOLDER") Then
+                    OPFolderNode = New OPFolder
+                    intBlock = 1
+                ElseIf strLine.StartsWith("#URL") Then
+                    objBookmark = New OPBookmark
+                    intBlock = 2
+                ElseIf Trim(strLine) = "-" Then
+                    If stkFolders.Count > 0 Then stkFolders.Pop()
+                ElseIf strLine.StartsWith("Options:") Then
+                    BookmarksMetaTag = strLine
+                ElseIf intBlock <> 0 AndAlso strLine.IndexOf("=") > 0 Then
+                    'Tab indented KEY=value; the value runs to the end of the line
+                    strLine = strLine.TrimStart()
+                    strKey = strLine.Substring(0, strLine.IndexOf("="))
+                    strValue = strLine.Substring(strLine.IndexOf("=") + 1)
+                    If intBlock = 1 Then
+                        Select Case strKey
+                            Case "ID" : OPFolderNode.ID = strValue
+                            Case "NAME" : OPFolderNode.Name = strValue
+                            Case "ORDER" : OPFolderNode.Order = strValue
+                            Case "CREATED" : OPFolderNode.Created = strValue
+                            Case "TRASH FOLDER" : OPFolderNode.TrashFolder = strValue
+                            Case "ON PERSONALBAR" : OPFolderNode.OnPersonalBar = strValue
+                            Case "PERSONALBAR_POS" : OPFolderNode.PersonalBarPosition = strValue
+                        End Select
+                    Else
+                        'The names WriteMenuNodes writes each bookmark member under
+                        Select Case strKey
+                            Case "ID" : objBookmark.ID = strValue
+                            Case "NAME" : objBookmark.Name = strValue
+                            Case "URL" : objBookmark.URL = strValue
+                            Case "ORDER" : objBookmark.SortPosition = strValue
+                            Case "CREATED" : objBookmark.LastModified = strValue
+                            Case "ON PERSONALBAR" : objBookmark.OnPersonalBar = strValue
+                            Case "PERSONALBAR_POS" : objBookmark.PersonalBarPosition = strValue
+                        End Select
+                    End If
+                End If
+            Loop
+        Catch exc As Exception
+            LogIT("OPBrowser.LoadFavorites - " & exc.ToString, EventLogEntryType.Warning)
+        Finally
+            If objStreamReader IsNot Nothing Then objStreamReader.Close()
+        End Try
+    End Sub
+
     Friend Function WriteFavorites() As Boolean
         Dim owrite As System.IO.StreamWriter
         Dim BookStack As New Stack
@@ -548,6 +645,7 @@ Public Class OPBrowser
                         arrPath = Split(tnNode.FullPath, "\")
                         'Added the following line due to requirement that the "Favorites" folder be a parent 
                         strDisplayPath = DeleteLeading((tnNode.FullPath.Remove(0, arrPath(0).length)), "\"c)
+                        If InStr(strDisplayPath, "\") = 0 Then strDisplayPath = "\" & strDisplayPath 'Root bookmarks are keyed "\" & Name & URL
                         'Check to see if the bookmark was modified
                         If OPBookmarks.ContainsKey(strDisplayPath & NSBookmark.URL) Then
                             NSBookmark = CType(OPBookmarks(strDisplayPath & NSBookmark.URL), BMSBookmark)
