@@ -1086,7 +1086,7 @@ Partial Public Class frmPopup
         mCloseRequested = True
         If Not gblnSyncCurrent Then
             SetSequenceNumber(gintToken + 1L)
-            Dim FirstBrowser As BrowserType = BrowserType.IE
+            Dim FirstBrowser As BrowserType = GetFirstSelectedBrowser()
             If FirstBrowser <> -1 Then
                 gintSyncTriggeredBy = FirstBrowser
                 Select Case gintState
@@ -1278,11 +1278,16 @@ Partial Public Class frmPopup
 
                     Dim key As String = AddTrailing(CurrentBookmark.Path, "\"c) & CurrentBookmark.Name & CurrentBookmark.URL
 
+                    Me.tvPopup.SelectedNode.Remove()
+                    mblnInDelete = True
+                    gblnSyncCurrent = False
                     If IO.File.Exists(localpath) Then
                         IO.File.Delete(localpath)
-                        Me.tvPopup.SelectedNode.Remove()
-                        mblnInDelete = True
-                        gblnSyncCurrent = False
+                    Else
+                        'Without a .url file the browsers are written from the tree, as a rename does
+                        mobBookmarks.Remove(key)
+                        Synchronizer.StopFSWatchers()
+                        Synchronizer.WriteBookmarks()
                     End If
                 End If
             Catch
@@ -1612,6 +1617,10 @@ Partial Public Class frmPopup
                                 NewBookmark.Name = sNewPath
                                 Dim OldEntry As String = AddTrailing(CurrentBookmark.Path, "\"c) & CurrentBookmark.Name & CurrentBookmark.URL
                                 Dim NewEntry As String = AddTrailing(NewBookmark.Path, "\"c) & CStr(NewBookmark.Name & NewBookmark.URL)
+                                mobBookmarks.Remove(OldEntry)
+                                mobBookmarks(NewEntry) = NewBookmark
+                                e.Node.Tag = NewBookmark
+                                e.Node.Text = sNewPath
                                 ' An existing .url file is renamed by copying it and then deleting
                                 ' the original. If the new name already exists, Copy throws, the
                                 ' message is shown and the old file stays; gblnSyncCurrent is

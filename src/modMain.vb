@@ -382,7 +382,12 @@ End Sub
                                 mobNotifyIcon.ContextMenu = PopupMenu
 
                                 'Force Icon to Refresh and display this menu
-                                mobNotifyIcon.GetType().InvokeMember("ShowContextMenu", System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.InvokeMethod Or System.Reflection.BindingFlags.NonPublic, Nothing, mobNotifyIcon, Nothing)
+                                Try
+                                    mobNotifyIcon.GetType().InvokeMember("ShowContextMenu", System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.InvokeMethod Or System.Reflection.BindingFlags.NonPublic, Nothing, mobNotifyIcon, Nothing)
+                                Catch MissingEx As MissingMethodException
+                                    'Mono's NotifyIcon has no ShowContextMenu: show the menu at the cursor
+                                    PopupMenu.Show(PopupControl, PopupControl.PointToClient(Cursor.Position))
+                                End Try
                             End If
                         End If
                     End If

@@ -835,7 +835,7 @@ Module modTools
         Try
             If CountType = BrowserType.MasterSet Then mintValueCount = mobBookmarks.Count
             If CountType = BrowserType.IE Then mintValueCount = mobIEBrowser.Bookmarks.Count
-            If CountType = BrowserType.Firefox Then mintValueCount = mobIEBrowser.Bookmarks.Count
+            If CountType = BrowserType.Firefox Then mintValueCount = mobFFBrowser.Bookmarks.Count
             If CountType = BrowserType.Mozilla Then mintValueCount = mobBookmarks.Count
             If CountType = BrowserType.Netscape Then mintValueCount = mobBookmarks.Count
             If CountType = BrowserType.Opera Then mintValueCount = mobBookmarks.Count
