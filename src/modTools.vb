@@ -180,6 +180,10 @@ Module modTools
                 SetRegistryKey("EnableSSL", "False")
             End If
 
+            If String.Compare(CStr(GetRegistryKey("ProxyEnable")), "") = 0 Then
+                SetRegistryKey("ProxyEnable", 0)
+            End If
+
             If String.Compare(CStr(GetRegistryKey("IdleTime")), "") = 0 Then
                 SetRegistryKey("IdleTime", "3600000")
             End If

@@ -1,0 +1,33 @@
+Imports Microsoft.Win32
+Imports PriveTro
+
+''' <summary>
+''' LoadFavorites reads each browser's own file format into its bookmark table.
+''' </summary>
+Public Class BrowserFileTests
+    Private Shared Function Seed(ByVal Browser As String) As String
+        Dim strDir As String = Path.Combine(Path.GetTempPath(), "privetro-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(strDir)
+        Dim reg As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\NorvoVik\PriveTro")
+        reg.SetValue("Sync" & Browser, "True")
+        reg.SetValue(Browser & "Dir", strDir)
+        Return strDir
+    End Function
+
+    <Fact>
+    Public Sub FirefoxFileGivesKeysByFolderNameAndURL()
+        Dim strDir As String = Seed("Firefox")
+        File.WriteAllText(Path.Combine(strDir, "bookmarks.html"), "<!DOCTYPE NETSCAPE-Bookmark-file-1>" & vbLf & "<DL><p>" & vbLf & _
+            "<DT><A HREF=""https://kernel.org/"" ADD_DATE=""1"">Linux &amp; more</A>" & vbLf & "<DD>the kernel" & vbLf & _
+            "<DT><H3 ID=""rdf:1"">News</H3>" & vbLf & "<DL><p>" & vbLf & "<DT><H3 ADD_DATE=""1"">World</H3>" & vbLf & "<DL><p>" & vbLf & _
+            "<DT><A HREF=""https://world.example/"">Daily</A>" & vbLf & "</DL><p>" & vbLf & "</DL><p>" & vbLf & _
+            "<DT><A HREF=""https://after.example/"">After</A>" & vbLf & "</DL><p>" & vbLf)
+        Dim objBrowser As New FFBrowser
+        objBrowser.LoadFavorites()
+        Dim arrKeys = objBrowser.FFBookmarks.Keys.Cast(Of String)().OrderBy(Function(k) k, StringComparer.Ordinal).ToArray()
+        Assert.Equal(New String() {"News\World\Dailyhttps://world.example/", "\Afterhttps://after.example/", "\Linux & morehttps://kernel.org/"}, arrKeys)
+        Dim objBookmark As BMSBookmark = CType(objBrowser.FFBookmarks("\Linux & morehttps://kernel.org/"), BMSBookmark)
+        Assert.IsType(Of FFBookmark)(objBookmark)
+        Assert.Equal("News\World", CType(objBrowser.FFBookmarks("News\World\Dailyhttps://world.example/"), BMSBookmark).Path)
+    End Sub
+End Class
