@@ -6,7 +6,7 @@ Imports PriveTro
 ''' one job after the other in the order of the names.
 ''' </summary>
 <TestCaseOrderer("PriveTro.Tests.ByNameOrderer", "PriveTro.Tests")>
-Public Class ProgramTests
+Partial Public Class ProgramTests
     Implements IClassFixture(Of RunningProgram)
 
     Private ReadOnly W As TestWorld
