@@ -1,8 +1,9 @@
 Imports System.IO
 
 ''' <summary>
-''' Watches a browser's bookmark folder and raises one event per kind of change, with the full
-''' path of the file. StopWatch is safe when the watch never started.
+''' Watches a browser's bookmark folder and raises one event per kind of change, with the path of
+''' the file as the folder to monitor and its name joined by "", as the browsers build theirs.
+''' StopWatch is safe when the watch never started.
 ''' </summary>
 Public Class clsFSW
     Public Event FileChanged(ByVal FullPath As String)
@@ -35,19 +36,19 @@ Public Class clsFSW
     End Sub
 
     Private Sub mobWatcher_Changed(ByVal sender As Object, ByVal e As FileSystemEventArgs) Handles mobWatcher.Changed
-        RaiseEvent FileChanged(e.FullPath)
+        RaiseEvent FileChanged(AddTrailing(FolderToMonitor, "\"c) & e.Name)
     End Sub
 
     Private Sub mobWatcher_Created(ByVal sender As Object, ByVal e As FileSystemEventArgs) Handles mobWatcher.Created
-        RaiseEvent FileCreated(e.FullPath)
+        RaiseEvent FileCreated(AddTrailing(FolderToMonitor, "\"c) & e.Name)
     End Sub
 
     Private Sub mobWatcher_Deleted(ByVal sender As Object, ByVal e As FileSystemEventArgs) Handles mobWatcher.Deleted
-        RaiseEvent FileDeleted(e.FullPath)
+        RaiseEvent FileDeleted(AddTrailing(FolderToMonitor, "\"c) & e.Name)
     End Sub
 
     Private Sub mobWatcher_Renamed(ByVal sender As Object, ByVal e As RenamedEventArgs) Handles mobWatcher.Renamed
-        RaiseEvent FileRenamed(e.OldFullPath, e.FullPath)
+        RaiseEvent FileRenamed(AddTrailing(FolderToMonitor, "\"c) & e.OldName, AddTrailing(FolderToMonitor, "\"c) & e.Name)
     End Sub
 
     Private Sub mobWatcher_Error(ByVal sender As Object, ByVal e As ErrorEventArgs) Handles mobWatcher.Error

@@ -1112,6 +1112,8 @@ End Sub
             With mobTimer
                 .AutoReset = True
                 .Interval = 1000
+                'Ticks run on the UI thread: the icon and the forms they change live there
+                .SynchronizingObject = PopupControl
             End With
         Catch Ex As Exception
             Throw Ex

@@ -32,6 +32,7 @@ Partial Module modMain
                         gintConnectProgress = 100
                         UpdateConnectPage()
                         PopupControl.Invoke(New MethodInvoker(AddressOf Wizard.ShowReady))
+                        SetupFileWatchers()
                         blnInitComplete = False
                         gintState = State.INIT
                     Else

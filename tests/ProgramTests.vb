@@ -78,6 +78,7 @@ Partial Public Class ProgramTests
 
     <Fact>
     Public Sub J99_ExitEndsTheProgram()
+        Assert.True(Wait.Until(Function() Not gblnNoticeShowing, 30))
         AnswerNextDialog("OK")
         OnUI(Sub() mobContextMenu.MenuItems(mobContextMenu.MenuItems.Count - 1).PerformClick())
         Assert.True(RunningProgram.MainThread.Join(30000))

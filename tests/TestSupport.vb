@@ -93,7 +93,7 @@ Public Class TestWorld
     ''' <summary>
     ''' A Netscape-format file; each entry is "Folder\Name|URL" or "Name|URL".
     ''' </summary>
-    Public Sub WriteFirefox(ByVal Entries() As String)
+    Public Sub WriteFirefox(ByVal Entries() As String, Optional ByVal FileName As String = Nothing)
         Dim sb As New System.Text.StringBuilder("<!DOCTYPE NETSCAPE-Bookmark-file-1>" & vbLf & "<TITLE>Bookmarks</TITLE>" & vbLf & "<H1>Bookmarks</H1>" & vbLf & "<DL><p>" & vbLf)
         For Each strEntry As String In Entries
             Dim arr() As String = strEntry.Split("|"c)
@@ -102,7 +102,7 @@ Public Class TestWorld
             sb.Append("<DT><A HREF=""" & arr(1) & """>" & arr(0).Substring(intSlash + 1) & "</A>" & vbLf)
             If intSlash > 0 Then sb.Append("</DL><p>" & vbLf)
         Next
-        File.WriteAllText(FirefoxFile, sb.Append("</DL><p>" & vbLf).ToString())
+        File.WriteAllText(If(FileName, FirefoxFile), sb.Append("</DL><p>" & vbLf).ToString())
     End Sub
 
     ''' <summary>
