@@ -253,6 +253,7 @@ Partial Module modMain
             Exit Sub
         End If
         If BookTree Is Nothing Then BookTree = New frmPopup
+        BookTree.SetSortAsc()
         BookTree.LoadAllNodes()
         PopupMenu.Datasource = BookTree.tvPopup
         PopupMenu.LoadAllMenuNodes()
