@@ -782,7 +782,7 @@ Module modTools
                 reg = Registry.CurrentUser.CreateSubKey("Software\NorvoVik\PriveTro")
             End If
             strSN = CType(reg.GetValue("Popup ForeColor"), String)
-            If strSN Is Nothing Then strSN = ""
+            If strSN Is Nothing Then strSN = "WindowText"
 
             intSN = Drawing.Color.FromName(strSN)
             Return intSN
