@@ -690,8 +690,8 @@ Partial Public Class frmPopup
                                     lstKeyword.ToolTipText = BookmarkKeyword.Path.ToString
                                     lstKeyword.SubItems.Add(BookmarkKeyword.URL.ToString)
                                     lstKeyword.SubItems.Add(BookmarkKeyword.Path.ToString)
-                                    lstKeyword.SubItems.Add(BookmarkKeyword.LastVisit.ToString)
-                                    lstKeyword.SubItems.Add(BookmarkKeyword.Comment.ToString)
+                                    lstKeyword.SubItems.Add(BookmarkKeyword.LastVisit)
+                                    lstKeyword.SubItems.Add(BookmarkKeyword.Comment)
                                     Me.LVSearch.Items.Add(lstKeyword)
                                 End If
                                 item.EnsureVisible()
