@@ -1256,10 +1256,10 @@ Partial Public Class frmPopup
     End Sub
 
     ''' <summary>
-    ''' This deletes the bookmark's .url file under the user's Favorites folder, at Path\Name.url.
-    ''' The tree node is removed only when that file exists; otherwise nothing changes. Clearing
-    ''' gblnSyncCurrent makes frmPopup_Closing raise the sequence number on the next close. Any
-    ''' exception shows the not-well-formed message.
+    ''' This deletes the bookmark's .url file under the user's Favorites folder, at Path\Name.url;
+    ''' without that file the bookmark leaves mobBookmarks and the browsers are written. The tree
+    ''' node is removed either way. Clearing gblnSyncCurrent makes frmPopup_Closing raise the
+    ''' sequence number on the next close. Any exception shows the not-well-formed message.
     ''' </summary>
     Private Sub mnuDelete_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuDelete.Click, cmsDelete.Click
 
