@@ -1,0 +1,144 @@
+Imports System.Reflection
+Imports Microsoft.Win32
+Imports PriveTro
+
+''' <summary>
+''' The synced bookmarks as the user reaches them: the search pane, the bookmark menu, backup and
+''' notices. Web pages go to a browser.exe in W.Folder that appends each URL to opened.txt.
+''' </summary>
+Partial Public Class ProgramTests
+
+    Private ReadOnly Property Opened() As String
+        Get
+            Dim strFile As String = Path.Combine(W.Folder, "opened.txt")
+            Return If(File.Exists(strFile), File.ReadAllText(strFile), "")
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The tree node of the master set's bookmark with this URL.
+    ''' </summary>
+    Private Shared Function NodeOf(ByVal URL As String) As TreeNode
+        Dim b As BMSBookmark = mobBookmarks.Values.Cast(Of BMSBookmark)().First(Function(x) x.URL = URL)
+        Return BookTree.tvPopup.Nodes.Find(AddTrailing(b.Path, "\"c) & b.Name & b.URL, True)(0)
+    End Function
+
+    Private Sub Search(ByVal Text As String)
+        OnUI(Sub()
+                 BookTree.txtbSearch.Text = Text
+                 BookTree.btnSearch.PerformClick()
+             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub J10_SearchPaneFindsTitlesAndURLsOpensAndLocates()
+        Dim strBrowser As String = Path.Combine(W.Folder, "browser.exe")
+        File.WriteAllText(strBrowser, "#!/bin/sh" & vbLf & "echo ""$1"" >> """ & Path.Combine(W.Folder, "opened.txt") & """" & vbLf)
+        Diagnostics.Process.Start("chmod", "+x """ & strBrowser & """").WaitForExit()
+        Registry.LocalMachine.CreateSubKey("SOFTWARE\Classes\HTTP\shell\open")
+        Registry.ClassesRoot.CreateSubKey("HTTP\shell\open\command").SetValue("", strBrowser)
+
+        OnUI(Sub() mobContextMenu.MenuItems(MenuItems.Search).PerformClick())
+        Assert.True(BookTree.Visible)
+        Assert.Equal("Linux", NodeOf("https://kernel.org/").Text)
+        Assert.NotEqual(0, BookTree.tvPopup.Nodes(0).ForeColor.A)
+        Search("k")
+        Assert.True(BookTree.SplitContainer.Panel2Collapsed)
+        Search("adde")
+        Assert.Equal(New String() {"Added"}, BookTree.LVSearch.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray())
+        OnUI(Sub() BookTree.chkbSearchInURIS.Checked = True)
+        Search("kernel.org")
+        Assert.Equal("Linux", BookTree.LVSearch.Items(0).Text)
+
+        OnUI(Sub()
+                 BookTree.LVSearch.Items(0).Focused = True
+                 BookTree.OpenToolStripMenuItem.PerformClick()
+                 BookTree.cmsCollapseAll.PerformClick()
+                 BookTree.LocateToolStripMenuItem.PerformClick()
+             End Sub)
+        Assert.True(Wait.Until(Function() Opened.Contains("https://kernel.org/"), 10))
+        Assert.Equal(Drawing.SystemColors.Highlight, NodeOf("https://kernel.org/").BackColor)
+    End Sub
+
+    <Fact>
+    Public Sub J11_RenameAndDeleteInThePaneReachServerAndBrowsers()
+        Dim dtStart As DateTime = Now
+        OnUI(Sub()
+                 BookTree.tvPopup.SelectedNode = NodeOf("https://added.example/")
+                 BookTree.tvPopup.SelectedNode.BeginEdit()
+                 BookTree.tvPopup.Controls.OfType(Of TextBox)().First().Text = "Added Later"
+                 BookTree.tvPopup.SelectedNode.EndEdit(False)
+             End Sub)
+        Assert.True(Wait.Until(Function() Synced(dtStart), 60))
+        Assert.Contains("\News\Added Later", Web.HttpUtility.UrlDecode(File.ReadAllText(Path.Combine(W.Folder, "data.txt"))))
+
+        dtStart = Now
+        AnswerNextDialog("Yes")
+        OnUI(Sub()
+                 mobContextMenu.MenuItems(MenuItems.Search).PerformClick()
+                 BookTree.tvPopup.SelectedNode = NodeOf("https://opera.example/")
+                 BookTree.cmsDelete.PerformClick()
+             End Sub)
+        Assert.DoesNotContain("https://opera.example/", File.ReadAllText(W.FirefoxFile))
+        OnUI(Sub() BookTree.Close())
+        Assert.True(Wait.Until(Function() Synced(dtStart), 60))
+        Assert.Equal(New String() {"https://added.example/", "https://kernel.org/"}, W.ServerURLs().OrderBy(Function(s) s).ToArray())
+        Assert.Contains(">Added Later</A>", File.ReadAllText(W.FirefoxFile))
+        Assert.DoesNotContain("https://opera.example/", File.ReadAllText(W.OperaFile))
+    End Sub
+
+    <Fact>
+    Public Sub J12_BookmarkMenuOnALeftClickOpensTheURL()
+        PopupControl.BeginInvoke(New MethodInvoker(Sub() GetType(NotifyIcon).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(mobNotifyIcon, New Object() {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})))
+        Assert.True(Wait.Until(Function() PopupMenu.SourceControl Is PopupControl, 10))
+        Dim lstItems As List(Of String) = PopupMenu.MenuItems.Cast(Of MenuItem)().Select(Function(m) m.Text).ToList()
+        Assert.Equal(New String() {"Linux", "News", "-", "PriveTro Website"}, lstItems.ToArray())
+        Dim objAdded As MenuItem = PopupMenu.MenuItems(1).MenuItems(0)
+        Assert.Equal("Added Later", objAdded.Text)
+        ' The user's click: Mono's menu closes, then the item is clicked
+        OnUI(Sub()
+                 GetType(ContextMenu).GetMethod("Hide", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(PopupMenu, Nothing)
+                 objAdded.PerformClick()
+             End Sub)
+        Assert.True(Wait.Until(Function() Opened.Contains("https://added.example/"), 10))
+    End Sub
+
+    <Fact>
+    Public Sub J13_NoticeShowsTitleTextAndLinkForItsTimeThenCloses()
+        Assert.True(Wait.Until(Function() Not gblnNoticeShowing, 20))
+        Dim dtStart As DateTime = Now
+        ShowNotice("Bookmarks checked", 5, W.Root & "/help/faq.html", "Checked")
+        Dim frm As frmNotice = Nothing
+        Assert.True(Wait.Until(Function()
+                                   frm = Application.OpenForms.OfType(Of frmNotice)().FirstOrDefault()
+                                   Return frm IsNot Nothing AndAlso frm.Visible
+                               End Function, 10))
+        Assert.Equal("Checked", frm.txtbTitle.Text)
+        Assert.Equal("Bookmarks checked", frm.txtbNotice.Text)
+        Assert.Equal(W.Root & "/help/faq.html", CStr(frm.lnkMoreInfo.Tag))
+        Assert.True(Wait.Until(Function() Not gblnNoticeShowing, 20))
+        Assert.InRange((Now - dtStart).TotalSeconds, 5, 15)
+    End Sub
+
+    <Fact>
+    Public Sub J14_BackupReadBackByRestoreGivesTheSameBookmarks()
+        Dim strFile As String = Path.Combine(W.Folder, "backup.html")
+        Dim arrURLs() As String = W.ServerURLs().OrderBy(Function(s) s).ToArray()
+        AnswerNextDialog("Save", strFile)
+        AnswerNextDialog("OK")
+        OnUI(Sub() mobContextMenu.MenuItems(MenuItems.Tools).MenuItems(SubMenuItems.Backup).PerformClick())
+        Dim strBackup As String = File.ReadAllText(strFile)
+        Assert.StartsWith("<!DOCTYPE NETSCAPE-Bookmark-file-1>", strBackup)
+        Assert.Contains("<H3 ID=", strBackup)
+        Assert.Contains("<A HREF=""https://added.example/"">Added Later</A>", strBackup)
+
+        W.WriteFirefox(New String() {"Linux|https://kernel.org/", "Extra|https://extra.example/"})
+        AnswerNextDialog("Yes")
+        AnswerNextDialog("Open", strFile)
+        OnUI(Sub() mobContextMenu.MenuItems(MenuItems.Tools).MenuItems(SubMenuItems.Restore).PerformClick())
+        Assert.Equal(arrURLs, W.ServerURLs().OrderBy(Function(s) s).ToArray())
+        Assert.Contains(">Added Later</A>", File.ReadAllText(W.FirefoxFile))
+        Assert.DoesNotContain("https://extra.example/", File.ReadAllText(W.FirefoxFile))
+        Assert.Equal(State.IDLE, CType(gintState, State))
+    End Sub
+End Class
