@@ -254,6 +254,7 @@ Partial Module modMain
             Exit Sub
         End If
         If BookTree Is Nothing Then BookTree = New frmPopup
+        BookTree.SetSortAsc()
         BookTree.LoadAllNodes()
         PopupMenu.Datasource = BookTree.tvPopup
         PopupMenu.LoadAllMenuNodes()
