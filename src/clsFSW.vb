@@ -24,6 +24,8 @@ Public Class clsFSW
         If FolderToMonitor = "" OrElse Not Directory.Exists(FolderToMonitor) Then Exit Sub
         mobWatcher = New FileSystemWatcher(FolderToMonitor)
         mobWatcher.IncludeSubdirectories = IncludeSubfolders
+        'The browsers' handlers change the tray icon and the state: they run on the UI thread
+        mobWatcher.SynchronizingObject = PopupControl
         mobWatcher.NotifyFilter = NotifyFilters.FileName Or NotifyFilters.DirectoryName Or NotifyFilters.LastWrite Or NotifyFilters.Size
         mobWatcher.EnableRaisingEvents = True
     End Sub

@@ -155,10 +155,13 @@ Public Module Wait
     End Function
 
     ''' <summary>
-    ''' Runs Action on the program's UI thread.
+    ''' Runs Action on the program's UI thread; a minute at most, so that a dialog left open fails
+    ''' the test instead of stopping the run.
     ''' </summary>
     Public Sub OnUI(ByVal Action As Action)
-        PopupControl.Invoke(Action)
+        Dim objResult As IAsyncResult = PopupControl.BeginInvoke(Action)
+        If Not objResult.AsyncWaitHandle.WaitOne(60000) Then Throw New TimeoutException("the UI thread is still busy")
+        PopupControl.EndInvoke(objResult)
     End Sub
 
     ''' <summary>
