@@ -175,13 +175,7 @@ Partial Module modMain
         mobNotifyIcon.Icon = GetEmbeddedIcon("PriveTro.SyncRotate1.ico")
         mobNotifyIcon.Text = My.Resources.Language.Synchronizing
         Synchronizer.StopFSWatchers()
-        If gintSyncTriggeredBy > 0 Then
-            Synchronizer.LoadSyncedBookmarks()
-            If Not Synchronizer.MergeSyncedBookmarkSets() Then MergeLocalChanges()
-        Else
-            Synchronizer.LoadLocalBookmarks()
-            MergeLocalChanges()
-        End If
+        MergeLocalChanges()
         gblnInCriticalProcess = False
         If Not ReadServerBookmarks() Then Exit Sub
 
@@ -199,10 +193,12 @@ Partial Module modMain
     End Sub
 
     ''' <summary>
-    ''' The master set as the last sync left it, with each selected browser's own adds and deletes
-    ''' since then, so that a bookmark deleted in one browser is not brought back by another.
+    ''' Every selected browser is read again; the master set as the last sync left it then takes
+    ''' each browser's own adds and deletes since then, so that a bookmark deleted in one browser
+    ''' is not brought back by another, and a change made in several browsers at once is kept.
     ''' </summary>
     Private Sub MergeLocalChanges()
+        Synchronizer.LoadLocalBookmarks()
         If mobMasterCopy.Count = 0 Then
             Synchronizer.BuildMasterBookmarkSet()
             Exit Sub
@@ -230,6 +226,8 @@ Partial Module modMain
         mobNotifyIcon.Text = My.Resources.Language.RefreshingPopupMenus
         LoadPopups()
         mobNotifyIcon.Text = My.Resources.Language.UpdatingBrowsers
+        'Every browser was read again, so every one is written, the one that started the sync too
+        gintSyncTriggeredBy = 0
         Synchronizer.WriteBookmarks()
         If gblnWriteXBELControlFile Then ControlFile.Write(mobBookmarks, BrowserType.MasterSet)
         Synchronizer.CopyTo(mobBookmarks, mobMasterCopy)
@@ -240,7 +238,6 @@ Partial Module modMain
         BMSTools_AutoBackup()
         Synchronizer.StartFSWatchers()
         gblnSyncCurrent = True
-        gintSyncTriggeredBy = 0
         mobNotifyIcon.Text = Left(gstrStatus, 63)
         gintState = State.IDLE
     End Sub

@@ -82,7 +82,7 @@ Partial Public Class ProgramTests
         Assert.DoesNotContain("https://opera.example/", File.ReadAllText(W.FirefoxFile))
         OnUI(Sub() BookTree.Close())
         Assert.True(Wait.Until(Function() Synced(dtStart), 60))
-        Assert.Equal(New String() {"https://added.example/", "https://auto.example/", "https://kernel.org/"}, W.ServerURLs().OrderBy(Function(s) s).ToArray())
+        Assert.Equal(New String() {"https://added.example/", "https://auto.example/", "https://kernel.org/", "https://second.example/"}, W.ServerURLs().OrderBy(Function(s) s).ToArray())
         Assert.Contains(">Added Later</A>", File.ReadAllText(W.FirefoxFile))
         Assert.DoesNotContain("https://opera.example/", File.ReadAllText(W.OperaFile))
     End Sub
@@ -92,8 +92,8 @@ Partial Public Class ProgramTests
         PopupControl.BeginInvoke(New MethodInvoker(Sub() GetType(NotifyIcon).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(mobNotifyIcon, New Object() {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})))
         Assert.True(Wait.Until(Function() PopupMenu.SourceControl Is PopupControl, 10))
         Dim lstItems As List(Of String) = PopupMenu.MenuItems.Cast(Of MenuItem)().Select(Function(m) m.Text).ToList()
-        Assert.Equal(New String() {"Auto", "Linux", "News", "-", "PriveTro Website"}, lstItems.ToArray())
-        Dim objAdded As MenuItem = PopupMenu.MenuItems(2).MenuItems(0)
+        Assert.Equal(New String() {"Auto", "Linux", "Second", "News", "-", "PriveTro Website"}, lstItems.ToArray())
+        Dim objAdded As MenuItem = PopupMenu.MenuItems(3).MenuItems(0)
         Assert.Equal("Added Later", objAdded.Text)
         ' The user's click: Mono's menu closes, then the item is clicked
         OnUI(Sub()
