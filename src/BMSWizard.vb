@@ -79,6 +79,17 @@ Public Class BMSWizard
     End Function
 
     ''' <summary>
+    ''' The frame every page shares, and its controls.
+    ''' </summary>
+    Friend Shared Sub SetUpPage(ByVal Page As Form, ByVal ParamArray PageControls() As Control)
+        Page.Text = "PriveTro"
+        Page.ClientSize = New System.Drawing.Size(400, 200)
+        Page.FormBorderStyle = FormBorderStyle.FixedDialog
+        Page.StartPosition = FormStartPosition.CenterScreen
+        Page.Controls.AddRange(PageControls)
+    End Sub
+
+    ''' <summary>
     ''' Cancel on any page: every page is hidden and CancelSelected raised.
     ''' </summary>
     Friend Sub Cancel()

@@ -9,16 +9,12 @@ Public Class frmConnect
     Friend WithEvents btnCancel As New Button
 
     Public Sub New()
-        Text = "PriveTro"
-        ClientSize = New Size(400, 200)
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        StartPosition = FormStartPosition.CenterScreen
         lblStatus.SetBounds(12, 20, 376, 60)
         lblStatus.Text = My.Resources.Language.Connecting
         pbConnect.SetBounds(12, 90, 376, 20)
         btnCancel.SetBounds(313, 160, 75, 25)
         btnCancel.Text = "Cancel"
-        Controls.AddRange(New Control() {lblStatus, pbConnect, btnCancel})
+        BMSWizard.SetUpPage(Me, lblStatus, pbConnect, btnCancel)
     End Sub
 
     Friend Sub UpdateConnectStatus()

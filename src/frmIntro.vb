@@ -9,17 +9,13 @@ Public Class frmIntro
     Friend WithEvents btnCancel As New Button
 
     Public Sub New()
-        Text = "PriveTro"
-        ClientSize = New Size(400, 200)
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        StartPosition = FormStartPosition.CenterScreen
         lblWelcome.SetBounds(12, 12, 376, 130)
         lblWelcome.Text = My.Resources.Language.WelcomeToPriveTroYourBrowser
         btnNext.SetBounds(232, 160, 75, 25)
         btnNext.Text = "Next >"
         btnCancel.SetBounds(313, 160, 75, 25)
         btnCancel.Text = "Cancel"
-        Controls.AddRange(New Control() {lblWelcome, btnNext, btnCancel})
+        BMSWizard.SetUpPage(Me, lblWelcome, btnNext, btnCancel)
     End Sub
 
     Private Sub btnNext_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnNext.Click

@@ -14,10 +14,6 @@ Public Class frmLogin
     Friend WithEvents btnCancel As New Button
 
     Public Sub New()
-        Text = "PriveTro"
-        ClientSize = New Size(400, 200)
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        StartPosition = FormStartPosition.CenterScreen
         lblEmail.SetBounds(12, 20, 100, 20)
         lblEmail.Text = "E-mail:"
         txtbEmail.SetBounds(120, 18, 268, 20)
@@ -34,7 +30,7 @@ Public Class frmLogin
         btnCancel.SetBounds(313, 160, 75, 25)
         btnCancel.Text = "Cancel"
         AcceptButton = btnNext
-        Controls.AddRange(New Control() {lblEmail, txtbEmail, lblPassword, txtbPassword, lblMessage, btnBack, btnNext, btnCancel})
+        BMSWizard.SetUpPage(Me, lblEmail, txtbEmail, lblPassword, txtbPassword, lblMessage, btnBack, btnNext, btnCancel)
     End Sub
 
     Private Sub btnNext_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnNext.Click

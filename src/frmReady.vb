@@ -8,15 +8,11 @@ Public Class frmReady
     Friend WithEvents btnFinish As New Button
 
     Public Sub New()
-        Text = "PriveTro"
-        ClientSize = New Size(400, 200)
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        StartPosition = FormStartPosition.CenterScreen
         lblReady.SetBounds(12, 20, 376, 120)
         lblReady.Text = My.Resources.Language.TheSyncITMonitorWillNowAppear
         btnFinish.SetBounds(313, 160, 75, 25)
         btnFinish.Text = "Finish"
-        Controls.AddRange(New Control() {lblReady, btnFinish})
+        BMSWizard.SetUpPage(Me, lblReady, btnFinish)
     End Sub
 
     Private Sub btnFinish_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnFinish.Click
