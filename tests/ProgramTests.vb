@@ -78,10 +78,10 @@ Partial Public Class ProgramTests
 
     <Fact>
     Public Sub J99_ExitEndsTheProgram()
-        Assert.True(Wait.Until(Function() Not gblnNoticeShowing, 30))
+        Assert.True(Wait.Until(Function() Not gblnNoticeShowing AndAlso gintState = State.IDLE, 30))
         AnswerNextDialog("OK")
         OnUI(Sub() mobContextMenu.MenuItems(mobContextMenu.MenuItems.Count - 1).PerformClick())
-        Assert.True(RunningProgram.MainThread.Join(30000))
+        Assert.True(RunningProgram.MainThread.Join(30000), "state " & gintState & ", critical " & gblnInCriticalProcess & ", forms " & String.Join(",", Application.OpenForms.Cast(Of Form)().Select(Function(f) f.Name & If(f.Visible, "+", "-")).ToArray()))
     End Sub
 End Class
 

@@ -14,4 +14,12 @@ Partial Public Class ProgramTests
         OnUI(Sub() mobContextMenu.MenuItems(MenuItems.AutoSync).PerformClick())
         Assert.True(Wait.Until(Function() Not gblnAutoSyncSelected, 10))
     End Sub
+
+    <Fact>
+    Public Sub J06_AnotherRequestReceivesTheStoredSet()
+        Dim blnParsed As Boolean
+        OnUI(Sub() blnParsed = Server.ParseServerResponse(Server.RequestServerBookmarks(True)))
+        Assert.True(blnParsed)
+        Assert.Equal(W.ServerURLs().OrderBy(Function(s) s).ToArray(), mobServerBookmarks.Values.Cast(Of BMSBookmark)().Select(Function(b) b.URL).OrderBy(Function(s) s).ToArray())
+    End Sub
 End Class
