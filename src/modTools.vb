@@ -167,7 +167,7 @@ Module modTools
                 SetRegistryKey("HelpURL", AddTrailing(Environment.CurrentDirectory, "\"c) & "help\default.htm")
             End If
 
-            If String.Compare(GetSerialNumber(), "") = 0 Then
+            If String.IsNullOrEmpty(GetSerialNumber()) Then
                 SetSerialNumber()
             End If
 
