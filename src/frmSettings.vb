@@ -1014,7 +1014,7 @@ Partial Public Class frmSettings
 
     Private Sub txtbAddress_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtbAddress.Validating
 
-        If blnFormLoaded Then
+        If blnFormLoaded And txtbAddress.Visible Then
             ' Cancelling keeps focus in the address box until it holds text.
             If txtbAddress.Text = "" Then
                 MsgBox(My.Resources.Language.ProxyAddressCannotBeBlank, MsgBoxStyle.Exclamation, "Proxy Settings")
