@@ -1105,7 +1105,7 @@ Partial Public Class frmSettings
         Dim strBookmarkDirectory As String
         Dim strNetscapeDir As String
 
-        strRegistryKey = "\"c
+        strRegistryKey = IO.Path.DirectorySeparatorChar
         strRegistryValue = "bookmarks.html"
         strNetscapeDir = ""
 
@@ -1121,7 +1121,7 @@ Partial Public Class frmSettings
         Try
 
             If objOFD.ShowDialog() = DialogResult.OK Then
-                ' Cuts the path at the last backslash to keep the folder; for example
+                ' Cuts the path at the last path separator to keep the folder; for example
                 ' "C:\Profiles\a\bookmarks.html" gives "C:\Profiles\a".
                 intIndex = objOFD.FileName.LastIndexOf(strRegistryKey)
                 strBookmarkDirectory = objOFD.FileName.Remove(intIndex)
@@ -1152,7 +1152,7 @@ Partial Public Class frmSettings
         Dim strBookmarkDirectory As String
         Dim strMozillaDir As String
 
-        strRegistryKey = "\"c
+        strRegistryKey = IO.Path.DirectorySeparatorChar
         strRegistryValue = "bookmarks.html"
         strMozillaDir = ""
 
@@ -1194,7 +1194,7 @@ Partial Public Class frmSettings
         Dim strBookmarkDirectory As String
         Dim strFirefoxDir As String
 
-        strRegistryKey = "\"c
+        strRegistryKey = IO.Path.DirectorySeparatorChar
         strRegistryValue = "bookmarks.html"
         strFirefoxDir = ""
 
@@ -1236,7 +1236,7 @@ Partial Public Class frmSettings
         Dim strBookmarkDirectory As String
         Dim strOperaDir As String
 
-        strRegistryKey = "\"c
+        strRegistryKey = IO.Path.DirectorySeparatorChar
         strRegistryValue = "bookmarks.adr"
         strOperaDir = ""
 
