@@ -81,7 +81,8 @@ Partial Public Class ProgramTests
         Assert.True(Wait.Until(Function() Not gblnNoticeShowing AndAlso gintState = State.IDLE, 30))
         AnswerNextDialog("OK")
         OnUI(Sub() mobContextMenu.MenuItems(mobContextMenu.MenuItems.Count - 1).PerformClick())
-        Assert.True(RunningProgram.MainThread.Join(30000), "state " & gintState & ", critical " & gblnInCriticalProcess & ", forms " & String.Join(",", Application.OpenForms.Cast(Of Form)().Select(Function(f) f.Name & If(f.Visible, "+", "-")).ToArray()))
+        Assert.True(Wait.Until(Function() mobTimer Is Nothing AndAlso Synchronizer Is Nothing, 30), "exit not run, state " & gintState)
+        Assert.True(RunningProgram.MainThread.Join(90000), "state " & gintState & ", critical " & gblnInCriticalProcess & ", forms " & String.Join(",", Application.OpenForms.Cast(Of Form)().Select(Function(f) f.Name & If(f.Visible, "+", "-")).ToArray()))
     End Sub
 End Class
 
@@ -99,6 +100,9 @@ Public Class RunningProgram
         MainThread.SetApartmentState(ApartmentState.STA)
         MainThread.IsBackground = True
         MainThread.Start()
+        'modMain, and with it WinForms, is first reached on the program's own thread, as when the
+        'program starts: Mono's X11 driver sends the quit of Application.Exit to that first thread
+        Thread.Sleep(3000)
         Wait.Until(Function() mobTimer IsNot Nothing AndAlso PopupControl.IsHandleCreated, 30)
     End Sub
 
