@@ -22,4 +22,11 @@ Partial Public Class ProgramTests
         Assert.True(blnParsed)
         Assert.Equal(W.ServerURLs().OrderBy(Function(s) s).ToArray(), mobServerBookmarks.Values.Cast(Of BMSBookmark)().Select(Function(b) b.URL).OrderBy(Function(s) s).ToArray())
     End Sub
+
+    <Fact>
+    Public Sub J07_ErrorReportIsStoredByTheServer()
+        Server.PostErrorLog("Warning", "disk full")
+        Dim strLog As String = Path.Combine(W.Folder, "errorlog.txt")
+        Assert.True(Wait.Until(Function() File.ReadAllText(strLog).Contains("disk full"), 10))
+    End Sub
 End Class
