@@ -94,10 +94,18 @@ Public Class RunningProgram
     Public ReadOnly World As New TestWorld
 
     Public Sub New()
-        MainThread = New Thread(AddressOf modMain.Main)
+        ' modMain's type initializer makes its forms, and with them Mono's X11 driver, whose Exit
+        ' message goes to the thread that made it: it runs on the program's thread, as at a real start.
+        Dim evtMade As New ManualResetEvent(False)
+        MainThread = New Thread(Sub()
+                                    Runtime.CompilerServices.RuntimeHelpers.RunClassConstructor(GetType(modMain).TypeHandle)
+                                    evtMade.Set()
+                                    modMain.Main()
+                                End Sub)
         MainThread.SetApartmentState(ApartmentState.STA)
         MainThread.IsBackground = True
         MainThread.Start()
+        evtMade.WaitOne(30000)
         Wait.Until(Function() mobTimer IsNot Nothing AndAlso PopupControl.IsHandleCreated, 30)
     End Sub
 
