@@ -46,12 +46,13 @@ Public Class TestWorld
         Directory.CreateDirectory(Path.Combine(Folder, "ff"))
         Directory.CreateDirectory(Path.Combine(Folder, "op"))
         File.WriteAllText(Path.Combine(Folder, "accounts.txt"), "account" & vbTab & Email & vbTab & Password & vbLf)
+        File.WriteAllText(Path.Combine(Folder, "setup.exe"), "the announced update")
         Dim objListener As New TcpListener(IPAddress.Loopback, 0)
         objListener.Start()
         Dim intPort As Integer = CType(objListener.LocalEndpoint, IPEndPoint).Port
         objListener.Stop()
         Root = "http://127.0.0.1:" & intPort & "/www"
-        Dim psi As New ProcessStartInfo("mono", String.Format("""{0}"" --port {1} --data ""{2}"" --accounts ""{3}"" --www ""{4}"" --lifetime 900", _
+        Dim psi As New ProcessStartInfo("mono", String.Format("""{0}"" --port {1} --data ""{2}"" --accounts ""{3}"" --www ""{4}"" --lifetime 900 --update setup.exe,3.0.0.12.1", _
             Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BookmarkServer.exe"), intPort, Path.Combine(Folder, "data.txt"), Path.Combine(Folder, "accounts.txt"), Folder))
         psi.UseShellExecute = False
         psi.RedirectStandardOutput = True
