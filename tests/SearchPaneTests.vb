@@ -30,13 +30,21 @@ Partial Public Class ProgramTests
              End Sub)
     End Sub
 
-    <Fact>
-    Public Sub J10_SearchPaneFindsTitlesAndURLsOpensAndLocates()
+    ''' <summary>
+    ''' Registers browser.exe as the program that opens web pages, with an empty opened.txt.
+    ''' </summary>
+    Private Sub RegisterBrowser()
         Dim strBrowser As String = Path.Combine(W.Folder, "browser.exe")
         File.WriteAllText(strBrowser, "#!/bin/sh" & vbLf & "echo ""$1"" >> """ & Path.Combine(W.Folder, "opened.txt") & """" & vbLf)
-        Diagnostics.Process.Start("chmod", "+x """ & strBrowser & """").WaitForExit()
+        Process.Start("chmod", "+x """ & strBrowser & """").WaitForExit()
         Registry.LocalMachine.CreateSubKey("SOFTWARE\Classes\HTTP\shell\open")
         Registry.ClassesRoot.CreateSubKey("HTTP\shell\open\command").SetValue("", strBrowser)
+        File.Delete(Path.Combine(W.Folder, "opened.txt"))
+    End Sub
+
+    <Fact>
+    Public Sub J10_SearchPaneFindsTitlesAndURLsOpensAndLocates()
+        RegisterBrowser()
 
         OnUI(Sub() mobContextMenu.MenuItems(MenuItems.Search).PerformClick())
         Assert.True(BookTree.Visible)
@@ -140,5 +148,6 @@ Partial Public Class ProgramTests
         Assert.Contains(">Added Later</A>", File.ReadAllText(W.FirefoxFile))
         Assert.DoesNotContain("https://extra.example/", File.ReadAllText(W.FirefoxFile))
         Assert.Equal(State.IDLE, CType(gintState, State))
+        DismissNotice(PriveTro.My.Resources.Language.YourBookmarksHaveBeenRestored)
     End Sub
 End Class
