@@ -1434,6 +1434,9 @@ Partial Public Class frmSettings
                         SetRegistryKey("Root", "http://" + txtbURI.Text)
                         SetRegistryKey("Server", "http://" + txtbURI.Text)
                     End If
+                Else
+                    SetRegistryKey("Root", txtbURI.Text)
+                    SetRegistryKey("Server", txtbURI.Text)
                 End If
             End If
         End If

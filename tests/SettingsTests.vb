@@ -61,7 +61,7 @@ Partial Public Class ProgramTests
         Assert.Equal({"proxyuser", "proxypass", "True"}, {"ProxyUser", "ProxyPass", "ProxyAutoSync"}.Select(Function(k) CStr(GetRegistryKey(k))))
 
         OnUI(Sub() frm.cboProxySettings.SelectedIndex = 0)
-        SetCustomServer(frm, W.Root.Substring(7))
+        SetCustomServer(frm, W.Root)
         OnUI(Sub() frm.btnTestConnection.PerformClick())
         Assert.Equal(Language.Success, frm.txtbResponse.Text)
         Assert.Equal(W.Root, CStr(GetRegistryKey("Root")))
