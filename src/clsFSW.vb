@@ -2,7 +2,7 @@ Imports System.IO
 
 ''' <summary>
 ''' Watches a browser's bookmark folder and raises one event per kind of change, with the path of
-''' the file as the folder to monitor and its name joined by "", as the browsers build theirs.
+''' the file as the folder to monitor and its name joined by "\", as the browsers build theirs.
 ''' StopWatch is safe when the watch never started.
 ''' </summary>
 Public Class clsFSW
