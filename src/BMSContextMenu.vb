@@ -15,7 +15,7 @@ Public Class BMSContextMenu
         End Set
     End Property
     Private Sub MenuItemClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mMenuItem.Click
-        mMenuItem = CType(sender, BMSMenuItem)
+        Dim mMenuItem As BMSMenuItem = CType(sender, BMSMenuItem)
         Try
             PriveTro.OpenDocument(mMenuItem.URL)
             Dim mSite As New BMSWebRequest

@@ -35,6 +35,10 @@ Public Class frmLogin
 
     Private Sub btnNext_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnNext.Click
         lblMessage.Text = ""
+        If txtbEmail.Text.Trim() = "" Then
+            BadEmail()
+            Exit Sub
+        End If
         SetRegistryKey("LastEmail", txtbEmail.Text.Trim())
         SetRegistryKey("LastMD5", GenerateHash(txtbPassword.Text))
         gintConnectProgress = 0

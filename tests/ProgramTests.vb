@@ -35,8 +35,15 @@ Partial Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J02_WrongPasswordIsRefusedOnTheLoginPage()
+    Public Sub J02_EmptyEmailAndWrongPasswordAreRefusedOnTheLoginPage()
         OnUI(Sub() Wizard.frmStateIntro.btnNext.PerformClick())
+        OnUI(Sub()
+                 Wizard.frmStateLogin.txtbPassword.Text = TestWorld.Password
+                 Wizard.frmStateLogin.btnNext.PerformClick()
+             End Sub)
+        Assert.True(Wizard.frmStateLogin.Visible)
+        Assert.Equal(PriveTro.My.Resources.Language.InvalidEmail, Wizard.frmStateLogin.lblMessage.Text)
+        Assert.Equal(State.CFG, CType(gintState, State))
         OnUI(Sub()
                  Wizard.frmStateLogin.txtbEmail.Text = TestWorld.Email
                  Wizard.frmStateLogin.txtbPassword.Text = "wrong"

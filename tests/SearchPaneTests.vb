@@ -109,6 +109,9 @@ Partial Public Class ProgramTests
                  objAdded.PerformClick()
              End Sub)
         Assert.True(Wait.Until(Function() Opened.Contains("https://added.example/"), 10))
+        ' The website item keeps its own URL after a bookmark was clicked
+        OnUI(Sub() PopupMenu.MenuItems(5).PerformClick())
+        Assert.True(Wait.Until(Function() Opened.Contains("http://www" & vbLf), 10))
     End Sub
 
     <Fact>

@@ -2,7 +2,7 @@
 ' src/BMSServer.vb (RequestServerBookmarks, PostBookmarksToServer, TestConnection, FindValidAccount,
 ' PostErrorLog) and from what ParseServerResponse reads back. It is not the maker's server: it keeps
 ' bookmarks per account in a small file and answers from what it stored. It also stands for the
-' subscription seller: every account is unpaid (*S,Validated,0) until a test posts /admin/paid.
+' subscription seller: every account is unpaid (*S,Validated,0).
 '
 '   mono BookmarkServer.exe --port 8642 --data /tmp/srv/data.txt --accounts /tmp/srv/accounts.txt
 '        [--www /tmp/srv/www] [--lifetime 3600] [--update setup.exe,3.0.0.12.1] [--errorlog FILE]
@@ -16,8 +16,6 @@
 ' Requests (the Root may have a path of its own, e.g. http://127.0.0.1:8642/www: ends are matched):
 '   POST .../client/client_v2.php    empty body: 200 (TestConnection); else log in, apply Contents, reply
 '   POST .../client/errorlog_v2.php  the report is appended to errorlog.txt beside the data file
-'   POST /admin/paid?email=X[&paid=0] marks the account paid (or unpaid again); for tests only
-'                                    (send a length: curl -d '' URL; Mono answers a bare POST with 411)
 '   GET  anything else               the file from --www if there, else a small page naming the path
 ' The server stops by itself after --lifetime seconds (0: never).
 
@@ -35,7 +33,6 @@ Public Module BookmarkServer
         Public Email As String
         Public Hash As String                         ' Nothing: only known from the data file
         Public Revision As Long
-        Public Paid As Boolean
         Public Bookmarks As New OrderedDictionary     ' "\Path\Name" & TAB & URL -> {path, url}
     End Class
 
@@ -155,17 +152,6 @@ Public Module BookmarkServer
         ElseIf req.HttpMethod = "POST" AndAlso urlPath.EndsWith("/client/errorlog_v2.php", StringComparison.OrdinalIgnoreCase) Then
             KeepErrorReport(body, req.RemoteEndPoint.ToString)
             Send(ctx, 200, "text/plain; charset=utf-8", New Byte() {})
-        ElseIf req.HttpMethod = "POST" AndAlso urlPath = "/admin/paid" Then
-            Dim email As String = req.QueryString("email")
-            Dim acct As Account = Nothing
-            If email Is Nothing OrElse Not mAccounts.TryGetValue(email, acct) Then
-                Send(ctx, 404, "text/plain; charset=utf-8", Utf8.GetBytes("unknown account" & CrLf))
-                Return
-            End If
-            acct.Paid = (req.QueryString("paid") <> "0")
-            SaveData()
-            Console.WriteLine("admin: " & acct.Email & " paid=" & acct.Paid.ToString)
-            Send(ctx, 200, "text/plain; charset=utf-8", Utf8.GetBytes("OK" & CrLf))
         Else
             ServePage(ctx, urlPath)
         End If
@@ -264,7 +250,7 @@ Public Module BookmarkServer
     Private Function BuildReply(ByVal acct As Account) As String
         Dim sb As New StringBuilder
         sb.Append("*T," & acct.Revision.ToString & CrLf)
-        sb.Append("*S,Validated," & If(acct.Paid, "1", "0") & CrLf)
+        sb.Append("*S,Validated,0" & CrLf)
         If mUpdatePath <> "" Then sb.Append("*V," & mUpdatePath & "," & mUpdateVersion & CrLf)
         sb.Append("*B" & CrLf)
         For Each entry As DictionaryEntry In acct.Bookmarks
@@ -403,17 +389,16 @@ Public Module BookmarkServer
         Next
     End Sub
 
-    ' Data file: "account TAB e-mail TAB revision TAB paid(0|1)", then that account's bookmarks as
+    ' Data file: "account TAB e-mail TAB revision", then that account's bookmarks as
     ' "bookmark TAB path TAB URL", path and URL URL-encoded so that no TAB or line end gets in.
     Private Sub LoadData()
         If Not File.Exists(mDataFile) Then Return
         Dim acct As Account = Nothing
         For Each line As String In File.ReadAllLines(mDataFile, Utf8)
             Dim f() As String = line.Split(ControlChars.Tab)
-            If f(0) = "account" AndAlso f.Length >= 4 Then
+            If f(0) = "account" AndAlso f.Length >= 3 Then
                 acct = GetAccount(f(1))
                 acct.Revision = CLng(f(2))
-                acct.Paid = (f(3) = "1")
             ElseIf f(0) = "bookmark" AndAlso f.Length >= 3 AndAlso acct IsNot Nothing Then
                 Dim bmPath As String = HttpUtility.UrlDecode(f(1), Utf8), bmUrl As String = HttpUtility.UrlDecode(f(2), Utf8)
                 If Not acct.Bookmarks.Contains(bmPath & vbTab & bmUrl) Then acct.Bookmarks.Add(bmPath & vbTab & bmUrl, New String() {bmPath, bmUrl})
@@ -424,7 +409,7 @@ Public Module BookmarkServer
     Private Sub SaveData()
         Dim sb As New StringBuilder
         For Each acct As Account In mAccounts.Values
-            sb.Append("account" & vbTab & acct.Email & vbTab & acct.Revision.ToString & vbTab & If(acct.Paid, "1", "0") & vbLf)
+            sb.Append("account" & vbTab & acct.Email & vbTab & acct.Revision.ToString & vbLf)
             For Each entry As DictionaryEntry In acct.Bookmarks
                 Dim bm() As String = CType(entry.Value, String())
                 sb.Append("bookmark" & vbTab & HttpUtility.UrlEncode(bm(0), Utf8) & vbTab & HttpUtility.UrlEncode(bm(1), Utf8) & vbLf)
