@@ -16,6 +16,12 @@ Public Class BMSNotification
     End Sub
 
     Public Sub ShowNotice()
+        ' The notice window is made and shown on the program's UI thread, whose message loop runs
+        ' it; the caller does not wait for it to close.
+        If PopupControl.InvokeRequired Then
+            PopupControl.BeginInvoke(New MethodInvoker(AddressOf ShowNotice))
+            Return
+        End If
 
         ' Runs only on Windows 5.1 or later (6.1 passes, 5.0 does not) and only when no notice is
         ' already showing.
@@ -31,11 +37,6 @@ Public Class BMSNotification
                 If Title <> "" Then objNotice.txtbTitle.Text = Title
                 objNotice.tmrDisplay.Interval = DisplayTime * 1000
                 objNotice.Show()
-
-                ' Blocks the caller while pumping messages until gblnNoticeShowing is cleared.
-                Do While gblnNoticeShowing
-                    Application.DoEvents()
-                Loop
             Catch ex As Exception
             End Try
         End If

@@ -1077,8 +1077,7 @@ implodeIllegal:
             oNotice.DisplayTime = DisplayTime
             oNotice.URL = URL
             oNotice.Title = Title
-            Dim ShowAlertThread As New Thread(AddressOf oNotice.ShowNotice)
-            ShowAlertThread.Start()
+            oNotice.ShowNotice()
         Catch x As Exception
             Throw x
         End Try

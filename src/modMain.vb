@@ -818,8 +818,7 @@ End Sub
         Try
             Dim nType As New BMSNotification
             nType.Message = Message
-            Dim thdNotification As New System.Threading.Thread(AddressOf nType.ShowNotice)
-            thdNotification.Start()
+            nType.ShowNotice()
             gintState = State.SYNC
         Catch Ex As Exception
             Throw Ex
@@ -846,8 +845,7 @@ End Sub
             nType.DisplayTime = DisplayTime
             nType.URL = URL
             nType.Title = Title
-            Dim thdNotification As New System.Threading.Thread(AddressOf nType.ShowNotice)
-            thdNotification.Start()
+            nType.ShowNotice()
         Catch Ex As Exception
             Throw Ex
         End Try

@@ -127,6 +127,10 @@ Partial Public Class ProgramTests
         Assert.Equal("Checked", frm.txtbTitle.Text)
         Assert.Equal("Bookmarks checked", frm.txtbNotice.Text)
         Assert.Equal(W.Root & "/help/faq.html", CStr(frm.lnkMoreInfo.Tag))
+        ' Made on the program's UI thread, as Mono's X11 driver needs
+        Dim blnOnUI As Boolean
+        OnUI(Sub() blnOnUI = Not frm.InvokeRequired)
+        Assert.True(blnOnUI)
         Assert.True(Wait.Until(Function() Not gblnNoticeShowing, 20))
         Assert.InRange((Now - dtStart).TotalSeconds, 5, 15)
     End Sub
