@@ -19,9 +19,10 @@
     Private mOnPersonalBar As String
     Private mPersonalBarPosition As String
     Private mImage As String
-    Private mCreated As Date
-    Private mAccessed As Date
-    Private mModified As Date
+    'Kept as Date.ToBinary: Mono's SoapFormatter cannot read a DateTime back from the banks
+    Private mCreated As Long
+    Private mAccessed As Long
+    Private mModified As Long
 
     Public Sub New()
     End Sub
@@ -156,26 +157,26 @@
     End Property
     Public Property Created() As Date
         Get
-            Return mCreated
+            Return Date.FromBinary(mCreated)
         End Get
         Set(ByVal Value As Date)
-            mCreated = Value
+            mCreated = Value.ToBinary()
         End Set
     End Property
     Public Property Accessed() As Date
         Get
-            Return mAccessed
+            Return Date.FromBinary(mAccessed)
         End Get
         Set(ByVal Value As Date)
-            mAccessed = Value
+            mAccessed = Value.ToBinary()
         End Set
     End Property
     Public Property Modified() As Date
         Get
-            Return mModified
+            Return Date.FromBinary(mModified)
         End Get
         Set(ByVal Value As Date)
-            mModified = Value
+            mModified = Value.ToBinary()
         End Set
     End Property
 

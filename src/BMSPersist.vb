@@ -54,15 +54,16 @@ Public Class BMSPersist
         'Write all the bookmarks that we need from the before and after banks
         Try
             gstrStatus = My.Resources.Language.WritingFirefoxBookmarks
+            'Each bank is the whole difference from the browser's file: it replaces the last one
             Dim actualpath As String = AddTrailing(Filepath, "\"c) & GetLastEmail() & ".bmsadd.xml"
-            Dim oStream As New FileStream(actualpath, FileMode.Append)
+            Dim oStream As New FileStream(actualpath, FileMode.Create)
             Dim oFormatter As New SoapFormatter
 
             oFormatter.Serialize(oStream, mobAddBookmarks)
             oStream.Close()
 
             actualpath = AddTrailing(Filepath, "\"c) & GetLastEmail() & ".bmsdelete.xml"
-            Dim oStream2 As New FileStream(actualpath, FileMode.Append)
+            Dim oStream2 As New FileStream(actualpath, FileMode.Create)
             Dim oFormatter2 As New SoapFormatter
 
             oFormatter2.Serialize(oStream2, mobDeleteBookmarks)
@@ -83,17 +84,14 @@ Public Class BMSPersist
             Dim actualpath As String = AddTrailing(Filepath, "\"c) & GetLastEmail() & ".bmsadd.xml"
             Dim oStream As New FileStream(actualpath, FileMode.OpenOrCreate)
             Dim oFormatter As New SoapFormatter
-            Do
-                mobAddBank = oFormatter.Deserialize(oStream)
-            Loop Until oStream.Position >= oStream.Length - 1
+            'One table a file: Mono's SoapFormatter closes the stream once it has read it
+            mobAddBank = oFormatter.Deserialize(oStream)
             oStream.Close()
 
             actualpath = AddTrailing(Filepath, "\"c) & GetLastEmail() & ".bmsdelete.xml"
             Dim oStream2 As New FileStream(actualpath, FileMode.OpenOrCreate)
             Dim oFormatter2 As New SoapFormatter
-            Do
-                mobDeleteBank = oFormatter2.Deserialize(oStream2)
-            Loop Until oStream2.Position >= oStream2.Length - 1
+            mobDeleteBank = oFormatter2.Deserialize(oStream2)
             oStream2.Close()
         Catch ex As FileNotFoundException
         Catch ex As FileLoadException

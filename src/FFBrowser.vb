@@ -13,6 +13,8 @@ Public Class FFBrowser
     Private strDeleteBankFile As String = GetFFDeleteBankFile()
     Public FFBookmarks As New Hashtable
     Public FFBookmarksTree As New Hashtable
+    '--- bookmarks.html's own set, before the banks: the banks are the difference from it
+    Private FFFileBookmarks As New Hashtable
     Public FFBookmarksTitle As String = ""
     Public WithEvents objFFWatcher As New clsFSW
 
@@ -522,6 +524,7 @@ Public Class FFBrowser
                 End If
             End While
             reader.Close()
+            FFFileBookmarks = CType(FFBookmarks.Clone(), Hashtable)
 
             '--- changes written while Firefox was running wait in the banks
             If System.IO.File.Exists(GetFFAddBankFile()) And System.IO.File.Exists(GetFFDeleteBankFile()) Then
@@ -663,9 +666,14 @@ Public Class FFBrowser
                     System.IO.File.Copy(strBookmarkFile & ".bms.tmp", strBookmarkFile, True)
                     System.IO.File.Delete(strBookmarkFile & ".bms.tmp")
                     modMain.garrIsBrowserCurrent(modMain.BrowserType.Firefox) = True
+                    '--- the file holds the whole set now: the banks are spent
+                    objBanker = New BMSPersist()
+                    objBanker.FlushAddDeleteBanks(modMain.mobFFBrowser.GetFFFavoritesDir())
                 End If
 
             Else
+                '--- bank what bookmarks.html lacks of the set written and what it holds beyond it
+                modMain.Synchronizer.DiffBookmarkSets(FFFileBookmarks, modMain.TokenState.BROWSERSTALE)
                 objBanker = New BMSPersist()
                 objBanker.SerializeAddDelete(modMain.mobFFBrowser.GetFFFavoritesDir())
 

@@ -62,7 +62,7 @@ End Class
 
 #End Region
 
-Public Class IEBookmark : Inherits BMSBookmark
+<Serializable()> Public Class IEBookmark : Inherits BMSBookmark
 
     Public Sub New()
 

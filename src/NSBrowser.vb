@@ -10,6 +10,8 @@ Public Class NSBrowser
 
     Public NSBookmarks As New Hashtable
     Public NSBookmarksTree As New Hashtable
+    'The file's own set, before the banks: the banks are the difference from it
+    Private NSFileBookmarks As New Hashtable
     Public NSBookmarksTitle As String = ""
 
     Public WithEvents objNSWatcher As New clsFSW
@@ -495,6 +497,7 @@ Public Class NSBrowser
                 End If
             End While
             filInput.Close()
+            NSFileBookmarks = CType(NSBookmarks.Clone(), Hashtable)
 
             'Changes written while Netscape was running wait in the banks
             If File.Exists(GetNSAddBankFile()) And File.Exists(GetNSDeleteBankFile()) Then
@@ -620,9 +623,14 @@ Public Class NSBrowser
                     File.Copy(strBookmarkFile & ".bms.tmp", strBookmarkFile, True)
                     File.Delete(strBookmarkFile & ".bms.tmp")
                     garrIsBrowserCurrent(3) = True
+                    'The file holds the whole set now: the banks are spent
+                    Dim objBanks As New BMSPersist
+                    objBanks.FlushAddDeleteBanks(mobNSBrowser.GetNSFavoritesDir())
                 End If
             Else
                 'Netscape is running let it consume bms files 
+                'Banked: what its file lacks of the set written and what it holds beyond it
+                Synchronizer.DiffBookmarkSets(NSFileBookmarks, TokenState.BROWSERSTALE)
                 Dim objPersist As New BMSPersist
                 objPersist.SerializeAddDelete(mobNSBrowser.GetNSFavoritesDir())
             End If

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Adds no members, so it behaves exactly as BMSBookmark.
 ''' </summary>
-Public Class OPBookmark
+<Serializable()> Public Class OPBookmark
     Inherits BMSBookmark
 End Class
