@@ -81,6 +81,16 @@ Partial Public Class ProgramTests
         Assert.DoesNotContain("https://news.example/", W.ServerURLs())
         Assert.Contains("https://added.example/", File.ReadAllText(W.OperaFile))
         Assert.DoesNotContain("https://news.example/", File.ReadAllText(W.FirefoxFile))
+        ' Replace illegal characters: the renamed bookmark stays through the next syncs
+        SetRegistryKey("IllegalCharacterAction", "1")
+        W.WriteFirefox(New String() {"Linux|https://kernel.org/", "News\Added|https://added.example/", "Opera Home|https://opera.example/", "C:D Page|https://cd.example/"})
+        For intSync As Integer = 1 To 3
+            Dim dtSync As DateTime = Now
+            OnUI(Sub() mobContextMenu.MenuItems(MenuItems.SyncNow).PerformClick())
+            Assert.True(Wait.Until(Function() Synced(dtSync), 60))
+            Assert.True(W.ServerURLs().Contains("https://cd.example/") AndAlso File.ReadAllText(W.FirefoxFile).Contains(">C D Page</A>") AndAlso File.ReadAllText(W.OperaFile).Contains("NAME=C D Page"), "sync " & intSync)
+        Next
+        SetRegistryKey("IllegalCharacterAction", "0")
     End Sub
 
     <Fact>
