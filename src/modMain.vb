@@ -385,8 +385,13 @@ End Sub
                                 Try
                                     mobNotifyIcon.GetType().InvokeMember("ShowContextMenu", System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.InvokeMethod Or System.Reflection.BindingFlags.NonPublic, Nothing, mobNotifyIcon, Nothing)
                                 Catch MissingEx As MissingMethodException
-                                    'Mono's NotifyIcon has no ShowContextMenu: show the menu at the cursor
-                                    PopupMenu.Show(PopupControl, PopupControl.PointToClient(Cursor.Position))
+                                    'Mono's NotifyIcon has no ShowContextMenu: show the menu at the cursor from the icon's window, as
+                                    'Mono shows the tray menu, and only with the cursor on the icon: the mouse-up of a click that
+                                    'closed a menu elsewhere comes to the icon too
+                                    Dim objIconWindow As Control = CType(mobNotifyIcon.GetType().InvokeMember("window", System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.GetField Or System.Reflection.BindingFlags.NonPublic, Nothing, mobNotifyIcon, Nothing), Control)
+                                    If objIconWindow.ClientRectangle.Contains(objIconWindow.PointToClient(Cursor.Position)) Then
+                                        PopupMenu.Show(objIconWindow, objIconWindow.PointToClient(Cursor.Position))
+                                    End If
                                 End Try
                             End If
                         End If

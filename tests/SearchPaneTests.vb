@@ -97,8 +97,17 @@ Partial Public Class ProgramTests
 
     <Fact>
     Public Sub J12_BookmarkMenuOnALeftClickOpensTheURL()
-        PopupControl.BeginInvoke(New MethodInvoker(Sub() GetType(NotifyIcon).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(mobNotifyIcon, New Object() {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})))
-        Assert.True(Wait.Until(Function() PopupMenu.SourceControl Is PopupControl, 10))
+        Dim objIconWindow As Control = CType(GetType(NotifyIcon).GetField("window", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(mobNotifyIcon), Control)
+        Dim LeftMouseUpAt As Action(Of System.Drawing.Point) = Sub(ptOnIcon)
+                                                    OnUI(Sub() Cursor.Position = objIconWindow.PointToScreen(ptOnIcon))
+                                                    PopupControl.BeginInvoke(New MethodInvoker(Sub() GetType(NotifyIcon).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(mobNotifyIcon, New Object() {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})))
+                                                End Sub
+        ' The mouse-up of a click elsewhere that closed a menu reaches the icon too: it opens no menu
+        LeftMouseUpAt(New System.Drawing.Point(objIconWindow.Width + 100, objIconWindow.Height + 100))
+        OnUI(Sub() Application.DoEvents())
+        Assert.Null(PopupMenu.SourceControl)
+        LeftMouseUpAt(New System.Drawing.Point(1, 1))
+        Assert.True(Wait.Until(Function() PopupMenu.SourceControl Is objIconWindow, 10))
         Dim lstItems As List(Of String) = PopupMenu.MenuItems.Cast(Of MenuItem)().Select(Function(m) m.Text).ToList()
         Assert.Equal(New String() {"Auto", "Linux", "Second", "News", "-", "PriveTro Website"}, lstItems.ToArray())
         Dim objAdded As MenuItem = PopupMenu.MenuItems(3).MenuItems(0)
