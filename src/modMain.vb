@@ -389,8 +389,9 @@ End Sub
                                     'Mono shows the tray menu, and only with the cursor on the icon: the mouse-up of a click that
                                     'closed a menu elsewhere comes to the icon too
                                     Dim objIconWindow As Control = CType(mobNotifyIcon.GetType().InvokeMember("window", System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.GetField Or System.Reflection.BindingFlags.NonPublic, Nothing, mobNotifyIcon, Nothing), Control)
-                                    If objIconWindow.ClientRectangle.Contains(objIconWindow.PointToClient(Cursor.Position)) Then
-                                        PopupMenu.Show(objIconWindow, objIconWindow.PointToClient(Cursor.Position))
+                                    Dim ptCursor As Point = objIconWindow.PointToClient(Cursor.Position)
+                                    If objIconWindow.ClientRectangle.Contains(ptCursor) Then
+                                        PopupMenu.Show(objIconWindow, ptCursor)
                                     End If
                                 End Try
                             End If
