@@ -727,7 +727,7 @@ Partial Public Class frmSettings
 
     End Sub
 
-    Private Sub ckbAutoHideSearch_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ckbAutoHideSearch.CheckedChanged
+    Private Sub ckbAutoHideSearch_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ckbAutoHideSearch.CheckStateChanged
 
         If blnFormLoaded Then
             SetCheckState("AutoHideSearch", ckbAutoHideSearch.CheckState)
@@ -1024,7 +1024,7 @@ Partial Public Class frmSettings
 
     End Sub
 
-    Private Sub ckbUseSSL_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ckbUseSSL.CheckedChanged
+    Private Sub ckbUseSSL_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ckbUseSSL.CheckStateChanged
         If blnFormLoaded Then
             ' The subscriber notice appears on the first change only. Once blnDisplaySSLInvite is
             ' cleared, later changes go to the Else branch. ckbUseSSL_LostFocus unchecks the box
@@ -1534,7 +1534,7 @@ Partial Public Class frmSettings
 
             ' Unchecking raises ckbUseSSL_CheckedChanged again, which may show the notice or write
             ' the http settings.
-            ckbUseSSL.Checked = False
+            ckbUseSSL.CheckState = CheckState.Unchecked
         End If
 
     End Sub
@@ -1580,7 +1580,7 @@ Partial Public Class frmSettings
 
     End Sub
 
-    Private Sub ckbShowColumns_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ckbShowColumns.CheckedChanged
+    Private Sub ckbShowColumns_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ckbShowColumns.CheckStateChanged
 
         If blnFormLoaded = True Then
             ' While a critical process runs, the checkbox changes but nothing is rebuilt and

@@ -80,12 +80,13 @@ Partial Public Class ProgramTests
                  frm.cboDefaultMergeAction.SelectedIndex = 0
                  frm.cboIllegalCharacters.SelectedIndex = 1
                  frm.ckbIllegalChars.Checked = False
-                 frm.ckbAutoHideSearch.Checked = False
+                 Raise(frm.ckbAutoHideSearch, "OnClick", EventArgs.Empty)
                  frm.nudDelayTime.Value = 30
-                 frm.ckbShowColumns.Checked = False
+                 Raise(frm.ckbShowColumns, "OnClick", EventArgs.Empty)
                  frm.cboLanguage.SelectedIndex = 0
              End Sub)
-        Assert.Equal({"7200000", "0", "1", "Ignore", "False", "30", "False", "en-US"}, _
+        ' AutoHideSearch and ShowColumns were never set: each box shows Indeterminate, and one click stores True
+        Assert.Equal({"7200000", "0", "1", "Ignore", "True", "30", "True", "en-US"}, _
             {"UIdleTime", "DefaultMergeAction", "IllegalCharacterAction", "IllegalIECharacterWarning", "AutoHideSearch", "AutoHideDelay", "ShowColumns", "Language"}.Select(Function(k) CStr(GetRegistryKey(k))))
         Assert.NotSame(objFirst, PopupMenu.MenuItems(0))
 
