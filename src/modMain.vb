@@ -85,6 +85,7 @@ Partial Module modMain
     Friend WithEvents mobContextMenu2 As New ContextMenuStrip
     Friend WithEvents Wizard As New BMSWizard
     Friend WithEvents mobTimer As System.Timers.Timer
+    Private mobMenuDelay As System.Windows.Forms.Timer
     Private Persist As New BMSPersist
     Friend frmStatus As New frmStatus
     Friend PopupControl As New Control
@@ -387,11 +388,22 @@ End Sub
                                 Catch MissingEx As MissingMethodException
                                     'Mono's NotifyIcon has no ShowContextMenu: show the menu at the cursor from the icon's window, as
                                     'Mono shows the tray menu, and only with the cursor on the icon: the mouse-up of a click that
-                                    'closed a menu elsewhere comes to the icon too
+                                    'closed a menu elsewhere comes to the icon too. The menu waits for the double-click time, as an
+                                    'open menu would take the second click of a double-click; that click's mouse-up shows none
                                     Dim objIconWindow As Control = CType(mobNotifyIcon.GetType().InvokeMember("window", System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.GetField Or System.Reflection.BindingFlags.NonPublic, Nothing, mobNotifyIcon, Nothing), Control)
                                     Dim ptCursor As Point = objIconWindow.PointToClient(Cursor.Position)
                                     If objIconWindow.ClientRectangle.Contains(ptCursor) Then
-                                        PopupMenu.Show(objIconWindow, ptCursor)
+                                        If mobMenuDelay Is Nothing Then
+                                            mobMenuDelay = New System.Windows.Forms.Timer With {.Interval = SystemInformation.DoubleClickTime, .Enabled = True}
+                                            AddHandler mobMenuDelay.Tick, Sub()
+                                                                              mobMenuDelay.Dispose()
+                                                                              mobMenuDelay = Nothing
+                                                                              PopupMenu.Show(objIconWindow, ptCursor)
+                                                                          End Sub
+                                        Else
+                                            mobMenuDelay.Dispose()
+                                            mobMenuDelay = Nothing
+                                        End If
                                     End If
                                 End Try
                             End If

@@ -106,6 +106,21 @@ Partial Public Class ProgramTests
         LeftMouseUpAt(New System.Drawing.Point(objIconWindow.Width + 100, objIconWindow.Height + 100))
         OnUI(Sub() Application.DoEvents())
         Assert.Null(PopupMenu.SourceControl)
+        ' A double-click as Mono gets it: the second press comes to the icon as a double-click, unless a
+        ' menu opened by the first click's mouse-up takes it and closes. It synchronizes and opens no menu
+        Dim dtStart As DateTime = Now
+        LeftMouseUpAt(New System.Drawing.Point(1, 1))
+        Threading.Thread.Sleep(250)
+        OnUI(Sub()
+                 If PopupMenu.SourceControl Is Nothing Then
+                     Raise(objIconWindow, "OnDoubleClick", EventArgs.Empty)
+                 Else
+                     GetType(ContextMenu).GetMethod("Hide", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(PopupMenu, Nothing)
+                 End If
+             End Sub)
+        LeftMouseUpAt(New System.Drawing.Point(1, 1))
+        Assert.True(Wait.Until(Function() Synced(dtStart), 60))
+        Assert.Null(PopupMenu.SourceControl)
         LeftMouseUpAt(New System.Drawing.Point(1, 1))
         Assert.True(Wait.Until(Function() PopupMenu.SourceControl Is objIconWindow, 10))
         Dim lstItems As List(Of String) = PopupMenu.MenuItems.Cast(Of MenuItem)().Select(Function(m) m.Text).ToList()
