@@ -29,9 +29,7 @@ Partial Public Class ProgramTests
         Dim strLog As String = Path.Combine(W.Folder, "errorlog.txt")
         Assert.True(Wait.Until(Function() File.ReadAllText(strLog).Contains("disk full"), 10))
     End Sub
-End Class
 
-Partial Public Class ProgramTests
     <Fact>
     Public Sub J15_ChangesWhileFirefoxRunsAreBankedAndReachItsFileAfterwards()
         Dim strBank As String = Path.Combine(W.Folder, "ff", TestWorld.Email & ".bmsadd.xml")
