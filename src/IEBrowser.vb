@@ -624,10 +624,9 @@ Public Class IEBrowser : Inherits BMSBrowser
                     ' DeleteDirectory and DeleteFile are not checked, so True means the listing
                     ' succeeded.
                     DeleteDirectory(oDirInfo, True)
-                    For Each oFileInfo In Files
-                        DeleteFile(oFileInfo)
-                    Next
-
+                Next
+                For Each oFileInfo In Files
+                    DeleteFile(oFileInfo)
                 Next
                 Return True
             Catch ex
@@ -805,6 +804,7 @@ Public Class IEBrowser : Inherits BMSBrowser
                     ' ".URL", are never deleted by this walk.
                     If fi.Name.EndsWith(".url") Then
                         ' open the file and get it's url 
+                        strURL = ""
                         reader = File.OpenText(fi.FullName)
                         While reader.Peek <> -1
                             Line = reader.ReadLine

@@ -11,7 +11,7 @@ Public Class IEFavorite
     Public Sub Load(ByVal fileInfo As FileInfo)
         ' Drops the extension, so "News.url" gives the name "News".
         Name = fileInfo.Name.Substring(0, fileInfo.Name.Length - fileInfo.Extension.Length)
-        Dim fs As FileStream = New FileStream(fileInfo.FullName, FileMode.Open)
+        Dim fs As FileStream = New FileStream(fileInfo.FullName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
         Dim sr As StreamReader = New StreamReader(fs)
         While True
             Dim s As String = sr.ReadLine

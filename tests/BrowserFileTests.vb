@@ -30,4 +30,15 @@ Public Class BrowserFileTests
         Assert.IsType(Of FFBookmark)(objBookmark)
         Assert.Equal("News\World", CType(objBrowser.FFBookmarks("News\World\Dailyhttps://world.example/"), BMSBookmark).Path)
     End Sub
+
+    <Fact>
+    Public Sub IEFavoriteHeldOpenByAnotherWriterLoads()
+        Dim strFile As String = Path.Combine(Path.GetTempPath(), "privetro-" & Guid.NewGuid().ToString("N") & ".url")
+        File.WriteAllText(strFile, "[InternetShortcut]" & vbCrLf & "URL=https://kernel.org/" & vbCrLf)
+        Dim objFavorite As New IEFavorite
+        Using fs As New FileStream(strFile, FileMode.Open, FileAccess.ReadWrite, FileShare.Read)
+            objFavorite.Load(New FileInfo(strFile))
+        End Using
+        Assert.Equal("https://kernel.org/", objFavorite.Url)
+    End Sub
 End Class
