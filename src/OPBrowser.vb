@@ -387,7 +387,7 @@ Public Class OPBrowser
                     If strLine.IndexOf("network.proxy.socks_port") > 0 Then
                         intSOCKSProxyPortRulesStart = strLine.IndexOf("network.proxy.socks_port") + 27
                     End If
-                    If strLine.IndexOf("network.proxy.socks") > 0 And strLine.IndexOf("network.proxy.socks_port") = -1 Then
+                    If strLine.IndexOf("network.proxy.socks""") > 0 And strLine.IndexOf("network.proxy.socks_port") = -1 Then
                         intSOCKSProxyRulesStart = strLine.IndexOf("network.proxy.socks") + 23
                     End If
                     If strLine.IndexOf("network.proxy.ssl_port") > 0 Then
@@ -456,6 +456,7 @@ Public Class OPBrowser
         Catch
             LogIT("Problem reading proxy settings from 'prefs.js'", EventLogEntryType.Warning)
         Finally
+            If objStreamReader IsNot Nothing Then objStreamReader.Close()
         End Try
     End Sub
 
@@ -588,6 +589,8 @@ Public Class OPBrowser
                 WriteAllMenuNodes(BookTree.tvPopup.Nodes, owrite)
             Else
                 LogIT("Internal master Bookmark table is empty, Opera write failed", EventLogEntryType.Warning)
+                owrite.Close()
+                System.IO.File.Delete(strFile & ".bms.tmp")
                 WriteFavorites = False
                 Exit Function
             End If
@@ -606,6 +609,8 @@ Public Class OPBrowser
             Exit Function
 
         Catch objIOException As System.IO.IOException
+            LogIT("OPBrowser.WriteFavorites - " & objIOException.ToString, EventLogEntryType.Warning)
+            If owrite IsNot Nothing Then owrite.Close()
         Catch exc As Exception
             Throw exc
         Finally

@@ -32,6 +32,17 @@ Public Class BrowserFileTests
     End Sub
 
     <Fact>
+    Public Sub OperaPrefsGiveTheSOCKSHostOfItsOwnSettingOnly()
+        Dim strDir As String = Seed("Opera")
+        File.WriteAllText(Path.Combine(strDir, "bookmarks.adr"), "Opera Hotlist version 2.0" & vbLf)
+        File.WriteAllText(Path.Combine(strDir, "prefs.js"), "user_pref(""network.proxy.socks"", ""socks.example"");" & vbLf & _
+            "user_pref(""network.proxy.socks_version"", 5);" & vbLf)
+        Dim objBrowser As New OPBrowser
+        objBrowser.GetPreferences()
+        Assert.Equal("socks.example", Registry.CurrentUser.OpenSubKey("Software\NorvoVik\PriveTro").GetValue("SOCKSProxy"))
+    End Sub
+
+    <Fact>
     Public Sub IEFavoriteHeldOpenByAnotherWriterLoads()
         Dim strFile As String = Path.Combine(Path.GetTempPath(), "privetro-" & Guid.NewGuid().ToString("N") & ".url")
         File.WriteAllText(strFile, "[InternetShortcut]" & vbCrLf & "URL=https://kernel.org/" & vbCrLf)
