@@ -365,7 +365,7 @@ Public Class CMBrowser
                     If strLine.IndexOf("network.proxy.socks_port") > 0 Then
                         intSOCKSProxyPort = strLine.IndexOf("network.proxy.socks_port") + 27
                     End If
-                    If strLine.IndexOf("network.proxy.socks") > 0 And strLine.IndexOf("network.proxy.socks_port") = -1 Then
+                    If strLine.IndexOf("network.proxy.socks""") > 0 And strLine.IndexOf("network.proxy.socks_port") = -1 Then
                         intSOCKSProxy = strLine.IndexOf("network.proxy.socks") + 23
                     End If
                     'find offset for SSLProxy

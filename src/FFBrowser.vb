@@ -415,7 +415,7 @@ Public Class FFBrowser
                     If line.IndexOf("network.proxy.http_port") > 0 Then httproxportstart = line.IndexOf("network.proxy.http_port") + "network.proxy.http_port"", ".Length
                     If line.IndexOf("network.proxy.http") > 0 And (line.IndexOf("network.proxy.http_port") = -1) Then httproxstart = line.IndexOf("network.proxy.http") + "network.proxy.http"", """.Length
                     If line.IndexOf("network.proxy.socks_port") > 0 Then socksproxportstart = line.IndexOf("network.proxy.socks_port") + "network.proxy.socks_port"", ".Length
-                    If line.IndexOf("network.proxy.socks") > 0 And (line.IndexOf("network.proxy.socks_port") = -1) Then socksproxstart = line.IndexOf("network.proxy.socks") + "network.proxy.socks"", """.Length
+                    If line.IndexOf("network.proxy.socks""") > 0 And (line.IndexOf("network.proxy.socks_port") = -1) Then socksproxstart = line.IndexOf("network.proxy.socks") + "network.proxy.socks"", """.Length
                     If line.IndexOf("network.proxy.ssl_port") > 0 Then sslproxportstart = line.IndexOf("network.proxy.ssl_port") + "network.proxy.ssl_port"", ".Length
                     If line.IndexOf("network.proxy.ssl") > 0 And (line.IndexOf("network.proxy.ssl_port") = -1) Then sslproxstart = line.IndexOf("network.proxy.ssl") + "network.proxy.ssl"", """.Length
 

@@ -352,7 +352,7 @@ Dim foStream As IO.StreamReader
                     If strLine.IndexOf("network.proxy.http_port") > 0 Then inthttpport = strLine.IndexOf("network.proxy.http_port") + 26
                     If (strLine.IndexOf("network.proxy.http") > 0 And strLine.IndexOf("network.proxy.http_port") = -1) Then inthttp = strLine.IndexOf("network.proxy.http") + 22
                     If strLine.IndexOf("network.proxy.socks_port") > 0 Then intsocksport = strLine.IndexOf("network.proxy.socks_port") + 27
-                    If (strLine.IndexOf("network.proxy.socks") > 0 And strLine.IndexOf("network.proxy.socks_port") = -1) Then intsocks = strLine.IndexOf("network.proxy.socks") + 23
+                    If (strLine.IndexOf("network.proxy.socks""") > 0 And strLine.IndexOf("network.proxy.socks_port") = -1) Then intsocks = strLine.IndexOf("network.proxy.socks") + 23
                     If strLine.IndexOf("network.proxy.ssl_port") > 0 Then intsslport = strLine.IndexOf("network.proxy.ssl_port") + 25
                     If (strLine.IndexOf("network.proxy.ssl") > 0 And strLine.IndexOf("network.proxy.ssl_port") = -1) Then intssl = strLine.IndexOf("network.proxy.ssl") + 21
                     If intftp > 0 Then strftp = strLine.Substring(intftp, _

@@ -359,7 +359,7 @@ Public Class NSBrowser
                     If strKey.IndexOf("network.proxy.socks_port") > 0 Then
                         intSOCKSProxyPort = strKey.IndexOf("network.proxy.socks_port") + 27
                     End If
-                    If strKey.IndexOf("network.proxy.socks") > 0 And strKey.IndexOf("network.proxy.socks_port") = -1 Then
+                    If strKey.IndexOf("network.proxy.socks""") > 0 And strKey.IndexOf("network.proxy.socks_port") = -1 Then
                         intSOCKSProxy = strKey.IndexOf("network.proxy.socks") + 23
                     End If
                     If strKey.IndexOf("network.proxy.ssl_port") > 0 Then

@@ -30,4 +30,18 @@ Public Class BrowserFileTests
         Assert.IsType(Of FFBookmark)(objBookmark)
         Assert.Equal("News\World", CType(objBrowser.FFBookmarks("News\World\Dailyhttps://world.example/"), BMSBookmark).Path)
     End Sub
+
+    <Fact>
+    Public Sub FirefoxPrefsGiveTheProxyServers()
+        Dim strDir As String = Seed("Firefox")
+        File.WriteAllText(Path.Combine(strDir, "bookmarks.html"), "<DL><p>" & vbLf & "</DL><p>" & vbLf)
+        ' Firefox keeps its prefs sorted: socks_remote_dns and socks_version follow the socks host
+        File.WriteAllText(Path.Combine(strDir, "prefs.js"), "user_pref(""network.proxy.http"", ""proxy.example"");" & vbLf & _
+            "user_pref(""network.proxy.http_port"", 3128);" & vbLf & "user_pref(""network.proxy.socks"", ""socks.example"");" & vbLf & _
+            "user_pref(""network.proxy.socks_port"", 1080);" & vbLf & "user_pref(""network.proxy.socks_remote_dns"", true);" & vbLf & _
+            "user_pref(""network.proxy.socks_version"", 5);" & vbLf)
+        Assert.True(New FFBrowser().GetPreferences())
+        Dim reg As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\NorvoVik\PriveTro")
+        Assert.Equal({"proxy.example", "3128", "socks.example", "1080"}, {"HTTPProxy", "HTTPProxyPort", "SOCKSProxy", "SOCKSProxyPort"}.Select(Function(k) CStr(reg.GetValue(k))))
+    End Sub
 End Class
