@@ -625,9 +625,7 @@ Public Class CMBrowser
                         If oBookmark.ID <> "" Then
                             owrite.Write(" ID=" + """" + oBookmark.ID + """")
                         End If
-                        If oBookmark.Name <> "" Then
-                            owrite.Write(">" + oBookmark.Name + "</A>" + vbCrLf)
-                        End If
+                        owrite.Write(">" + HttpUtility.HtmlEncode(oBookmark.Name) + "</A>" + vbCrLf)
                         'write the comment if it exists
                         If oBookmark.Comment <> "" Then
                             owrite.WriteLine("<DD>" + oBookmark.Comment)
@@ -650,14 +648,14 @@ Public Class CMBrowser
                         If Not mobCMBrowser.PersonalToolbarID Is "" Then
                             owrite.Write(" ID=""" + mobCMBrowser.mPersonalToolbarID + """")
                         End If
-                        owrite.Write(">" + tn.Text + "</H3>" + vbCrLf)
+                        owrite.Write(">" + HttpUtility.HtmlEncode(tn.Text) + "</H3>" + vbCrLf)
                         If Not mobCMBrowser.PersonalToolbarComments Is "" Then
                             owrite.WriteLine("<DD>" + mobCMBrowser.PersonalToolbarComments.ToString)
                         End If
                     Else
                         Dim strTempID As String
                         strTempID = ("rdf:#$" + BMSEncrypt.GetUniqueID)
-                        owrite.Write("<H3 ID=""" + strTempID + """>" + tn.Text + "</H3>" + vbCrLf)
+                        owrite.Write("<H3 ID=""" + strTempID + """>" + HttpUtility.HtmlEncode(tn.Text) + "</H3>" + vbCrLf)
                     End If
                     WriteMenuNodes(tn.Nodes, owrite)
                 End If

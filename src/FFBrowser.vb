@@ -755,7 +755,7 @@ Public Class FFBrowser
                         If Fav.CharSet <> "" Then owrite.Write(" LAST_CHARSET=""" & Fav.CharSet & """")
                         If Fav.FeedURL <> "" Then owrite.Write(" FEEDURL=""" & Fav.FeedURL & """")
                         If Fav.ID <> "" Then owrite.Write(" ID=""" & Fav.ID & """")
-                        If Fav.Name <> "" Then owrite.Write(">" & Fav.Name & "</A>" & vbCrLf)
+                        owrite.Write(">" & HttpUtility.HtmlEncode(Fav.Name) & "</A>" & vbCrLf)
                         If Fav.Comment <> "" Then owrite.WriteLine("<DD>" & Fav.Comment)
 
                     Else
@@ -781,12 +781,12 @@ Public Class FFBrowser
                             owrite.Write(" ID=""" & modMain.mobFFBrowser.mPersonalToolbarID & """")
                         End If
 
-                        owrite.Write(">" & ndx.Text & "</H3>" & vbCrLf)
+                        owrite.Write(">" & HttpUtility.HtmlEncode(ndx.Text) & "</H3>" & vbCrLf)
                         If modMain.mobFFBrowser.PersonalToolbarComments IsNot "" Then owrite.WriteLine("<DD>" & modMain.mobFFBrowser.PersonalToolbarComments.ToString())
 
                     Else
                         strID = "rdf:#$" & BMSEncrypt.GetUniqueID()
-                        owrite.Write("<H3 ID=""" & strID & """>" & ndx.Text & "</H3>" & vbCrLf)
+                        owrite.Write("<H3 ID=""" & strID & """>" & HttpUtility.HtmlEncode(ndx.Text) & "</H3>" & vbCrLf)
                     End If
 
                     WriteMenuNodes(ndx.Nodes, owrite)

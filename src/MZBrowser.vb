@@ -858,7 +858,7 @@ Dim foStream As IO.StreamReader
                         If bmSBookmark.CharSet <> "" Then owrite.Write(" LAST_CHARSET=""" + bmSBookmark.CharSet + """")
                         If bmSBookmark.FeedURL <> "" Then owrite.Write(" FEEDURL=""" + bmSBookmark.FeedURL + """")
                         If bmSBookmark.ID <> "" Then owrite.Write(" ID=""" + bmSBookmark.ID + """")
-                        If bmSBookmark.Name <> "" Then owrite.Write(">" + bmSBookmark.Name + "</A>" & vbCrLf)
+                        owrite.Write(">" + HttpUtility.HtmlEncode(bmSBookmark.Name) + "</A>" & vbCrLf)
                         If bmSBookmark.Comment <> "" Then owrite.WriteLine("<DD>" + bmSBookmark.Comment)
                     Else
                         'This is a topic
@@ -878,13 +878,13 @@ Dim foStream As IO.StreamReader
                         owrite.Write(" PERSONAL_TOOLBAR_FOLDER=""true""")
                         If mobMZBrowser.PersonalToolbarID <> "" Then owrite.Write(" ID=""" _
                             + mobMZBrowser.mPersonalToolbarID + """")
-                        owrite.Write(">" + tnode.Text + "</H3>" & vbCrLf)
+                        owrite.Write(">" + HttpUtility.HtmlEncode(tnode.Text) + "</H3>" & vbCrLf)
                         If mobMZBrowser.PersonalToolbarComments <> "" _
                         Then owrite.WriteLine("<DD>" + mobMZBrowser.PersonalToolbarComments)
                     Else
                         'create a unique ID for the folder
                         strID = "rdf:#$" + BMSEncrypt.GetUniqueID
-                        owrite.Write("<H3 ID=""" + strID + """>" + tnode.Text + "</H3>" + vbCrLf)
+                        owrite.Write("<H3 ID=""" + strID + """>" + HttpUtility.HtmlEncode(tnode.Text) + "</H3>" + vbCrLf)
                     End If
 
                     WriteMenuNodes(tnode.Nodes, owrite)

@@ -725,9 +725,7 @@ Public Class NSBrowser
                             owrite.Write(" ID=" & Chr(34) & linkData.ID & Chr(34))
                         End If
 
-                        If linkData.Name <> "" Then
-                            owrite.Write(">" & linkData.Name & "</A>" & vbCrLf)
-                        End If
+                        owrite.Write(">" & System.Web.HttpUtility.HtmlEncode(linkData.Name) & "</A>" & vbCrLf)
 
                         If linkData.Comment <> "" Then
                             owrite.WriteLine("<DD>" & linkData.Comment)
@@ -753,13 +751,13 @@ Public Class NSBrowser
                         If mobNSBrowser.PersonalToolbarID Is "" = False Then
                             owrite.Write(" ID=" & Chr(34) & mobNSBrowser.mPersonalToolbarID & Chr(34))
                         End If
-                        owrite.Write(">" & objNode.Text & "</H3>" & vbNewLine)
+                        owrite.Write(">" & System.Web.HttpUtility.HtmlEncode(objNode.Text) & "</H3>" & vbNewLine)
                         If mobNSBrowser.PersonalToolbarComments Is "" = False Then
                             owrite.WriteLine("<DD>" & mobNSBrowser.PersonalToolbarComments.ToString())
                         End If
                     Else
                         ID = "rdf:#$" & BMSEncrypt.GetUniqueID()
-                        owrite.Write("<H3 ID=" & Chr(34) & ID & Chr(34) & ">" & objNode.Text & "</H3>" & vbNewLine)
+                        owrite.Write("<H3 ID=" & Chr(34) & ID & Chr(34) & ">" & System.Web.HttpUtility.HtmlEncode(objNode.Text) & "</H3>" & vbNewLine)
                     End If
                     WriteMenuNodes(objNode.Nodes, owrite)
 

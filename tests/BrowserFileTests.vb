@@ -2,7 +2,8 @@ Imports Microsoft.Win32
 Imports PriveTro
 
 ''' <summary>
-''' LoadFavorites reads each browser's own file format into its bookmark table.
+''' LoadFavorites reads each browser's own file format into its bookmark table; the writers and
+''' the prefs.js reader keep to the same formats.
 ''' </summary>
 Public Class BrowserFileTests
     Private Shared Function Seed(ByVal Browser As String) As String
@@ -29,6 +30,22 @@ Public Class BrowserFileTests
         Dim objBookmark As BMSBookmark = CType(objBrowser.FFBookmarks("\Linux & morehttps://kernel.org/"), BMSBookmark)
         Assert.IsType(Of FFBookmark)(objBookmark)
         Assert.Equal("News\World", CType(objBrowser.FFBookmarks("News\World\Dailyhttps://world.example/"), BMSBookmark).Path)
+    End Sub
+
+    <Fact>
+    Public Sub FirefoxWriterClosesTheAnchorOfABookmarkWithoutName()
+        Dim tv As New TreeView
+        For Each strName As String In {"", "After"}
+            Dim objBookmark As New FFBookmark
+            objBookmark.Name = strName
+            objBookmark.URL = "https://" & strName & "x.example/"
+            tv.Nodes.Add(strName).Tag = objBookmark
+        Next
+        Dim ms As New MemoryStream
+        Dim sw As New StreamWriter(ms)
+        Call New FFBrowser().WriteMenuNodes(tv.Nodes, sw)
+        sw.Flush()
+        Assert.Contains("<A HREF=""https://x.example/""></A>" & vbCrLf, Text.Encoding.UTF8.GetString(ms.ToArray()))
     End Sub
 
     <Fact>
