@@ -690,6 +690,7 @@ Public Class FFBrowser
         Catch exc As Exception
             Return False
         Finally
+            If writestream IsNot Nothing Then writestream.Close()
         End Try
     End Function
 
@@ -709,7 +710,7 @@ Public Class FFBrowser
             Return
 
         Catch excp As Exception
-            'do nothing
+            Throw
         End Try
 
     End Sub
@@ -796,7 +797,7 @@ Public Class FFBrowser
             owrite.Write(Write.CloseList())
 
         Catch excp As Exception
-            'do nothing
+            Throw
         End Try
 
 

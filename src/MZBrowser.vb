@@ -714,7 +714,7 @@ Dim foStream As IO.StreamReader
     ''' Creates a bookmark file.
     ''' </summary>
     Friend Function WriteFavorites() As Boolean
-        Dim owrite As StreamWriter
+        Dim owrite As StreamWriter = Nothing
         Dim strCommentline As String
         Try
 
@@ -802,6 +802,7 @@ Dim foStream As IO.StreamReader
 
             End Try
         Finally
+            If owrite IsNot Nothing Then owrite.Close()
         End Try
     End Function
 

@@ -586,6 +586,7 @@ Public Class NSBrowser
                     End Try
                 End If
             End If
+            If objXMLfile Is Nothing Then Return False
 
             If gblnWriteXBELControlFile = True Then
                 ControlFile.Write(NSBookmarks, 3)
@@ -645,7 +646,7 @@ Public Class NSBrowser
         Catch excT As Exception
             Throw excT
         Finally
-
+            If objXMLfile IsNot Nothing Then objXMLfile.Close()
         End Try
 
     End Function

@@ -49,6 +49,12 @@ Public Class BrowserFileTests
     End Sub
 
     <Fact>
+    Public Sub NetscapeWriteWithoutItsBookmarksFileFails()
+        Seed("Netscape")
+        Assert.False(New NSBrowser().WriteFavorites())
+    End Sub
+
+    <Fact>
     Public Sub FirefoxPrefsGiveTheProxyServers()
         Dim strDir As String = Seed("Firefox")
         File.WriteAllText(Path.Combine(strDir, "bookmarks.html"), "<DL><p>" & vbLf & "</DL><p>" & vbLf)
