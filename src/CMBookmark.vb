@@ -30,10 +30,10 @@ Public Class CMWriteFile
 		' Decrement first so the closing tag lines up with its opening tag.
 		mTabDepth -= 1
 		mTabString = ""
-		For iCount As Integer = 1 To mTabDepth
+		For iCount As Integer = 2 To mTabDepth
 			mTabString += sSpacer
 		Next
-		Return mTabString + "</DL><p>" + vbCrLf
+		Return If(mTabDepth > 0, mTabString + sSpacer, "") + "</DL><p>" + vbCrLf
 	End Function
 
 	Public Function OpenTerm() As String
@@ -53,7 +53,7 @@ Public Class CMWriteFile
 		Set(ByVal Value As Integer)
             mTabDepth = Value
             mTabString = ""
-            For iCount As Integer = 1 To mTabDepth
+            For iCount As Integer = 2 To mTabDepth
                 mTabString += sSpacer
             Next
 		End Set

@@ -32,10 +32,10 @@ Public Class FFWriteFile
         mTabDepth -= 1
         mTabString = ""
         Dim i As Integer
-        For i = 1 To mTabDepth
+        For i = 2 To mTabDepth
             mTabString &= sSpacer
         Next
-        Return mTabString & "</DL><p>" & vbNewLine
+        Return If(mTabDepth > 0, mTabString & sSpacer, "") & "</DL><p>" & vbNewLine
     End Function
 
     Public Function OpenTerm() As String
@@ -55,7 +55,7 @@ Public Class FFWriteFile
             mTabDepth = Value
             mTabString = ""
             Dim i As Integer
-            For i = 1 To mTabDepth
+            For i = 2 To mTabDepth
                 mTabString &= sSpacer
             Next
         End Set

@@ -32,10 +32,10 @@ Public Class MZWriteFile
         mTabDepth -= 1
         mTabString = ""
         Dim idx As Integer
-        For idx = 1 To mTabDepth
+        For idx = 2 To mTabDepth
             mTabString = mTabString + sSpacer
         Next
-        CloseList = mTabString + "</DL><p>" & vbCrLf
+        CloseList = If(mTabDepth > 0, mTabString + sSpacer, "") + "</DL><p>" & vbCrLf
     End Function
 
     Public Function OpenTerm() As String
@@ -55,7 +55,7 @@ Public Class MZWriteFile
             mTabDepth = Value
             mTabString = ""
             Dim idx As Integer
-            For idx = 1 To mTabDepth
+            For idx = 2 To mTabDepth
                 mTabString = mTabString + sSpacer
             Next
         End Set

@@ -26,10 +26,10 @@ Public Class NSWriteFile
         mTabDepth = mTabDepth - 1
         mTabString = ""
         Dim i As Integer
-        For i = 1 To mTabDepth
+        For i = 2 To mTabDepth
             mTabString &= sSpacer
         Next i
-        Return mTabString & "</DL><p>" & vbCrLf
+        Return If(mTabDepth > 0, mTabString & sSpacer, "") & "</DL><p>" & vbCrLf
     End Function
     Function OpenTerm() As String
         ' Terms sit one spacer deeper than their enclosing list tag.
@@ -46,7 +46,7 @@ Public Class NSWriteFile
             mTabDepth = Value
             mTabString = ""
             Dim i As Integer
-            For i = 1 To mTabDepth
+            For i = 2 To mTabDepth
                 mTabString &= sSpacer
             Next i
         End Set
