@@ -616,7 +616,7 @@ Public Class CMBrowser
                                                 oBookmark.LastModified + """")
                         End If
                         If oBookmark.LastVisit <> "" Then
-                            owrite.Write(" ADD_DATE=" + """" + oBookmark.LastVisit + """")
+                            owrite.Write(" LAST_VISIT=" + """" + oBookmark.LastVisit + """")
                         End If
                         If oBookmark.CharSet <> "" Then
                             owrite.Write(" LAST_CHARSET=" + """" + oBookmark.CharSet + """")

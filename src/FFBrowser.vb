@@ -752,7 +752,7 @@ Public Class FFBrowser
 
                         If Fav.Icon <> "" Then owrite.Write(" ICON=""" & Fav.Icon & """")
                         If Fav.LastModified <> "" Then owrite.Write(" LAST_MODIFIED=""" & Fav.LastModified & """")
-                        If Fav.LastVisit <> "" Then owrite.Write(" ADD_DATE=""" & Fav.LastVisit & """")
+                        If Fav.LastVisit <> "" Then owrite.Write(" LAST_VISIT=""" & Fav.LastVisit & """")
                         If Fav.CharSet <> "" Then owrite.Write(" LAST_CHARSET=""" & Fav.CharSet & """")
                         If Fav.FeedURL <> "" Then owrite.Write(" FEEDURL=""" & Fav.FeedURL & """")
                         If Fav.ID <> "" Then owrite.Write(" ID=""" & Fav.ID & """")

@@ -855,7 +855,7 @@ Dim foStream As IO.StreamReader
                         If bmSBookmark.ShortcutURL <> "" Then owrite.Write(" SHORTCUTURL=""" + bmSBookmark.ShortcutURL + """")
                         If bmSBookmark.Icon <> "" Then owrite.Write(" ICON=""" + bmSBookmark.Icon + """")
                         If bmSBookmark.LastModified <> "" Then owrite.Write(" LAST_MODIFIED=""" + bmSBookmark.LastModified + """")
-                        If bmSBookmark.LastVisit <> "" Then owrite.Write(" ADD_DATE=""" + bmSBookmark.LastVisit + """")
+                        If bmSBookmark.LastVisit <> "" Then owrite.Write(" LAST_VISIT=""" + bmSBookmark.LastVisit + """")
                         If bmSBookmark.CharSet <> "" Then owrite.Write(" LAST_CHARSET=""" + bmSBookmark.CharSet + """")
                         If bmSBookmark.FeedURL <> "" Then owrite.Write(" FEEDURL=""" + bmSBookmark.FeedURL + """")
                         If bmSBookmark.ID <> "" Then owrite.Write(" ID=""" + bmSBookmark.ID + """")

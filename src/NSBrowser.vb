@@ -711,7 +711,7 @@ Public Class NSBrowser
                         End If
 
                         If linkData.LastVisit <> "" Then
-                            owrite.Write(" ADD_DATE=" & Chr(34) & linkData.LastVisit & Chr(34))
+                            owrite.Write(" LAST_VISIT=" & Chr(34) & linkData.LastVisit & Chr(34))
                         End If
 
                         If linkData.CharSet <> "" Then
