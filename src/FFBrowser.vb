@@ -415,7 +415,7 @@ Public Class FFBrowser
                     If line.IndexOf("network.proxy.http_port") > 0 Then httproxportstart = line.IndexOf("network.proxy.http_port") + "network.proxy.http_port"", ".Length
                     If line.IndexOf("network.proxy.http") > 0 And (line.IndexOf("network.proxy.http_port") = -1) Then httproxstart = line.IndexOf("network.proxy.http") + "network.proxy.http"", """.Length
                     If line.IndexOf("network.proxy.socks_port") > 0 Then socksproxportstart = line.IndexOf("network.proxy.socks_port") + "network.proxy.socks_port"", ".Length
-                    If line.IndexOf("network.proxy.socks") > 0 And (line.IndexOf("network.proxy.socks_port") = -1) Then socksproxstart = line.IndexOf("network.proxy.socks") + "network.proxy.socks"", """.Length
+                    If line.IndexOf("network.proxy.socks""") > 0 And (line.IndexOf("network.proxy.socks_port") = -1) Then socksproxstart = line.IndexOf("network.proxy.socks") + "network.proxy.socks"", """.Length
                     If line.IndexOf("network.proxy.ssl_port") > 0 Then sslproxportstart = line.IndexOf("network.proxy.ssl_port") + "network.proxy.ssl_port"", ".Length
                     If line.IndexOf("network.proxy.ssl") > 0 And (line.IndexOf("network.proxy.ssl_port") = -1) Then sslproxstart = line.IndexOf("network.proxy.ssl") + "network.proxy.ssl"", """.Length
 
@@ -690,6 +690,7 @@ Public Class FFBrowser
         Catch exc As Exception
             Return False
         Finally
+            If writestream IsNot Nothing Then writestream.Close()
         End Try
     End Function
 
@@ -709,7 +710,7 @@ Public Class FFBrowser
             Return
 
         Catch excp As Exception
-            'do nothing
+            Throw
         End Try
 
     End Sub
@@ -751,11 +752,11 @@ Public Class FFBrowser
 
                         If Fav.Icon <> "" Then owrite.Write(" ICON=""" & Fav.Icon & """")
                         If Fav.LastModified <> "" Then owrite.Write(" LAST_MODIFIED=""" & Fav.LastModified & """")
-                        If Fav.LastVisit <> "" Then owrite.Write(" ADD_DATE=""" & Fav.LastVisit & """")
+                        If Fav.LastVisit <> "" Then owrite.Write(" LAST_VISIT=""" & Fav.LastVisit & """")
                         If Fav.CharSet <> "" Then owrite.Write(" LAST_CHARSET=""" & Fav.CharSet & """")
                         If Fav.FeedURL <> "" Then owrite.Write(" FEEDURL=""" & Fav.FeedURL & """")
                         If Fav.ID <> "" Then owrite.Write(" ID=""" & Fav.ID & """")
-                        If Fav.Name <> "" Then owrite.Write(">" & Fav.Name & "</A>" & vbCrLf)
+                        owrite.Write(">" & HttpUtility.HtmlEncode(Fav.Name) & "</A>" & vbCrLf)
                         If Fav.Comment <> "" Then owrite.WriteLine("<DD>" & Fav.Comment)
 
                     Else
@@ -781,12 +782,12 @@ Public Class FFBrowser
                             owrite.Write(" ID=""" & modMain.mobFFBrowser.mPersonalToolbarID & """")
                         End If
 
-                        owrite.Write(">" & ndx.Text & "</H3>" & vbCrLf)
+                        owrite.Write(">" & HttpUtility.HtmlEncode(ndx.Text) & "</H3>" & vbCrLf)
                         If modMain.mobFFBrowser.PersonalToolbarComments IsNot "" Then owrite.WriteLine("<DD>" & modMain.mobFFBrowser.PersonalToolbarComments.ToString())
 
                     Else
                         strID = "rdf:#$" & BMSEncrypt.GetUniqueID()
-                        owrite.Write("<H3 ID=""" & strID & """>" & ndx.Text & "</H3>" & vbCrLf)
+                        owrite.Write("<H3 ID=""" & strID & """>" & HttpUtility.HtmlEncode(ndx.Text) & "</H3>" & vbCrLf)
                     End If
 
                     WriteMenuNodes(ndx.Nodes, owrite)
@@ -796,7 +797,7 @@ Public Class FFBrowser
             owrite.Write(Write.CloseList())
 
         Catch excp As Exception
-            'do nothing
+            Throw
         End Try
 
 

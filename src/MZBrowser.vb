@@ -352,7 +352,7 @@ Dim foStream As IO.StreamReader
                     If strLine.IndexOf("network.proxy.http_port") > 0 Then inthttpport = strLine.IndexOf("network.proxy.http_port") + 26
                     If (strLine.IndexOf("network.proxy.http") > 0 And strLine.IndexOf("network.proxy.http_port") = -1) Then inthttp = strLine.IndexOf("network.proxy.http") + 22
                     If strLine.IndexOf("network.proxy.socks_port") > 0 Then intsocksport = strLine.IndexOf("network.proxy.socks_port") + 27
-                    If (strLine.IndexOf("network.proxy.socks") > 0 And strLine.IndexOf("network.proxy.socks_port") = -1) Then intsocks = strLine.IndexOf("network.proxy.socks") + 23
+                    If (strLine.IndexOf("network.proxy.socks""") > 0 And strLine.IndexOf("network.proxy.socks_port") = -1) Then intsocks = strLine.IndexOf("network.proxy.socks") + 23
                     If strLine.IndexOf("network.proxy.ssl_port") > 0 Then intsslport = strLine.IndexOf("network.proxy.ssl_port") + 25
                     If (strLine.IndexOf("network.proxy.ssl") > 0 And strLine.IndexOf("network.proxy.ssl_port") = -1) Then intssl = strLine.IndexOf("network.proxy.ssl") + 21
                     If intftp > 0 Then strftp = strLine.Substring(intftp, _
@@ -714,7 +714,7 @@ Dim foStream As IO.StreamReader
     ''' Creates a bookmark file.
     ''' </summary>
     Friend Function WriteFavorites() As Boolean
-        Dim owrite As StreamWriter
+        Dim owrite As StreamWriter = Nothing
         Dim strCommentline As String
         Try
 
@@ -802,6 +802,7 @@ Dim foStream As IO.StreamReader
 
             End Try
         Finally
+            If owrite IsNot Nothing Then owrite.Close()
         End Try
     End Function
 
@@ -854,11 +855,11 @@ Dim foStream As IO.StreamReader
                         If bmSBookmark.ShortcutURL <> "" Then owrite.Write(" SHORTCUTURL=""" + bmSBookmark.ShortcutURL + """")
                         If bmSBookmark.Icon <> "" Then owrite.Write(" ICON=""" + bmSBookmark.Icon + """")
                         If bmSBookmark.LastModified <> "" Then owrite.Write(" LAST_MODIFIED=""" + bmSBookmark.LastModified + """")
-                        If bmSBookmark.LastVisit <> "" Then owrite.Write(" ADD_DATE=""" + bmSBookmark.LastVisit + """")
+                        If bmSBookmark.LastVisit <> "" Then owrite.Write(" LAST_VISIT=""" + bmSBookmark.LastVisit + """")
                         If bmSBookmark.CharSet <> "" Then owrite.Write(" LAST_CHARSET=""" + bmSBookmark.CharSet + """")
                         If bmSBookmark.FeedURL <> "" Then owrite.Write(" FEEDURL=""" + bmSBookmark.FeedURL + """")
                         If bmSBookmark.ID <> "" Then owrite.Write(" ID=""" + bmSBookmark.ID + """")
-                        If bmSBookmark.Name <> "" Then owrite.Write(">" + bmSBookmark.Name + "</A>" & vbCrLf)
+                        owrite.Write(">" + HttpUtility.HtmlEncode(bmSBookmark.Name) + "</A>" & vbCrLf)
                         If bmSBookmark.Comment <> "" Then owrite.WriteLine("<DD>" + bmSBookmark.Comment)
                     Else
                         'This is a topic
@@ -878,13 +879,13 @@ Dim foStream As IO.StreamReader
                         owrite.Write(" PERSONAL_TOOLBAR_FOLDER=""true""")
                         If mobMZBrowser.PersonalToolbarID <> "" Then owrite.Write(" ID=""" _
                             + mobMZBrowser.mPersonalToolbarID + """")
-                        owrite.Write(">" + tnode.Text + "</H3>" & vbCrLf)
+                        owrite.Write(">" + HttpUtility.HtmlEncode(tnode.Text) + "</H3>" & vbCrLf)
                         If mobMZBrowser.PersonalToolbarComments <> "" _
                         Then owrite.WriteLine("<DD>" + mobMZBrowser.PersonalToolbarComments)
                     Else
                         'create a unique ID for the folder
                         strID = "rdf:#$" + BMSEncrypt.GetUniqueID
-                        owrite.Write("<H3 ID=""" + strID + """>" + tnode.Text + "</H3>" + vbCrLf)
+                        owrite.Write("<H3 ID=""" + strID + """>" + HttpUtility.HtmlEncode(tnode.Text) + "</H3>" + vbCrLf)
                     End If
 
                     WriteMenuNodes(tnode.Nodes, owrite)

@@ -359,7 +359,7 @@ Public Class NSBrowser
                     If strKey.IndexOf("network.proxy.socks_port") > 0 Then
                         intSOCKSProxyPort = strKey.IndexOf("network.proxy.socks_port") + 27
                     End If
-                    If strKey.IndexOf("network.proxy.socks") > 0 And strKey.IndexOf("network.proxy.socks_port") = -1 Then
+                    If strKey.IndexOf("network.proxy.socks""") > 0 And strKey.IndexOf("network.proxy.socks_port") = -1 Then
                         intSOCKSProxy = strKey.IndexOf("network.proxy.socks") + 23
                     End If
                     If strKey.IndexOf("network.proxy.ssl_port") > 0 Then
@@ -586,6 +586,7 @@ Public Class NSBrowser
                     End Try
                 End If
             End If
+            If objXMLfile Is Nothing Then Return False
 
             If gblnWriteXBELControlFile = True Then
                 ControlFile.Write(NSBookmarks, 3)
@@ -645,7 +646,7 @@ Public Class NSBrowser
         Catch excT As Exception
             Throw excT
         Finally
-
+            If objXMLfile IsNot Nothing Then objXMLfile.Close()
         End Try
 
     End Function
@@ -710,7 +711,7 @@ Public Class NSBrowser
                         End If
 
                         If linkData.LastVisit <> "" Then
-                            owrite.Write(" ADD_DATE=" & Chr(34) & linkData.LastVisit & Chr(34))
+                            owrite.Write(" LAST_VISIT=" & Chr(34) & linkData.LastVisit & Chr(34))
                         End If
 
                         If linkData.CharSet <> "" Then
@@ -725,9 +726,7 @@ Public Class NSBrowser
                             owrite.Write(" ID=" & Chr(34) & linkData.ID & Chr(34))
                         End If
 
-                        If linkData.Name <> "" Then
-                            owrite.Write(">" & linkData.Name & "</A>" & vbCrLf)
-                        End If
+                        owrite.Write(">" & System.Web.HttpUtility.HtmlEncode(linkData.Name) & "</A>" & vbCrLf)
 
                         If linkData.Comment <> "" Then
                             owrite.WriteLine("<DD>" & linkData.Comment)
@@ -753,13 +752,13 @@ Public Class NSBrowser
                         If mobNSBrowser.PersonalToolbarID Is "" = False Then
                             owrite.Write(" ID=" & Chr(34) & mobNSBrowser.mPersonalToolbarID & Chr(34))
                         End If
-                        owrite.Write(">" & objNode.Text & "</H3>" & vbNewLine)
+                        owrite.Write(">" & System.Web.HttpUtility.HtmlEncode(objNode.Text) & "</H3>" & vbNewLine)
                         If mobNSBrowser.PersonalToolbarComments Is "" = False Then
                             owrite.WriteLine("<DD>" & mobNSBrowser.PersonalToolbarComments.ToString())
                         End If
                     Else
                         ID = "rdf:#$" & BMSEncrypt.GetUniqueID()
-                        owrite.Write("<H3 ID=" & Chr(34) & ID & Chr(34) & ">" & objNode.Text & "</H3>" & vbNewLine)
+                        owrite.Write("<H3 ID=" & Chr(34) & ID & Chr(34) & ">" & System.Web.HttpUtility.HtmlEncode(objNode.Text) & "</H3>" & vbNewLine)
                     End If
                     WriteMenuNodes(objNode.Nodes, owrite)
 

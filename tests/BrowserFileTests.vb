@@ -2,7 +2,8 @@ Imports Microsoft.Win32
 Imports PriveTro
 
 ''' <summary>
-''' LoadFavorites reads each browser's own file format into its bookmark table.
+''' LoadFavorites reads each browser's own file format into its bookmark table; the writers and
+''' the prefs.js reader keep to the same formats.
 ''' </summary>
 Public Class BrowserFileTests
     Private Shared Function Seed(ByVal Browser As String) As String
@@ -51,5 +52,41 @@ Public Class BrowserFileTests
             objFavorite.Load(New FileInfo(strFile))
         End Using
         Assert.Equal("https://kernel.org/", objFavorite.Url)
+    End Sub
+
+    <Fact>
+    Public Sub FirefoxWriterClosesTheAnchorOfABookmarkWithoutName()
+        Dim tv As New TreeView
+        For Each strName As String In {"", "After"}
+            Dim objBookmark As New FFBookmark
+            objBookmark.Name = strName
+            objBookmark.URL = "https://" & strName & "x.example/"
+            tv.Nodes.Add(strName).Tag = objBookmark
+        Next
+        Dim ms As New MemoryStream
+        Dim sw As New StreamWriter(ms)
+        Call New FFBrowser().WriteMenuNodes(tv.Nodes, sw)
+        sw.Flush()
+        Assert.Contains("<A HREF=""https://x.example/""></A>" & vbCrLf, Text.Encoding.UTF8.GetString(ms.ToArray()))
+    End Sub
+
+    <Fact>
+    Public Sub NetscapeWriteWithoutItsBookmarksFileFails()
+        Seed("Netscape")
+        Assert.False(New NSBrowser().WriteFavorites())
+    End Sub
+
+    <Fact>
+    Public Sub FirefoxPrefsGiveTheProxyServers()
+        Dim strDir As String = Seed("Firefox")
+        File.WriteAllText(Path.Combine(strDir, "bookmarks.html"), "<DL><p>" & vbLf & "</DL><p>" & vbLf)
+        ' Firefox keeps its prefs sorted: socks_remote_dns and socks_version follow the socks host
+        File.WriteAllText(Path.Combine(strDir, "prefs.js"), "user_pref(""network.proxy.http"", ""proxy.example"");" & vbLf & _
+            "user_pref(""network.proxy.http_port"", 3128);" & vbLf & "user_pref(""network.proxy.socks"", ""socks.example"");" & vbLf & _
+            "user_pref(""network.proxy.socks_port"", 1080);" & vbLf & "user_pref(""network.proxy.socks_remote_dns"", true);" & vbLf & _
+            "user_pref(""network.proxy.socks_version"", 5);" & vbLf)
+        Assert.True(New FFBrowser().GetPreferences())
+        Dim reg As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\NorvoVik\PriveTro")
+        Assert.Equal({"proxy.example", "3128", "socks.example", "1080"}, {"HTTPProxy", "HTTPProxyPort", "SOCKSProxy", "SOCKSProxyPort"}.Select(Function(k) CStr(reg.GetValue(k))))
     End Sub
 End Class
