@@ -82,7 +82,7 @@ Public Class BMSServer
 
                 strResponse = Encoding.UTF8.GetString(Response).ToString
 
-                strResponse = "OK"
+                If strResponse.Contains("*S,Validated") Then strResponse = "OK"
 
 
                 httpPostRequest.Dispose()

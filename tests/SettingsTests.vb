@@ -66,6 +66,12 @@ Partial Public Class ProgramTests
         Assert.Equal(Language.Success, frm.txtbResponse.Text)
         Assert.Equal(W.Root, CStr(GetRegistryKey("Root")))
         Assert.Equal("0", CStr(GetRegistryKey("ProxyEnable")))
+        ' The credential test refuses a wrong password and passes the right one
+        Dim strMD5 As String = CStr(GetRegistryKey("LastMD5"))
+        SetRegistryKey("LastMD5", GenerateHash("wrong"))
+        Assert.NotEqual("OK", Server.TestUserCredentials())
+        SetRegistryKey("LastMD5", strMD5)
+        Assert.Equal("OK", Server.TestUserCredentials())
         CloseSettings(frm)
         DismissNotice(Language.YourProxySettingsHaveBeenUpdated)
     End Sub
