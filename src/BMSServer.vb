@@ -806,6 +806,9 @@ Public Class BMSServer
 
                 Dim PostData As Byte() = Encoding.UTF8.GetBytes(strPostData)
                 Dim Response As Byte() = client.UploadData(strServer, "POST", PostData)
+                'The renamed bookmarks' queues are sent: only now may they go
+                mobIllegalAddBookmarks.Clear()
+                mobIllegalDeleteBookmarks.Clear()
 
                 Return True
 
@@ -1038,7 +1041,6 @@ implode:
                 End If
 explodeIllegal:
             Next
-            mobIllegalAddBookmarks.Clear()
 
             ' Did someone delete a bookmark back here waiting to go to the server?
             For Each Entry In mobIllegalDeleteBookmarks
@@ -1060,7 +1062,6 @@ explodeIllegal:
                 End If
 implodeIllegal:
             Next
-            mobIllegalDeleteBookmarks.Clear()
 
             Return strCommands
         Catch x As Exception
