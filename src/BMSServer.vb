@@ -497,6 +497,10 @@ Public Class BMSServer
                         ElseIf arrArguments.Count = 3 Then
                             MsgBox(arrArguments(1), , arrArguments(2))
                         ElseIf arrArguments.Count >= 4 Then
+                            'Icon, button, modality and document may be left off: they count as empty
+                            While arrArguments.Count < 8
+                                arrArguments.Add("")
+                            End While
                             Dim style As Long = CType(OK_MESSAGE, Long)
                             Dim iconStyle As Long = CType(0, Long)
                             Dim defaultButtonStyle As Long = CType(0, Long)
@@ -575,7 +579,7 @@ Public Class BMSServer
 
                             result = MsgBox(arrArguments(1), CType(style + iconStyle + defaultButtonStyle + modalityStyle, MsgBoxStyle), arrArguments(2))
 
-                            If result = vbOK Then
+                            If result = vbOK And arrArguments(7) <> "" Then
                                 Dim strDocURL As String = GetRoot() + arrArguments(7)
                                 OpenDocument(strDocURL)
                             End If

@@ -18,6 +18,10 @@ Partial Public Class ProgramTests
     <Fact>
     Public Sub J06_AnotherRequestReceivesTheStoredSet()
         Dim blnParsed As Boolean
+        ' A message with four fields shows, and the parse goes on to the end
+        AnswerNextDialog("OK")
+        OnUI(Sub() blnParsed = Server.ParseServerResponse("*A,Hello,PriveTro,MB_OK" & vbCr & "*Z"))
+        Assert.True(blnParsed)
         OnUI(Sub() blnParsed = Server.ParseServerResponse(Server.RequestServerBookmarks(True)))
         Assert.True(blnParsed)
         Assert.Equal(W.ServerURLs().OrderBy(Function(s) s).ToArray(), mobServerBookmarks.Values.Cast(Of BMSBookmark)().Select(Function(b) b.URL).OrderBy(Function(s) s).ToArray())
