@@ -984,7 +984,7 @@ Public Class BMSServer
                     strName = oBookmark.Name
                     strURL = oBookmark.URL
                     strPath = oBookmark.Path
-                    If strPath.Contains("\\") Then strPath = strPath.Replace("\\", "\")
+                    If Not strPath Is Nothing AndAlso strPath.Contains("\\") Then strPath = strPath.Replace("\\", "\")
                     strPath = AddLeading(strPath, "\"c)
                     strCommands = strCommands & "M,""" & strPath & """" & ControlChars.CrLf
                 Else
