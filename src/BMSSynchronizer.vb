@@ -806,6 +806,7 @@ Public Class BMSSynchronizer
             ' Reached only when every merge finished without an exception.
             gblnFirstTime = True
         Catch ex As Exception
+            Throw ex
         End Try
     End Function
 
@@ -841,7 +842,7 @@ Public Class BMSSynchronizer
             End If
 
         Catch ex As Exception
-
+            Throw ex
         End Try
     End Function
 
@@ -998,7 +999,7 @@ Public Class BMSSynchronizer
 
             Return True
         Catch ex As Exception
-
+            Throw ex
         End Try
     End Function
 
