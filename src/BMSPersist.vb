@@ -72,7 +72,8 @@ Public Class BMSPersist
         Catch ex As FileNotFoundException
         Catch ex As FileLoadException
         Catch ex As Exception
-
+            ' the banks were not saved: the caller must not take the write as done
+            Throw ex
         End Try
 
     End Sub
@@ -82,17 +83,17 @@ Public Class BMSPersist
             gstrStatus = "De-Serializing Firefox Tracking Files"
             gstrStatus = My.Resources.Language.WritingFirefoxBookmarks
             Dim actualpath As String = AddTrailing(Filepath, "\"c) & GetLastEmail() & ".bmsadd.xml"
-            Dim oStream As New FileStream(actualpath, FileMode.OpenOrCreate)
-            Dim oFormatter As New SoapFormatter
-            'One table a file: Mono's SoapFormatter closes the stream once it has read it
-            mobAddBank = oFormatter.Deserialize(oStream)
-            oStream.Close()
+            Using oStream As New FileStream(actualpath, FileMode.Open)
+                Dim oFormatter As New SoapFormatter
+                'One table a file: Mono's SoapFormatter closes the stream once it has read it
+                mobAddBank = oFormatter.Deserialize(oStream)
+            End Using
 
             actualpath = AddTrailing(Filepath, "\"c) & GetLastEmail() & ".bmsdelete.xml"
-            Dim oStream2 As New FileStream(actualpath, FileMode.OpenOrCreate)
-            Dim oFormatter2 As New SoapFormatter
-            mobDeleteBank = oFormatter2.Deserialize(oStream2)
-            oStream2.Close()
+            Using oStream2 As New FileStream(actualpath, FileMode.Open)
+                Dim oFormatter2 As New SoapFormatter
+                mobDeleteBank = oFormatter2.Deserialize(oStream2)
+            End Using
         Catch ex As FileNotFoundException
         Catch ex As FileLoadException
         Catch ex As Exception
