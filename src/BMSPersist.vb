@@ -160,7 +160,7 @@ Public Class BMSPersist
                         If bmData.ShortcutURL <> "" Then owrite.Write(" SHORTCUTURL=""" & bmData.ShortcutURL & """")
                         If bmData.Icon <> "" Then owrite.Write(" ICON=""" & bmData.Icon & """")
                         If bmData.LastModified <> "" Then owrite.Write(" LAST_MODIFIED=""" & bmData.LastModified & """")
-                        If bmData.LastVisit <> "" Then owrite.Write(" ADD_DATE=""" & bmData.LastVisit & """")
+                        If bmData.LastVisit <> "" Then owrite.Write(" LAST_VISIT=""" & bmData.LastVisit & """")
                         If bmData.CharSet <> "" Then owrite.Write(" LAST_CHARSET=""" & bmData.CharSet & """")
                         If bmData.FeedURL <> "" Then owrite.Write(" FEEDURL=""" & bmData.FeedURL & """")
                         If bmData.ID <> "" Then owrite.Write(" ID=""" & bmData.ID & """")
@@ -350,9 +350,10 @@ Public Class BMSPersist
 
                         If Not mobFFBrowser.FFBookmarksTree.ContainsKey(Path) Then
                             mobFFBrowser.FFBookmarksTree.Add(Path, strFullPath)
-                            mstrLastKey = Path
-                            mstackFolders.Push(strFullPath)
                         End If
+                        'Headings without an ID share a key: each still opens its folder
+                        mstrLastKey = Path
+                        mstackFolders.Push(strFullPath)
                     End If
                 Case "<!DO"
                     strtagval = "<!DOCTYPE "

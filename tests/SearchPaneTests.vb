@@ -180,5 +180,25 @@ Partial Public Class ProgramTests
         Assert.DoesNotContain("https://extra.example/", File.ReadAllText(W.FirefoxFile))
         Assert.Equal(State.IDLE, CType(gintState, State))
         DismissNotice(PriveTro.My.Resources.Language.YourBookmarksHaveBeenRestored)
+
+        ' An older file: folders without an ID keep their own bookmarks, and a last visit stays one
+        Dim strOld As String = Path.Combine(W.Folder, "old.html")
+        File.WriteAllText(strOld, String.Join(vbLf, {"<!DOCTYPE NETSCAPE-Bookmark-file-1>", "<DL><p>", "<DT><H3 ADD_DATE=""1"">A</H3>", "<DL><p>", _
+            "<DT><A HREF=""https://one.example/"" LAST_VISIT=""1170000000"">One</A>", "</DL><p>", "<DT><H3 ADD_DATE=""1"">B</H3>", "<DL><p>", _
+            "<DT><A HREF=""https://two.example/"">Two</A>", "</DL><p>", "</DL><p>", ""}))
+        Dim RestoreFile As Action(Of String) = Sub(strName)
+                                               AnswerNextDialog("Yes")
+                                               AnswerNextDialog("Open", strName)
+                                               OnUI(Sub() mobContextMenu.MenuItems(MenuItems.Tools).MenuItems(SubMenuItems.Restore).PerformClick())
+                                               DismissNotice(PriveTro.My.Resources.Language.YourBookmarksHaveBeenRestored)
+                                           End Sub
+        RestoreFile(strOld)
+        Assert.Equal("B", mobBookmarks.Values.Cast(Of BMSBookmark)().First(Function(b) b.URL = "https://two.example/").Path)
+        AnswerNextDialog("Save", strOld & ".html")
+        AnswerNextDialog("OK")
+        OnUI(Sub() mobContextMenu.MenuItems(MenuItems.Tools).MenuItems(SubMenuItems.Backup).PerformClick())
+        Assert.Contains(" LAST_VISIT=""1170000000"">One</A>", File.ReadAllText(strOld & ".html"))
+        RestoreFile(strFile)
+        Assert.Equal(arrURLs, W.ServerURLs().OrderBy(Function(s) s).ToArray())
     End Sub
 End Class
