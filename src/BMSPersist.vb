@@ -196,8 +196,8 @@ Public Class BMSPersist
     Public Function RestoreBackupHTML(ByVal strFileName As String) As Boolean
         Dim strKey As String
         Dim lngSortPos As Long
+        Dim oRead As IO.StreamReader = Nothing
         Try
-            Dim oRead As IO.StreamReader
             oRead = File.OpenText(strFileName)
             If oRead.BaseStream.Length > 0 Then
                 mobBookmarks.Clear()
@@ -230,6 +230,7 @@ Public Class BMSPersist
         Catch ex As Exception
             Throw ex
         Finally
+            If Not oRead Is Nothing Then oRead.Close()
         End Try
     End Function
 
