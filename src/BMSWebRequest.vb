@@ -83,6 +83,8 @@ Public Class BMSWebRequest
                 RaiseEvent ValidateComplete()
 
                 If e.Error Is Nothing Then
+                    'Only the headers are read: the page's stream goes back at once
+                    e.Result.Close()
                     If sender.ResponseHeaders.HasKeys() Then
                         ' strURL first holds the header text for the message box and is replaced
                         ' further down by the local icon path.
