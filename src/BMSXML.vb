@@ -318,8 +318,8 @@ Public Class BMSXML
                         strElement = rdr.Name.ToString
                         If strElement = "DL" Then blnAdding = True
                         If strElement = "DT" Then
-                            strValue = rdr.ReadElementString().ToString()
-                            strValue = rdr.ReadElementString().ToString()
+                            'Only the DT's own text: its nested elements and the next sibling are left to the loop
+                            strValue = rdr.ReadString()
                             If blnAdding = True Then
                                 pstrTitle &= modTools.AddTrailing(strValue, "\")
                                 blnAdding = False
