@@ -94,6 +94,7 @@ Public Class BMSXML
             xmlDoc.WriteEndElement()                    'inc end of bookmark
             xmlDoc.Close()                              'done with bookmarks
             xmlDoc = Nothing
+            Write = True
 
         Catch err As UnauthorizedAccessException
             ' nop
@@ -138,6 +139,7 @@ Public Class BMSXML
 
         Dim rdr As New XmlTextReader(strXMLPath)
         rdr.XmlResolver = Nothing
+        Read = -1
 
         Try
             rdr.NameTable.Add("xbel")
@@ -145,7 +147,7 @@ Public Class BMSXML
             While rdr.Read()
                 rdr.MoveToContent()
                 If rdr.Name.Equals("xbel") Then
-                    strReturn = rdr.GetAttribute(sNode)
+                    strReturn = If(rdr.GetAttribute(sNode), "-1")
                     Exit While
                 End If
             End While
