@@ -1,8 +1,24 @@
 Public Class BMSEncrypt
     'from the microsoft kb page: http://support.microsoft.com/default.aspx?scid=kb%3ben-us%3b307010
-    'placeholder key (24 bytes) and iv (8 bytes)
-    Private key() As Byte = System.Text.Encoding.ASCII.GetBytes("KEY-PLACEHOLDER-24BYTES!")
-    Private iv() As Byte = System.Text.Encoding.ASCII.GetBytes("IV-PLACE")
+    'key (24 bytes) and iv (8 bytes): drawn at random once for the user, kept in HKCU under DPAPI
+    Private key() As Byte = UserKey(0, 24)
+    Private iv() As Byte = UserKey(24, 8)
+
+    Private Shared Function UserKey(ByVal Start As Integer, ByVal Length As Integer) As Byte()
+        Dim reg As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\NorvoVik\PriveTro")
+        Dim stored() As Byte = TryCast(reg.GetValue("CipherKey"), Byte())
+        If stored Is Nothing Then
+            Dim fresh(31) As Byte
+            Dim rng As New System.Security.Cryptography.RNGCryptoServiceProvider
+            rng.GetBytes(fresh)
+            stored = System.Security.Cryptography.ProtectedData.Protect(fresh, Nothing, System.Security.Cryptography.DataProtectionScope.CurrentUser)
+            reg.SetValue("CipherKey", stored)
+        End If
+        Dim keyiv() As Byte = System.Security.Cryptography.ProtectedData.Unprotect(stored, Nothing, System.Security.Cryptography.DataProtectionScope.CurrentUser)
+        Dim part(Length - 1) As Byte
+        Array.Copy(keyiv, Start, part, 0, Length)
+        Return part
+    End Function
 
     Public Function Encrypt(ByVal plainText As String) As Byte()
         ' Create a UTFText object which will be used to encode
