@@ -21,7 +21,7 @@ Public Class BMSLog
 
         objEventLog.Source = "PriveTro"
 
-        EventLog.WriteEntry("PriveTro Log", strMsg & "  Time:" & TimeOfDay, EventLogEntryType.Information)
+        objEventLog.WriteEntry(strMsg & "  Time:" & TimeOfDay, EventLogEntryType.Information)
     End Function
 
     Public Function ToSyncITLog(ByVal message As String) As Boolean
