@@ -72,7 +72,8 @@ Public Class BMSPersist
         Catch ex As FileNotFoundException
         Catch ex As FileLoadException
         Catch ex As Exception
-
+            ' the banks were not saved: the caller must not take the write as done
+            Throw ex
         End Try
 
     End Sub
@@ -82,17 +83,17 @@ Public Class BMSPersist
             gstrStatus = "De-Serializing Firefox Tracking Files"
             gstrStatus = My.Resources.Language.WritingFirefoxBookmarks
             Dim actualpath As String = AddTrailing(Filepath, "\"c) & GetLastEmail() & ".bmsadd.xml"
-            Dim oStream As New FileStream(actualpath, FileMode.OpenOrCreate)
-            Dim oFormatter As New SoapFormatter
-            'One table a file: Mono's SoapFormatter closes the stream once it has read it
-            mobAddBank = oFormatter.Deserialize(oStream)
-            oStream.Close()
+            Using oStream As New FileStream(actualpath, FileMode.Open)
+                Dim oFormatter As New SoapFormatter
+                'One table a file: Mono's SoapFormatter closes the stream once it has read it
+                mobAddBank = oFormatter.Deserialize(oStream)
+            End Using
 
             actualpath = AddTrailing(Filepath, "\"c) & GetLastEmail() & ".bmsdelete.xml"
-            Dim oStream2 As New FileStream(actualpath, FileMode.OpenOrCreate)
-            Dim oFormatter2 As New SoapFormatter
-            mobDeleteBank = oFormatter2.Deserialize(oStream2)
-            oStream2.Close()
+            Using oStream2 As New FileStream(actualpath, FileMode.Open)
+                Dim oFormatter2 As New SoapFormatter
+                mobDeleteBank = oFormatter2.Deserialize(oStream2)
+            End Using
         Catch ex As FileNotFoundException
         Catch ex As FileLoadException
         Catch ex As Exception
@@ -159,7 +160,7 @@ Public Class BMSPersist
                         If bmData.ShortcutURL <> "" Then owrite.Write(" SHORTCUTURL=""" & bmData.ShortcutURL & """")
                         If bmData.Icon <> "" Then owrite.Write(" ICON=""" & bmData.Icon & """")
                         If bmData.LastModified <> "" Then owrite.Write(" LAST_MODIFIED=""" & bmData.LastModified & """")
-                        If bmData.LastVisit <> "" Then owrite.Write(" ADD_DATE=""" & bmData.LastVisit & """")
+                        If bmData.LastVisit <> "" Then owrite.Write(" LAST_VISIT=""" & bmData.LastVisit & """")
                         If bmData.CharSet <> "" Then owrite.Write(" LAST_CHARSET=""" & bmData.CharSet & """")
                         If bmData.FeedURL <> "" Then owrite.Write(" FEEDURL=""" & bmData.FeedURL & """")
                         If bmData.ID <> "" Then owrite.Write(" ID=""" & bmData.ID & """")
@@ -195,8 +196,8 @@ Public Class BMSPersist
     Public Function RestoreBackupHTML(ByVal strFileName As String) As Boolean
         Dim strKey As String
         Dim lngSortPos As Long
+        Dim oRead As IO.StreamReader = Nothing
         Try
-            Dim oRead As IO.StreamReader
             oRead = File.OpenText(strFileName)
             If oRead.BaseStream.Length > 0 Then
                 mobBookmarks.Clear()
@@ -229,6 +230,7 @@ Public Class BMSPersist
         Catch ex As Exception
             Throw ex
         Finally
+            If Not oRead Is Nothing Then oRead.Close()
         End Try
     End Function
 
@@ -349,9 +351,10 @@ Public Class BMSPersist
 
                         If Not mobFFBrowser.FFBookmarksTree.ContainsKey(Path) Then
                             mobFFBrowser.FFBookmarksTree.Add(Path, strFullPath)
-                            mstrLastKey = Path
-                            mstackFolders.Push(strFullPath)
                         End If
+                        'Headings without an ID share a key: each still opens its folder
+                        mstrLastKey = Path
+                        mstackFolders.Push(strFullPath)
                     End If
                 Case "<!DO"
                     strtagval = "<!DOCTYPE "

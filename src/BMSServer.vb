@@ -82,7 +82,7 @@ Public Class BMSServer
 
                 strResponse = Encoding.UTF8.GetString(Response).ToString
 
-                strResponse = "OK"
+                If strResponse.Contains("*S,Validated") Then strResponse = "OK"
 
 
                 httpPostRequest.Dispose()
@@ -497,6 +497,10 @@ Public Class BMSServer
                         ElseIf arrArguments.Count = 3 Then
                             MsgBox(arrArguments(1), , arrArguments(2))
                         ElseIf arrArguments.Count >= 4 Then
+                            'Icon, button, modality and document may be left off: they count as empty
+                            While arrArguments.Count < 8
+                                arrArguments.Add("")
+                            End While
                             Dim style As Long = CType(OK_MESSAGE, Long)
                             Dim iconStyle As Long = CType(0, Long)
                             Dim defaultButtonStyle As Long = CType(0, Long)
@@ -575,7 +579,7 @@ Public Class BMSServer
 
                             result = MsgBox(arrArguments(1), CType(style + iconStyle + defaultButtonStyle + modalityStyle, MsgBoxStyle), arrArguments(2))
 
-                            If result = vbOK Then
+                            If result = vbOK And arrArguments(7) <> "" Then
                                 Dim strDocURL As String = GetRoot() + arrArguments(7)
                                 OpenDocument(strDocURL)
                             End If
@@ -806,6 +810,9 @@ Public Class BMSServer
 
                 Dim PostData As Byte() = Encoding.UTF8.GetBytes(strPostData)
                 Dim Response As Byte() = client.UploadData(strServer, "POST", PostData)
+                'The renamed bookmarks' queues are sent: only now may they go
+                mobIllegalAddBookmarks.Clear()
+                mobIllegalDeleteBookmarks.Clear()
 
                 Return True
 
@@ -977,7 +984,7 @@ Public Class BMSServer
                     strName = oBookmark.Name
                     strURL = oBookmark.URL
                     strPath = oBookmark.Path
-                    If strPath.Contains("\\") Then strPath = strPath.Replace("\\", "\")
+                    If Not strPath Is Nothing AndAlso strPath.Contains("\\") Then strPath = strPath.Replace("\\", "\")
                     strPath = AddLeading(strPath, "\"c)
                     strCommands = strCommands & "M,""" & strPath & """" & ControlChars.CrLf
                 Else
@@ -1038,7 +1045,6 @@ implode:
                 End If
 explodeIllegal:
             Next
-            mobIllegalAddBookmarks.Clear()
 
             ' Did someone delete a bookmark back here waiting to go to the server?
             For Each Entry In mobIllegalDeleteBookmarks
@@ -1060,7 +1066,6 @@ explodeIllegal:
                 End If
 implodeIllegal:
             Next
-            mobIllegalDeleteBookmarks.Clear()
 
             Return strCommands
         Catch x As Exception

@@ -94,6 +94,7 @@ Public Class BMSXML
             xmlDoc.WriteEndElement()                    'inc end of bookmark
             xmlDoc.Close()                              'done with bookmarks
             xmlDoc = Nothing
+            Write = True
 
         Catch err As UnauthorizedAccessException
             ' nop
@@ -138,6 +139,7 @@ Public Class BMSXML
 
         Dim rdr As New XmlTextReader(strXMLPath)
         rdr.XmlResolver = Nothing
+        Read = -1
 
         Try
             rdr.NameTable.Add("xbel")
@@ -145,7 +147,7 @@ Public Class BMSXML
             While rdr.Read()
                 rdr.MoveToContent()
                 If rdr.Name.Equals("xbel") Then
-                    strReturn = rdr.GetAttribute(sNode)
+                    strReturn = If(rdr.GetAttribute(sNode), "-1")
                     Exit While
                 End If
             End While
@@ -318,8 +320,8 @@ Public Class BMSXML
                         strElement = rdr.Name.ToString
                         If strElement = "DL" Then blnAdding = True
                         If strElement = "DT" Then
-                            strValue = rdr.ReadElementString().ToString()
-                            strValue = rdr.ReadElementString().ToString()
+                            'Only the DT's own text: its nested elements and the next sibling are left to the loop
+                            strValue = rdr.ReadString()
                             If blnAdding = True Then
                                 pstrTitle &= modTools.AddTrailing(strValue, "\")
                                 blnAdding = False
