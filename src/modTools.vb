@@ -1087,7 +1087,7 @@ Module modTools
                         strBrowserRegKey = "Software\Opera Software"
                         strBrowserVersionRegValue = "Last Directory3"
                         reg = Registry.LocalMachine.OpenSubKey(strBrowserRegKey, False)
-                        strBrowserVersion = "10.54"
+                        If Not reg Is Nothing Then strBrowserVersion = "10.54"
                     Else
                         If Not reg Is Nothing Then strBrowserVersion = CType(reg.GetValue(strBrowserVersionRegValue), String)
 

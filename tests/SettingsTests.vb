@@ -13,8 +13,17 @@ Partial Public Class ProgramTests
     <Fact>
     Public Sub J20_SettingsKeepOneBrowserAndLocateItsBookmarks()
         Dim frm As frmSettings = OpenSettings()
-        OnUI(Sub() frm.ckbFirefox.Checked = False)
+        ' Without Opera's key in HKLM the browser check turns Opera off, and Firefox is the last browser
+        Registry.LocalMachine.DeleteSubKeyTree("SOFTWARE\Opera Software")
         Dim refused As Func(Of Boolean) = Answer("Browser Select Error")
+        OnUI(Sub() frm.ckbFirefox.Checked = False)
+        Assert.True(refused())
+        Assert.Equal("False", CStr(GetRegistryKey("SyncOpera")))
+        Registry.LocalMachine.CreateSubKey("SOFTWARE\Opera Software")
+        SetRegistryKey("SyncOpera", "True")
+
+        OnUI(Sub() frm.ckbFirefox.Checked = False)
+        refused = Answer("Browser Select Error")
         OnUI(Sub() frm.ckbOpera.Checked = False)
         Assert.True(refused())
         Assert.True(frm.ckbOpera.Checked)

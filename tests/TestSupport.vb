@@ -64,6 +64,7 @@ Public Class TestWorld
 
         Registry.CurrentUser.DeleteSubKeyTree("Software\NorvoVik", False)
         Registry.LocalMachine.CreateSubKey("SOFTWARE\Mozilla\Mozilla Firefox").SetValue("CurrentVersion", "2.0")
+        Registry.LocalMachine.CreateSubKey("SOFTWARE\Opera Software")
         Dim reg As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\NorvoVik\PriveTro")
         reg.SetValue("Root", Root)
         reg.SetValue("SyncFirefox", "True")
