@@ -1173,12 +1173,16 @@ End Sub
         If (strInstallPath <> "") And (((arrCurrVersion(0) > gintAppMajor) Or (arrCurrVersion(1) > gintAppMinor) Or (arrCurrVersion(2) > gintAppRevision) Or (dblServerVer > gintAppBuild))) And Not chkIgnore = CheckState.Checked Then
             Call frmUpdate.ShowDialog()
             If gblnUpdateRequested Then
-                If System.IO.File.Exists(strSetupFile) Then
+                If System.IO.File.Exists(Application.StartupPath & "/" & strSetupFile) Then
                     Call SetRegistryKey("UpdateInProgress", "True")
-                    Dim psiSetup As New ProcessStartInfo(strSetupFile, "/SILENT /NOCANCEL /NORESTART /LANG=" & CType(GetRegistryKey("Language"), String).Substring(0, 2))
+                    Dim psiSetup As New ProcessStartInfo(Application.StartupPath & "/" & strSetupFile, "/SILENT /NOCANCEL /NORESTART /LANG=" & Left(CType(GetRegistryKey("Language"), String), 2))
                     psiSetup.WindowStyle = ProcessWindowStyle.Minimized
-                    Process.Start(psiSetup)
-                    Return True
+                    Try
+                        Process.Start(psiSetup)
+                        Return True
+                    Catch Ex As System.ComponentModel.Win32Exception
+                        'A setup this system cannot start (a Windows setup on Linux): the program starts as it is
+                    End Try
                 End If
             Else
                 Return False

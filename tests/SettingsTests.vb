@@ -160,6 +160,8 @@ Partial Public Class ProgramTests
             OnUI(Sub() Check4Updates.Invoke(Nothing, Nothing))
             Assert.True(offered())
             Assert.Equal("the announced update", File.ReadAllText(strSetup))
+            ' found in the program's folder and started (a text file here, that cannot start)
+            Assert.Equal("True", CStr(GetRegistryKey("UpdateInProgress")))
         Finally
             File.Delete(strSetup)
         End Try
@@ -167,6 +169,7 @@ Partial Public Class ProgramTests
 
         Dim objNextStart As IAsyncResult = PopupControl.BeginInvoke(New Func(Of Object)(Function() Check4Updates.Invoke(Nothing, Nothing)))
         Assert.True(Wait.Until(Function() objNextStart.IsCompleted, 5), "the update was offered again")
+        Assert.Equal("", CStr(GetRegistryKey("UpdatePath")))
     End Sub
 
     <Fact>
