@@ -495,9 +495,9 @@ Module modTools
             reg = Registry.CurrentUser.CreateSubKey("Software\NorvoVik\PriveTro")
         End If
         ' Replace https with http (if necessary)
-        strUSN = AddTrailing(Replace(CType(reg.GetValue("Root"), String), "https:", "http:"), "/"c)
+        strUSN = Replace(CType(reg.GetValue("Root"), String), "https:", "http:")
         If Not strUSN Is Nothing Then
-            Return strUSN
+            Return AddTrailing(strUSN, "/"c)
         Else
             Return "http://www.norvovik.com/"
         End If

@@ -180,14 +180,19 @@ Partial Public Class ProgramTests
                                        Language.PriveTroToolbar, Language.SubscribeNow, Language.SocialBookmarks, Language.Help}
             ClickMenu(strItem)
         Next
+        ' No Root stored: the pages open at the default server
+        Dim strRoot As String = CStr(GetRegistryKey("Root"))
+        RegistryDeleteKey("Root")
+        ClickMenu(Language.Help)
+        SetRegistryKey("Root", strRoot)
         LoadPopups()
         ClickMenu(Language.SynchronizationStatus)
         OnUI(Sub() Raise(modMain.frmStatus.llViewAccount, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(modMain.frmStatus.llViewAccount.Links(0))))
         OnUI(Sub() modMain.frmStatus.Button3.PerformClick())
         Dim arrPages() As String = {"bms/searchbm.php", "bms/undelete.php", "bms/duplicate.php", "bms/deadlink.php", "toolbar/index.php", _
                                     "common/presales.php", "search/index.php", "help/reference.html", "common/profile.php"}
-        Assert.True(Wait.Until(Function() Opened.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Length = arrPages.Length, 20))
-        Assert.Equal(arrPages.Select(Function(p) W.Root & "/" & p).OrderBy(Function(s) s), Opened.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).OrderBy(Function(s) s))
+        Assert.True(Wait.Until(Function() Opened.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Length = arrPages.Length + 1, 20))
+        Assert.Equal(arrPages.Select(Function(p) W.Root & "/" & p).Concat({"http://www.norvovik.com/help/reference.html"}).OrderBy(Function(s) s), Opened.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).OrderBy(Function(s) s))
         Assert.True(BookTree.tvPopup.GetNodeCount(True) > 0)
     End Sub
 
