@@ -442,13 +442,13 @@ End Sub
         Process.Start(myFavoritesPath)
     End Sub
 
-    Private Declare Function DoOrganizeFavDlg Lib "shdocvw" (ByVal hWnd As Long, ByVal lpszRootFolder As String) As Long
-    Private Declare Function DoAddToFavDlg Lib "shdocvw" (ByVal hWnd As Long, ByVal szPath As String, ByVal nSizeOfPath As Long, ByVal szTitle As String, ByVal nSizeOfTitle As Long, ByVal pidl As Long) As Long
-    Public Declare Function SetFocus Lib "user32" (ByVal hwnd As Long) As Long
+    Private Declare Function DoOrganizeFavDlg Lib "shdocvw" (ByVal hWnd As IntPtr, ByVal lpszRootFolder As String) As Integer
+    Private Declare Function DoAddToFavDlg Lib "shdocvw" (ByVal hWnd As IntPtr, ByVal szPath As String, ByVal nSizeOfPath As Integer, ByVal szTitle As String, ByVal nSizeOfTitle As Integer, ByVal pidl As IntPtr) As Integer
+    Public Declare Function SetFocus Lib "user32" (ByVal hwnd As IntPtr) As IntPtr
 
     Private Sub BMSOrganize(ByVal sender As Object, ByVal e As EventArgs)
         Try
-            DoOrganizeFavDlg(0, Environment.GetFolderPath(Environment.SpecialFolder.Favorites))
+            DoOrganizeFavDlg(IntPtr.Zero, Environment.GetFolderPath(Environment.SpecialFolder.Favorites))
         Catch Ex As Exception
             Throw Ex
         End Try
