@@ -610,7 +610,7 @@ End Sub
             Catch Ex As Exception
                 MsgBox(My.Resources.Language.ProblemCreatingBackupFile, MsgBoxStyle.Exclamation, "PriveTro")
             Finally
-
+                If Not objFile Is Nothing Then objFile.Close()
             End Try
 
         Catch Ex As Exception
@@ -671,6 +671,7 @@ End Sub
                     MsgBox(My.Resources.Language.BackupFileSuccessful, MsgBoxStyle.Information, "PriveTro")
                 End If
             Catch Ex As Exception
+                If Not objFile Is Nothing Then objFile.Close()
                 MsgBox(My.Resources.Language.ProblemCreatingBackupFile, MsgBoxStyle.Exclamation, "PriveTro")
             End Try
 
@@ -1025,6 +1026,7 @@ End Sub
             lngRetryTime = CLng(rgkRegKey.GetValue("RetryTime", 2 * 60000))
             lngSyncTime = CLng(rgkRegKey.GetValue("SyncTime", 10000))
             lngUserIdleTime = CLng(rgkRegKey.GetValue("UIdleTime", 60 * 60000))
+            rgkRegKey.Close()
 
             'The new minimum 1-20-05 should be at least 20min = 1200000 milliseconds
             'If a number is less, default to 1200000

@@ -1162,7 +1162,7 @@ Module modTools
         For Each b In data
             result1.Append(chars1(b Mod (chars1.Length - 1)))
         Next
-        result = Left(result1.ToString, 4) & "-" & Mid(result1.ToString, 4, 4) & "-" & Mid(result1.ToString, 8, 4) & "-" & Mid(result1.ToString, 12, 4) & "-" & Mid(result1.ToString, 16, 4)
+        result = Left(result1.ToString, 4) & "-" & Mid(result1.ToString, 5, 4) & "-" & Mid(result1.ToString, 9, 4) & "-" & Mid(result1.ToString, 13, 4) & "-" & Mid(result1.ToString, 17, 4)
 
         Return result
     End Function
