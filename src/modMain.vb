@@ -442,13 +442,13 @@ End Sub
         Process.Start(myFavoritesPath)
     End Sub
 
-    Private Declare Function DoOrganizeFavDlg Lib "shdocvw" (ByVal hWnd As Long, ByVal lpszRootFolder As String) As Long
-    Private Declare Function DoAddToFavDlg Lib "shdocvw" (ByVal hWnd As Long, ByVal szPath As String, ByVal nSizeOfPath As Long, ByVal szTitle As String, ByVal nSizeOfTitle As Long, ByVal pidl As Long) As Long
-    Public Declare Function SetFocus Lib "user32" (ByVal hwnd As Long) As Long
+    Private Declare Function DoOrganizeFavDlg Lib "shdocvw" (ByVal hWnd As IntPtr, ByVal lpszRootFolder As String) As Integer
+    Private Declare Function DoAddToFavDlg Lib "shdocvw" (ByVal hWnd As IntPtr, ByVal szPath As String, ByVal nSizeOfPath As Integer, ByVal szTitle As String, ByVal nSizeOfTitle As Integer, ByVal pidl As IntPtr) As Integer
+    Public Declare Function SetFocus Lib "user32" (ByVal hwnd As IntPtr) As IntPtr
 
     Private Sub BMSOrganize(ByVal sender As Object, ByVal e As EventArgs)
         Try
-            DoOrganizeFavDlg(0, Environment.GetFolderPath(Environment.SpecialFolder.Favorites))
+            DoOrganizeFavDlg(IntPtr.Zero, Environment.GetFolderPath(Environment.SpecialFolder.Favorites))
         Catch Ex As Exception
             Throw Ex
         End Try
@@ -610,7 +610,7 @@ End Sub
             Catch Ex As Exception
                 MsgBox(My.Resources.Language.ProblemCreatingBackupFile, MsgBoxStyle.Exclamation, "PriveTro")
             Finally
-
+                If Not objFile Is Nothing Then objFile.Close()
             End Try
 
         Catch Ex As Exception
@@ -671,6 +671,7 @@ End Sub
                     MsgBox(My.Resources.Language.BackupFileSuccessful, MsgBoxStyle.Information, "PriveTro")
                 End If
             Catch Ex As Exception
+                If Not objFile Is Nothing Then objFile.Close()
                 MsgBox(My.Resources.Language.ProblemCreatingBackupFile, MsgBoxStyle.Exclamation, "PriveTro")
             End Try
 
@@ -1025,6 +1026,7 @@ End Sub
             lngRetryTime = CLng(rgkRegKey.GetValue("RetryTime", 2 * 60000))
             lngSyncTime = CLng(rgkRegKey.GetValue("SyncTime", 10000))
             lngUserIdleTime = CLng(rgkRegKey.GetValue("UIdleTime", 60 * 60000))
+            rgkRegKey.Close()
 
             'The new minimum 1-20-05 should be at least 20min = 1200000 milliseconds
             'If a number is less, default to 1200000
@@ -1173,12 +1175,16 @@ End Sub
         If (strInstallPath <> "") And (((arrCurrVersion(0) > gintAppMajor) Or (arrCurrVersion(1) > gintAppMinor) Or (arrCurrVersion(2) > gintAppRevision) Or (dblServerVer > gintAppBuild))) And Not chkIgnore = CheckState.Checked Then
             Call frmUpdate.ShowDialog()
             If gblnUpdateRequested Then
-                If System.IO.File.Exists(strSetupFile) Then
+                If System.IO.File.Exists(Application.StartupPath & "/" & strSetupFile) Then
                     Call SetRegistryKey("UpdateInProgress", "True")
-                    Dim psiSetup As New ProcessStartInfo(strSetupFile, "/SILENT /NOCANCEL /NORESTART /LANG=" & CType(GetRegistryKey("Language"), String).Substring(0, 2))
+                    Dim psiSetup As New ProcessStartInfo(Application.StartupPath & "/" & strSetupFile, "/SILENT /NOCANCEL /NORESTART /LANG=" & Left(CType(GetRegistryKey("Language"), String), 2))
                     psiSetup.WindowStyle = ProcessWindowStyle.Minimized
-                    Process.Start(psiSetup)
-                    Return True
+                    Try
+                        Process.Start(psiSetup)
+                        Return True
+                    Catch Ex As System.ComponentModel.Win32Exception
+                        'A setup this system cannot start (a Windows setup on Linux): the program starts as it is
+                    End Try
                 End If
             Else
                 Return False

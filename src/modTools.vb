@@ -495,9 +495,9 @@ Module modTools
             reg = Registry.CurrentUser.CreateSubKey("Software\NorvoVik\PriveTro")
         End If
         ' Replace https with http (if necessary)
-        strUSN = AddTrailing(Replace(CType(reg.GetValue("Root"), String), "https:", "http:"), "/"c)
+        strUSN = Replace(CType(reg.GetValue("Root"), String), "https:", "http:")
         If Not strUSN Is Nothing Then
-            Return strUSN
+            Return AddTrailing(strUSN, "/"c)
         Else
             Return "http://www.norvovik.com/"
         End If
@@ -1087,7 +1087,7 @@ Module modTools
                         strBrowserRegKey = "Software\Opera Software"
                         strBrowserVersionRegValue = "Last Directory3"
                         reg = Registry.LocalMachine.OpenSubKey(strBrowserRegKey, False)
-                        strBrowserVersion = "10.54"
+                        If Not reg Is Nothing Then strBrowserVersion = "10.54"
                     Else
                         If Not reg Is Nothing Then strBrowserVersion = CType(reg.GetValue(strBrowserVersionRegValue), String)
 
@@ -1162,7 +1162,7 @@ Module modTools
         For Each b In data
             result1.Append(chars1(b Mod (chars1.Length - 1)))
         Next
-        result = Left(result1.ToString, 4) & "-" & Mid(result1.ToString, 4, 4) & "-" & Mid(result1.ToString, 8, 4) & "-" & Mid(result1.ToString, 12, 4) & "-" & Mid(result1.ToString, 16, 4)
+        result = Left(result1.ToString, 4) & "-" & Mid(result1.ToString, 5, 4) & "-" & Mid(result1.ToString, 9, 4) & "-" & Mid(result1.ToString, 13, 4) & "-" & Mid(result1.ToString, 17, 4)
 
         Return result
     End Function

@@ -13,8 +13,17 @@ Partial Public Class ProgramTests
     <Fact>
     Public Sub J20_SettingsKeepOneBrowserAndLocateItsBookmarks()
         Dim frm As frmSettings = OpenSettings()
-        OnUI(Sub() frm.ckbFirefox.Checked = False)
+        ' Without Opera's key in HKLM the browser check turns Opera off, and Firefox is the last browser
+        Registry.LocalMachine.DeleteSubKeyTree("SOFTWARE\Opera Software")
         Dim refused As Func(Of Boolean) = Answer("Browser Select Error")
+        OnUI(Sub() frm.ckbFirefox.Checked = False)
+        Assert.True(refused())
+        Assert.Equal("False", CStr(GetRegistryKey("SyncOpera")))
+        Registry.LocalMachine.CreateSubKey("SOFTWARE\Opera Software")
+        SetRegistryKey("SyncOpera", "True")
+
+        OnUI(Sub() frm.ckbFirefox.Checked = False)
+        refused = Answer("Browser Select Error")
         OnUI(Sub() frm.ckbOpera.Checked = False)
         Assert.True(refused())
         Assert.True(frm.ckbOpera.Checked)
@@ -157,6 +166,8 @@ Partial Public Class ProgramTests
             OnUI(Sub() Check4Updates.Invoke(Nothing, Nothing))
             Assert.True(offered())
             Assert.Equal("the announced update", File.ReadAllText(strSetup))
+            ' found in the program's folder and started (a text file here, that cannot start)
+            Assert.Equal("True", CStr(GetRegistryKey("UpdateInProgress")))
         Finally
             File.Delete(strSetup)
         End Try
@@ -164,6 +175,7 @@ Partial Public Class ProgramTests
 
         Dim objNextStart As IAsyncResult = PopupControl.BeginInvoke(New Func(Of Object)(Function() Check4Updates.Invoke(Nothing, Nothing)))
         Assert.True(Wait.Until(Function() objNextStart.IsCompleted, 5), "the update was offered again")
+        Assert.Equal("", CStr(GetRegistryKey("UpdatePath")))
     End Sub
 
     <Fact>
@@ -174,14 +186,19 @@ Partial Public Class ProgramTests
                                        Language.PriveTroToolbar, Language.SubscribeNow, Language.SocialBookmarks, Language.Help}
             ClickMenu(strItem)
         Next
+        ' No Root stored: the pages open at the default server
+        Dim strRoot As String = CStr(GetRegistryKey("Root"))
+        RegistryDeleteKey("Root")
+        ClickMenu(Language.Help)
+        SetRegistryKey("Root", strRoot)
         LoadPopups()
         ClickMenu(Language.SynchronizationStatus)
         OnUI(Sub() Raise(modMain.frmStatus.llViewAccount, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(modMain.frmStatus.llViewAccount.Links(0))))
         OnUI(Sub() modMain.frmStatus.Button3.PerformClick())
         Dim arrPages() As String = {"bms/searchbm.php", "bms/undelete.php", "bms/duplicate.php", "bms/deadlink.php", "toolbar/index.php", _
                                     "common/presales.php", "search/index.php", "help/reference.html", "common/profile.php"}
-        Assert.True(Wait.Until(Function() Opened.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Length = arrPages.Length, 20))
-        Assert.Equal(arrPages.Select(Function(p) W.Root & "/" & p).OrderBy(Function(s) s), Opened.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).OrderBy(Function(s) s))
+        Assert.True(Wait.Until(Function() Opened.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Length = arrPages.Length + 1, 20))
+        Assert.Equal(arrPages.Select(Function(p) W.Root & "/" & p).Concat({"http://www.norvovik.com/help/reference.html"}).OrderBy(Function(s) s), Opened.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).OrderBy(Function(s) s))
         Assert.True(BookTree.tvPopup.GetNodeCount(True) > 0)
     End Sub
 
