@@ -314,6 +314,7 @@ Partial Public Class frmPopup
                 gstrStatus = My.Resources.Language.PopulatingBookmarkSearchTree & " (" & CStr(sngPercent) & "%)"
                 intCtr += 1
                 If dict.Value Is Nothing Then
+                    strPath = Nothing
                 Else
                     BookmarkNode = CType(dict.Value, BMSBookmark)
                     strName = BookmarkNode.Name
@@ -630,7 +631,7 @@ Partial Public Class frmPopup
         Dim lst As New System.Windows.Forms.ListViewItem(Bookmark(0))
         Dim lstsub1 As System.Windows.Forms.ListViewItem.ListViewSubItem
 
-        lst.Text = Me.Name
+        lst.Text = Bookmark(0)
         Me.LVSearch.Items.Add(lst)
         Dim lstsub2 As New System.Windows.Forms.ListViewItem.ListViewSubItem(lst, Bookmark(1))
         lstsub1 = New System.Windows.Forms.ListViewItem.ListViewSubItem()
@@ -761,15 +762,16 @@ Partial Public Class frmPopup
 
     ''' <summary>
     ''' RemoveSortCode strips the sort prefix from every label in Nodes and all their descendants.
-    ''' Only a first character with code 63743, the value SetSortAsc stores, is recognised. Any
-    ''' other first character is left in place. It returns True unless an exception is rethrown.
+    ''' Only a first character equal to chrSortCode, as SetSortAsc or SetSortDesc set it, is
+    ''' recognised. Any other first character is left in place. It returns True unless an
+    ''' exception is rethrown.
     ''' </summary>
     Public Function RemoveSortCode(ByVal Nodes As System.Windows.Forms.TreeNodeCollection) As Boolean
         Dim item As System.Windows.Forms.TreeNode
 
         Try
             For Each item In Nodes
-                If AscW(item.Text) = 63743 Then
+                If AscW(item.Text) = AscW(chrSortCode) Then
                     item.Text = item.Text.TrimStart(chrSortCode)
                 End If
 
@@ -786,8 +788,8 @@ Partial Public Class frmPopup
 
     ''' <summary>
     ''' AddSortCode puts chrSortCode in front of every bookmark label (nodes with a Tag) whose first
-    ''' character is not code 63743. Folders and roots are never prefixed, so during a sort every
-    ''' bookmark label starts with the same character while folder labels keep their own.
+    ''' character is not chrSortCode already. Folders and roots are never prefixed, so during a sort
+    ''' every bookmark label starts with the same character while folder labels keep their own.
     ''' </summary>
     Public Function AddSortCode(ByVal Nodes As System.Windows.Forms.TreeNodeCollection) As Boolean
         Dim item As System.Windows.Forms.TreeNode
@@ -795,7 +797,7 @@ Partial Public Class frmPopup
         Try
             For Each item In Nodes
                 If Not item.Tag Is Nothing AndAlso (Not item.Text Is Nothing And item.Text.Length >= 1) Then
-                    If AscW(item.Text) <> 63743 Then
+                    If AscW(item.Text) <> AscW(chrSortCode) Then
                         item.Text = CStr(chrSortCode & item.Text)
                     End If
                 End If
@@ -1620,6 +1622,7 @@ Partial Public Class frmPopup
                                 mobBookmarks.Remove(OldEntry)
                                 mobBookmarks(NewEntry) = NewBookmark
                                 e.Node.Tag = NewBookmark
+                                e.Node.Name = NewEntry
                                 e.Node.Text = sNewPath
                                 ' An existing .url file is renamed by copying it and then deleting
                                 ' the original. If the new name already exists, Copy throws, the
@@ -1927,8 +1930,8 @@ Partial Public Class frmPopup
                 If NodeExist(CStr(dict.Key)) Then
                     tmpNode = GetNodeByKey(CStr(dict.Key))
                     ' When the bookmark is its folder's only child, the folder is removed with it;
-                    ' only one level of empty folder is pruned.
-                    If tmpNode.Parent.Nodes.Count > 1 Then
+                    ' only one level of empty folder is pruned, and a root node stays.
+                    If tmpNode.Parent.Nodes.Count > 1 OrElse tmpNode.Parent.Parent Is Nothing Then
                         tmpNode.Remove()
                     Else
                         tmpNode.Parent.Remove()

@@ -76,6 +76,8 @@ Partial Public Class ProgramTests
                  BookTree.tvPopup.SelectedNode.BeginEdit()
                  BookTree.tvPopup.Controls.OfType(Of TextBox)().First().Text = "Added Later"
                  BookTree.tvPopup.SelectedNode.EndEdit(False)
+                 ' The node is found under its new key before the next sync rebuilds the tree
+                 Assert.Equal("Added Later", NodeOf("https://added.example/").Text)
              End Sub)
         Assert.True(Wait.Until(Function() Synced(dtStart), 60))
         Assert.Contains("\News\Added Later", Web.HttpUtility.UrlDecode(File.ReadAllText(Path.Combine(W.Folder, "data.txt"))))
