@@ -420,6 +420,23 @@ Partial Public Class frmSettings
     End Sub
 
 
+    ''' <summary>
+    ''' IE's ProxyServer value is "host:port" for every protocol, or one "protocol=host:port" for
+    ''' each, joined by ";". GetIEProxy gives the "host:port" that Protocol uses, with IE's port 80
+    ''' where the value names none, or ":" when the value names other protocols only.
+    ''' </summary>
+    Private Function GetIEProxy(ByVal strProxy As String, ByVal Protocol As String) As String
+        Dim strServer As String = strProxy
+        If strProxy.Contains("=") Then
+            strServer = ""
+            For Each strEntry As String In strProxy.Split(";"c)
+                If strEntry.StartsWith(Protocol & "=") Then strServer = strEntry.Substring(Protocol.Length + 1)
+            Next
+        End If
+        If Not strServer.Contains(":") Then strServer = strServer & IIf(strServer = "", ":", ":80")
+        Return strServer
+    End Function
+
     Private Sub btnConfigProxy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnConfigProxy.Click
 
         Dim frmProxy As New frmProxy
@@ -504,21 +521,22 @@ Partial Public Class frmSettings
                         Dim delimStr As String = ":"
                         Dim delimiter() As Char = delimStr.ToCharArray()
                         Dim arrProxy As Array
-                        ' The IE ProxyServer value is split on ":"; for example "proxyhost:8080"
-                        ' gives host "proxyhost" and, through Val, port 8080. A value without a
-                        ' colon has no second element, so arrProxy(1) throws. A value with more
-                        ' colons uses only its first two parts.
-                        arrProxy = strProxy.Split(delimiter)
+                        ' Each protocol's "host:port" is split on ":"; for example "proxyhost:8080"
+                        ' gives host "proxyhost" and, through Val, port 8080.
+                        arrProxy = GetIEProxy(strProxy, "http").Split(delimiter)
 
                         SetRegistryKey("HTTPProxy", arrProxy(0))
                         SetRegistryKey("HTTPProxyPort", Val(arrProxy(1)))
 
+                        arrProxy = GetIEProxy(strProxy, "ftp").Split(delimiter)
                         SetRegistryKey("FTPProxy", arrProxy(0))
                         SetRegistryKey("FTPProxyPort", Val(arrProxy(1)))
 
+                        arrProxy = GetIEProxy(strProxy, "socks").Split(delimiter)
                         SetRegistryKey("SOCKSProxy", arrProxy(0))
                         SetRegistryKey("SOCKSProxyPort", Val(arrProxy(1)))
 
+                        arrProxy = GetIEProxy(strProxy, "https").Split(delimiter)
                         SetRegistryKey("SSLProxy", arrProxy(0))
                         SetRegistryKey("SSLProxyPort", Val(arrProxy(1)))
 
@@ -813,8 +831,8 @@ Partial Public Class frmSettings
         If mobBookmarks.Count > 0 Then
             Try
 
-                ' File-system watchers stay stopped during the upload and restart only after the
-                ' post returns. An exception leaves them stopped and goes to the caller.
+                ' File-system watchers stay stopped during the upload and restart once the post
+                ' returns or fails. An exception goes on to the caller.
                 Synchronizer.StopFSWatchers()
 
                 mobNotifyIcon.Text = My.Resources.Language.CleaningServerBookmarks
@@ -830,16 +848,19 @@ Partial Public Class frmSettings
 
                 Synchronizer.DiffBookmarks(TokenState.SERVERSTALE)
 
-                Server.PostBookmarksToServer(True)
-
-                Synchronizer.StartFSWatchers()
-                gstrStatus = My.Resources.Language.LastSynced + " " + Now.ToString
-                gdtLastSync = Now
-                mobNotifyIcon.Icon = GetEmbeddedIcon("PriveTro.SyncIT.ico")
-                mobNotifyIcon.Text = gstrStatus
+                ' A failed post leaves in gstrStatus why it failed.
+                If Server.PostBookmarksToServer(True) Then
+                    gstrStatus = My.Resources.Language.LastSynced + " " + Now.ToString
+                    gdtLastSync = Now
+                End If
+                mobNotifyIcon.Text = Strings.Left(gstrStatus, 63)
 
             Catch ex As Exception
                 Throw ex
+
+            Finally
+                Synchronizer.StartFSWatchers()
+                mobNotifyIcon.Icon = GetEmbeddedIcon("PriveTro.SyncIT.ico")
 
             End Try
 
@@ -1426,7 +1447,7 @@ Partial Public Class frmSettings
 
         If blnFormLoaded Then
             If txtbURI.Text <> "" Then
-                If txtbURI.Text.Substring(0, 4) <> "http" Then
+                If Not txtbURI.Text.StartsWith("http") Then
                     If ckbUseSSL.Checked = True Then
                         SetRegistryKey("Root", "https://" + txtbURI.Text)
                         SetRegistryKey("Server", "https://" + txtbURI.Text)

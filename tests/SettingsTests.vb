@@ -42,10 +42,25 @@ Partial Public Class ProgramTests
                  frm.txtbAddress.Text = "127.0.0.1"
                  frm.txtbPort.Text = "3128"
              End Sub)
+        SetCustomServer(frm, "lan")
+        Assert.Equal("http://lan", CStr(GetRegistryKey("Root")))
         SetCustomServer(frm, strClosed)
         Assert.False(frm.cboServer.Enabled)
         Assert.Equal("http://" & strClosed, CStr(GetRegistryKey("Root")))
         Assert.Equal({"1", "1", "127.0.0.1", "3128"}, {"ProxySettings", "ProxyEnable", "HTTPProxy", "HTTPProxyPort"}.Select(Function(k) CStr(GetRegistryKey(k))))
+        ' The system (IE) proxy without a port, then one for each protocol
+        Dim objIE As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Internet Settings")
+        Dim arrKeys() As String = {"HTTPProxy", "HTTPProxyPort", "SSLProxy", "SSLProxyPort", "FTPProxy", "FTPProxyPort"}
+        objIE.SetValue("ProxyServer", "127.0.0.1")
+        OnUI(Sub() frm.cboProxySettings.SelectedIndex = 3)
+        Assert.Equal({"127.0.0.1", "80", "127.0.0.1", "80", "127.0.0.1", "80"}, arrKeys.Select(Function(k) CStr(GetRegistryKey(k))))
+        objIE.SetValue("ProxyServer", "https=127.0.0.2:3129;http=127.0.0.1:3128")
+        OnUI(Sub()
+                 frm.cboProxySettings.SelectedIndex = 0
+                 frm.cboProxySettings.SelectedIndex = 3
+             End Sub)
+        objIE.DeleteValue("ProxyServer")
+        Assert.Equal({"127.0.0.1", "3128", "127.0.0.2", "3129", "", "0"}, arrKeys.Select(Function(k) CStr(GetRegistryKey(k))))
 
         Dim asked As Func(Of Boolean) = WhenShown(Of frmProxy)(Sub(p)
                                                                     p.txtbProxyUser.Text = "proxyuser"
