@@ -84,18 +84,23 @@ Public Class frmStatus
         Uptime = Now.Subtract(gdtStartTime)
         TimeSinceLastSync = Now.Subtract(gdtLastSync)
         TimeRemaining = AutoSyncInterval.Subtract(TimeSinceLastSync)
+        If TimeRemaining < TimeSpan.Zero Then TimeRemaining = TimeSpan.Zero
         Uptime = Now.Subtract(gdtStartTime)
         If Uptime.Days >= 2 Then
             Me.txtbUptime.Text = Convert.ToString(Uptime.Days) & " days " & Convert.ToString(Uptime.Hours) & " hour(s) " & Convert.ToString(Uptime.Minutes) & " minute(s) " & Convert.ToString(Uptime.Seconds) & " seconds"
-        ElseIf Uptime.Days = 1 And Uptime.Hours >= 2 And Uptime.Minutes >= 2 Then
+        ElseIf Uptime.Days = 1 And Uptime.Hours <> 1 And Uptime.Minutes <> 1 Then
             Me.txtbUptime.Text = Convert.ToString(Uptime.Days) & " day " & Convert.ToString(Uptime.Hours) & " hours " & Convert.ToString(Uptime.Minutes) & " minutes " & Convert.ToString(Uptime.Seconds) & " seconds"
-        ElseIf Uptime.Days = 1 And Uptime.Hours = 1 And Uptime.Minutes >= 2 Then
+        ElseIf Uptime.Days = 1 And Uptime.Hours <> 1 And Uptime.Minutes = 1 Then
+            Me.txtbUptime.Text = Convert.ToString(Uptime.Days) & " day " & Convert.ToString(Uptime.Hours) & " hours " & Convert.ToString(Uptime.Minutes) & " minute " & Convert.ToString(Uptime.Seconds) & " seconds"
+        ElseIf Uptime.Days = 1 And Uptime.Hours = 1 And Uptime.Minutes <> 1 Then
             Me.txtbUptime.Text = Convert.ToString(Uptime.Days) & " day " & Convert.ToString(Uptime.Hours) & " hour " & Convert.ToString(Uptime.Minutes) & " minutes " & Convert.ToString(Uptime.Seconds) & " seconds"
         ElseIf Uptime.Days = 1 And Uptime.Hours = 1 And Uptime.Minutes = 1 Then
             Me.txtbUptime.Text = Convert.ToString(Uptime.Days) & " day " & Convert.ToString(Uptime.Hours) & " hour " & Convert.ToString(Uptime.Minutes) & " minute " & Convert.ToString(Uptime.Seconds) & " seconds"
-        ElseIf Uptime.Days = 0 And Uptime.Hours >= 2 And Uptime.Minutes >= 2 Then
+        ElseIf Uptime.Days = 0 And Uptime.Hours >= 2 And Uptime.Minutes <> 1 Then
             Me.txtbUptime.Text = Convert.ToString(Uptime.Hours) & " hours " & Convert.ToString(Uptime.Minutes) & " minutes " & Convert.ToString(Uptime.Seconds) & " seconds"
-        ElseIf Uptime.Days = 0 And Uptime.Hours = 1 And Uptime.Minutes >= 2 Then
+        ElseIf Uptime.Days = 0 And Uptime.Hours >= 2 And Uptime.Minutes = 1 Then
+            Me.txtbUptime.Text = Convert.ToString(Uptime.Hours) & " hours " & Convert.ToString(Uptime.Minutes) & " minute " & Convert.ToString(Uptime.Seconds) & " seconds"
+        ElseIf Uptime.Days = 0 And Uptime.Hours = 1 And Uptime.Minutes <> 1 Then
             Me.txtbUptime.Text = Convert.ToString(Uptime.Hours) & " hour " & Convert.ToString(Uptime.Minutes) & " minutes " & Convert.ToString(Uptime.Seconds) & " seconds"
         ElseIf Uptime.Days = 0 And Uptime.Hours = 1 And Uptime.Minutes = 1 Then
             Me.txtbUptime.Text = Convert.ToString(Uptime.Hours) & " hour " & Convert.ToString(Uptime.Minutes) & " minute " & Convert.ToString(Uptime.Seconds) & " seconds"

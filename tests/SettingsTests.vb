@@ -128,6 +128,10 @@ Partial Public Class ProgramTests
         Assert.True(Wait.Until(Function() frm.txtbStatusMessage.Text.EndsWith("seconds until next auto-sync"), 10))
         Assert.Equal(Format(gdtStartTime, Globalization.CultureInfo.CurrentCulture.DateTimeFormat.FullDateTimePattern), frm.txtbRunningSince.Text)
         Assert.EndsWith(" seconds", frm.txtbUptime.Text)
+        Dim dtStarted As DateTime = gdtStartTime
+        gdtStartTime = Now.AddDays(-1)
+        Assert.True(Wait.Until(Function() frm.txtbUptime.Text.StartsWith("1 day 0 hours 0 minutes "), 10), frm.txtbUptime.Text)
+        gdtStartTime = dtStarted
         Assert.Equal(gstrStatus, frm.txtbLastSynced.Text)
         Assert.Contains(" " & gintSequenceNumber & " ", frm.lblStatus1.Text)
         Assert.Contains(" " & mobBookmarks.Count & " ", frm.lblStatus2.Text)
