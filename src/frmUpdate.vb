@@ -37,23 +37,25 @@ Public Class frmUpdate
         Dim lsngVersion As Double = larrVersion(larrVersion.Length - 2) + larrVersion(larrVersion.Length - 1) / 10
         lstrFileName = larrVersions(larrVersions.Length - 1)
         Try
-            Dim lobjClient As New System.Net.WebClient
-            If System.IO.File.Exists(Application.StartupPath & "/" & lstrFileName) Then
-                System.IO.File.Delete(Application.StartupPath & "/" & lstrFileName)
-            End If
-            lblDownloading.Text = Language.ContactingServer
-            Me.Refresh()
-            System.Threading.Thread.Sleep(1000)
-            lblDownloading.Text = Language.Downloading
-            Me.Refresh()
-            System.Threading.Thread.Sleep(1000)
-            lobjClient.DownloadFile(lstrURL & "/" & lstrPath, Application.StartupPath & "/" & lstrFileName)
+            Using lobjClient As New System.Net.WebClient
+                If System.IO.File.Exists(Application.StartupPath & "/" & lstrFileName) Then
+                    System.IO.File.Delete(Application.StartupPath & "/" & lstrFileName)
+                End If
+                lblDownloading.Text = Language.ContactingServer
+                Me.Refresh()
+                System.Threading.Thread.Sleep(1000)
+                lblDownloading.Text = Language.Downloading
+                Me.Refresh()
+                System.Threading.Thread.Sleep(1000)
+                lobjClient.DownloadFile(lstrURL & "/" & lstrPath, Application.StartupPath & "/" & lstrFileName)
+            End Using
             lblDownloading.Text = Language.Success
             Me.Refresh()
             System.Threading.Thread.Sleep(1000)
+            gblnUpdateRequested = True
         Catch ex As Exception
+            gblnUpdateRequested = False
         End Try
-        gblnUpdateRequested = True
         Me.Close()
 
     End Sub

@@ -162,6 +162,16 @@ Partial Public Class ProgramTests
         Assert.Equal("3.0.0.12.1", CStr(GetRegistryKey("UpdateVersion")))
         Dim Check4Updates As MethodInfo = GetType(modMain).GetMethod("Check4Updates", BindingFlags.NonPublic Or BindingFlags.Static)
         Dim strSetup As String = Path.Combine(Application.StartupPath, "setup.exe")
+        ' A download from a server out of reach is no update to install
+        Dim objListener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        objListener.Start()
+        SetRegistryKey("Root", "http://127.0.0.1:" & CType(objListener.LocalEndpoint, Net.IPEndPoint).Port)
+        objListener.Stop()
+        Dim failed As Func(Of Boolean) = WhenShown(Of frmUpdate)(Sub(f) f.btnDownload.PerformClick())
+        OnUI(Sub() Check4Updates.Invoke(Nothing, Nothing))
+        SetRegistryKey("Root", W.Root)
+        Assert.True(failed())
+        Assert.False(gblnUpdateRequested)
         Dim offered As Func(Of Boolean) = WhenShown(Of frmUpdate)(Sub(f)
                                                                       f.ckbDontAskAgain.Checked = True
                                                                       f.btnDownload.PerformClick()
