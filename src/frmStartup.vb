@@ -29,8 +29,8 @@ Public Class frmStartup
     Protected Overrides Sub WndProc(ByRef m As Message)
         If (m.Msg = WM_QUERYENDSESSION) Then
 
-            ' During a critical process the result is left unset and a notice explains why
-            ' instead.
+            ' During a critical process the result refuses the shutdown and a notice explains why;
+            ' the base form, which would allow it, does not see this message.
             If gblnInCriticalProcess = False Then
 
                 'Clean up and exit gracefully:
@@ -50,12 +50,15 @@ Public Class frmStartup
             Else
 
                 ShowNotice(My.Resources.Language.ToSafeguardYourBookmarks, 12, AddTrailing(CStr(GetRegistryKey("Root")), "/"c) & "help/faq.html#appclosing", "")
+                m.Result = IntPtr.Zero
+                Exit Sub
 
             End If
 
-        ElseIf (m.Msg = WM_ENDSESSION) Then
+        ElseIf (m.Msg = WM_ENDSESSION) AndAlso m.WParam <> IntPtr.Zero Then
             m.Result = New System.IntPtr(1)
-            ' WM_ENDSESSION means the session is ending, so the form is disposed.
+            ' WM_ENDSESSION with a non-zero wParam means the session is ending, so the form is
+            ' disposed; with zero the shutdown was cancelled and the program goes on.
             Dispose()
 
         ElseIf (m.Msg = ENDSESSION_LOGOFF) Then
@@ -65,7 +68,7 @@ Public Class frmStartup
 
 
 
-        ' Every message, including those handled above, is still passed to the base form.
+        ' Every message but a refused WM_QUERYENDSESSION is still passed to the base form.
         MyBase.WndProc(m)
     End Sub
 End Class
