@@ -40,7 +40,8 @@ Public Class BMSContextMenu
             Next
             InSubscriptions = False
             mMenuItem = New BMSMenuItem("PriveTro Website")
-            mMenuItem.URL = "http://" & DeleteTrailing(CStr(GetRegistryKey("Root")).Substring(CStr(GetRegistryKey("Root")).IndexOf("www")), CChar("/"))
+            mMenuItem.URL = DeleteTrailing(CStr(GetRegistryKey("Root")), CChar("/"))
+            If mMenuItem.URL.IndexOf("www") > -1 Then mMenuItem.URL = "http://" & mMenuItem.URL.Substring(mMenuItem.URL.IndexOf("www"))
             Dim strIconPath As String = AddTrailing(Environment.CurrentDirectory, CType("\", Char)) & "Icons\" & DeleteTrailing(GetServerRoot(mMenuItem.URL), CType("/", Char)) & ".ico"
             If System.IO.File.Exists(strIconPath) Then
                 Try
@@ -184,7 +185,7 @@ Public Class BMSContextMenu
         End Try
     End Function
     Public Shared Function ImageToIcon(ByVal value As System.Drawing.Image) As System.Drawing.Icon
-        Return CType(CObj(value), Icon)
+        Return Icon.FromHandle(New Bitmap(value).GetHicon())
     End Function
     Protected Overrides Sub OnPopup(ByVal e As EventArgs)
         'free up memory

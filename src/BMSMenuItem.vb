@@ -200,12 +200,16 @@ Public Class BMSMenuItem
                     rIcon.Width = ICONSIZE16
                     Dim mLoc As Point = New Point(CType(e.Bounds.Left, System.Int32), CType(e.Bounds.Top + 2, System.Int32))
                     rIcon.Location = mLoc
-                    g.DrawIcon(New Icon(LI.Icon, ICONSIZE16, ICONSIZE16), rIcon)
+                    Using objIcon As New Icon(LI.Icon, ICONSIZE16, ICONSIZE16)
+                        g.DrawIcon(objIcon, rIcon)
+                    End Using
                     isBanner = False
                 End If
             Else
                 If LI.IsSeperator = True Then
-                    g.DrawLine(New Pen(Color.DarkGray, 1), e.Bounds.Left + 3, e.Bounds.Top + 6, e.Bounds.Right - 3, e.Bounds.Top + 6)
+                    Using objPen As New Pen(Color.DarkGray, 1)
+                        g.DrawLine(objPen, e.Bounds.Left + 3, e.Bounds.Top + 6, e.Bounds.Right - 3, e.Bounds.Top + 6)
+                    End Using
                     isBanner = True
                 End If
             End If
@@ -213,9 +217,12 @@ Public Class BMSMenuItem
                 'Draw the string
                 If LI.MenuItem.Enabled = True Then
                     Dim xy_PointF As New PointF(LI.TextLeft, e.Bounds.Top + ((e.Bounds.Height - fontsize.Height) / 2))
-                    g.DrawString(LI.MenuItem.Text, LI.Font, New SolidBrush(LI.TextColor), xy_PointF)
+                    Using objBrush As New SolidBrush(LI.TextColor)
+                        g.DrawString(LI.MenuItem.Text, LI.Font, objBrush, xy_PointF)
+                    End Using
                 End If
             End If
+            f.Dispose()
         Catch ex As Exception
             Throw ex
         End Try
@@ -230,6 +237,7 @@ Public Class BMSMenuItem
             LI.Font = f
 
             DoMeasure(LI, e)
+            f.Dispose()
 
         Catch ex As Exception
             Throw ex

@@ -15,16 +15,16 @@ Public Class frmProperties
         If Me.Left < SystemInformation.WorkingArea.Left Then
             Me.Left = SystemInformation.WorkingArea.Left
         End If
-        If Me.Left + Me.Width > SystemInformation.WorkingArea.Width Then
-            Me.Left = SystemInformation.WorkingArea.Width - Me.Width
+        If Me.Left + Me.Width > SystemInformation.WorkingArea.Right Then
+            Me.Left = SystemInformation.WorkingArea.Right - Me.Width
         End If
 
         If Me.Top < SystemInformation.WorkingArea.Top Then
             Me.Top = SystemInformation.WorkingArea.Top
         End If
 
-        If Me.Top + Me.Height > SystemInformation.WorkingArea.Height Then
-            Me.Top = SystemInformation.WorkingArea.Height - Me.Height
+        If Me.Top + Me.Height > SystemInformation.WorkingArea.Bottom Then
+            Me.Top = SystemInformation.WorkingArea.Bottom - Me.Height
         End If
 
         SetWorkingMemory(glngMaxMemory, glngMinMemory)
