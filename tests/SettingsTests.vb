@@ -51,10 +51,25 @@ Partial Public Class ProgramTests
                  frm.txtbAddress.Text = "127.0.0.1"
                  frm.txtbPort.Text = "3128"
              End Sub)
+        SetCustomServer(frm, "lan")
+        Assert.Equal("http://lan", CStr(GetRegistryKey("Root")))
         SetCustomServer(frm, strClosed)
         Assert.False(frm.cboServer.Enabled)
         Assert.Equal("http://" & strClosed, CStr(GetRegistryKey("Root")))
         Assert.Equal({"1", "1", "127.0.0.1", "3128"}, {"ProxySettings", "ProxyEnable", "HTTPProxy", "HTTPProxyPort"}.Select(Function(k) CStr(GetRegistryKey(k))))
+        ' The system (IE) proxy without a port, then one for each protocol
+        Dim objIE As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Internet Settings")
+        Dim arrKeys() As String = {"HTTPProxy", "HTTPProxyPort", "SSLProxy", "SSLProxyPort", "FTPProxy", "FTPProxyPort"}
+        objIE.SetValue("ProxyServer", "127.0.0.1")
+        OnUI(Sub() frm.cboProxySettings.SelectedIndex = 3)
+        Assert.Equal({"127.0.0.1", "80", "127.0.0.1", "80", "127.0.0.1", "80"}, arrKeys.Select(Function(k) CStr(GetRegistryKey(k))))
+        objIE.SetValue("ProxyServer", "https=127.0.0.2:3129;http=127.0.0.1:3128")
+        OnUI(Sub()
+                 frm.cboProxySettings.SelectedIndex = 0
+                 frm.cboProxySettings.SelectedIndex = 3
+             End Sub)
+        objIE.DeleteValue("ProxyServer")
+        Assert.Equal({"127.0.0.1", "3128", "127.0.0.2", "3129", "", "0"}, arrKeys.Select(Function(k) CStr(GetRegistryKey(k))))
 
         Dim asked As Func(Of Boolean) = WhenShown(Of frmProxy)(Sub(p)
                                                                     p.txtbProxyUser.Text = "proxyuser"
@@ -128,6 +143,10 @@ Partial Public Class ProgramTests
         Assert.True(Wait.Until(Function() frm.txtbStatusMessage.Text.EndsWith("seconds until next auto-sync"), 10))
         Assert.Equal(Format(gdtStartTime, Globalization.CultureInfo.CurrentCulture.DateTimeFormat.FullDateTimePattern), frm.txtbRunningSince.Text)
         Assert.EndsWith(" seconds", frm.txtbUptime.Text)
+        Dim dtStarted As DateTime = gdtStartTime
+        gdtStartTime = Now.AddDays(-1)
+        Assert.True(Wait.Until(Function() frm.txtbUptime.Text.StartsWith("1 day 0 hours 0 minutes "), 10), frm.txtbUptime.Text)
+        gdtStartTime = dtStarted
         Assert.Equal(gstrStatus, frm.txtbLastSynced.Text)
         Assert.Contains(" " & gintSequenceNumber & " ", frm.lblStatus1.Text)
         Assert.Contains(" " & mobBookmarks.Count & " ", frm.lblStatus2.Text)
@@ -158,6 +177,16 @@ Partial Public Class ProgramTests
         Assert.Equal("3.0.0.12.1", CStr(GetRegistryKey("UpdateVersion")))
         Dim Check4Updates As MethodInfo = GetType(modMain).GetMethod("Check4Updates", BindingFlags.NonPublic Or BindingFlags.Static)
         Dim strSetup As String = Path.Combine(Application.StartupPath, "setup.exe")
+        ' A download from a server out of reach is no update to install
+        Dim objListener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        objListener.Start()
+        SetRegistryKey("Root", "http://127.0.0.1:" & CType(objListener.LocalEndpoint, Net.IPEndPoint).Port)
+        objListener.Stop()
+        Dim failed As Func(Of Boolean) = WhenShown(Of frmUpdate)(Sub(f) f.btnDownload.PerformClick())
+        OnUI(Sub() Check4Updates.Invoke(Nothing, Nothing))
+        SetRegistryKey("Root", W.Root)
+        Assert.True(failed())
+        Assert.False(gblnUpdateRequested)
         Dim offered As Func(Of Boolean) = WhenShown(Of frmUpdate)(Sub(f)
                                                                       f.ckbDontAskAgain.Checked = True
                                                                       f.btnDownload.PerformClick()
