@@ -1171,13 +1171,13 @@ End Sub
         Else
             dblServerVer = arrCurrVersion(arrCurrVersion.Length - 2) + (arrCurrVersion(arrCurrVersion.Length - 1) / 10)
         End If
-        strSetupFile = arrInstallPath(arrInstallPath.Length - 1)
+        strSetupFile = Application.StartupPath & "/" & arrInstallPath(arrInstallPath.Length - 1)
         If (strInstallPath <> "") And (((arrCurrVersion(0) > gintAppMajor) Or (arrCurrVersion(1) > gintAppMinor) Or (arrCurrVersion(2) > gintAppRevision) Or (dblServerVer > gintAppBuild))) And Not chkIgnore = CheckState.Checked Then
             Call frmUpdate.ShowDialog()
             If gblnUpdateRequested Then
-                If System.IO.File.Exists(Application.StartupPath & "/" & strSetupFile) Then
+                If System.IO.File.Exists(strSetupFile) Then
                     Call SetRegistryKey("UpdateInProgress", "True")
-                    Dim psiSetup As New ProcessStartInfo(Application.StartupPath & "/" & strSetupFile, "/SILENT /NOCANCEL /NORESTART /LANG=" & Left(CType(GetRegistryKey("Language"), String), 2))
+                    Dim psiSetup As New ProcessStartInfo(strSetupFile, "/SILENT /NOCANCEL /NORESTART /LANG=" & Left(CType(GetRegistryKey("Language"), String), 2))
                     psiSetup.WindowStyle = ProcessWindowStyle.Minimized
                     Try
                         Process.Start(psiSetup)
@@ -1196,8 +1196,8 @@ End Sub
                 RegistryDeleteKey("UpdatePath")
                 RegistryDeleteKey("UpdateVersion")
                 Try
-                    If System.IO.File.Exists(Application.StartupPath & "/" & strSetupFile) Then
-                        System.IO.File.Delete(Application.StartupPath & "/" & strSetupFile)
+                    If System.IO.File.Exists(strSetupFile) Then
+                        System.IO.File.Delete(strSetupFile)
                         Return False
                     End If
                 Catch Ex As Exception
