@@ -20,7 +20,7 @@ Partial Public Class ProgramTests
     End Function
 
     <Fact>
-    Public Sub J01_StartShowsTrayIconMenuAndWizard()
+    Public Sub Step01_StartShowsTrayIconMenuAndWizard()
         Assert.NotNull(mobNotifyIcon.Icon)
         Dim lstItems As New List(Of String)
         For Each objItem As MenuItem In mobContextMenu.MenuItems
@@ -35,7 +35,7 @@ Partial Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J02_EmptyEmailAndWrongPasswordAreRefusedOnTheLoginPage()
+    Public Sub Step02_EmptyEmailAndWrongPasswordAreRefusedOnTheLoginPage()
         OnUI(Sub() Wizard.frmStateIntro.btnNext.PerformClick())
         OnUI(Sub()
                  Wizard.frmStateLogin.txtbPassword.Text = TestWorld.Password
@@ -55,7 +55,7 @@ Partial Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J03_LoginRunsTheFirstSyncOfBothBrowsers()
+    Public Sub Step03_LoginRunsTheFirstSyncOfBothBrowsers()
         Dim dtStart As DateTime = Now
         OnUI(Sub()
                  Wizard.ShowLogin()
@@ -71,7 +71,7 @@ Partial Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J04_SynchronizeNowSendsAnAddAndADelete()
+    Public Sub Step04_SynchronizeNowSendsAnAddAndADelete()
         Dim dtStart As DateTime = Now
         W.WriteFirefox(New String() {"Linux|https://kernel.org/", "News\Daily|https://news.example/", "News\Added|https://added.example/", "Opera Home|https://opera.example/"})
         W.WriteOpera(New String() {"Opera Home|https://opera.example/", "Linux|https://kernel.org/"})
@@ -94,7 +94,7 @@ Partial Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J99_ExitEndsTheProgram()
+    Public Sub Step99_ExitEndsTheProgram()
         Assert.True(Wait.Until(Function() Not gblnNoticeShowing AndAlso gintState = State.IDLE, 30))
         AnswerNextDialog("OK")
         OnUI(Sub() mobContextMenu.MenuItems(mobContextMenu.MenuItems.Count - 1).PerformClick())

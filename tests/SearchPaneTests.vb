@@ -43,7 +43,7 @@ Partial Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J10_SearchPaneFindsTitlesAndURLsOpensAndLocates()
+    Public Sub Step10_SearchPaneFindsTitlesAndURLsOpensAndLocates()
         RegisterBrowser()
 
         OnUI(Sub() mobContextMenu.MenuItems(MenuItems.Search).PerformClick())
@@ -69,7 +69,7 @@ Partial Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J11_RenameAndDeleteInThePaneReachServerAndBrowsers()
+    Public Sub Step11_RenameAndDeleteInThePaneReachServerAndBrowsers()
         Dim dtStart As DateTime = Now
         OnUI(Sub()
                  BookTree.tvPopup.SelectedNode = NodeOf("https://added.example/")
@@ -98,7 +98,7 @@ Partial Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J12_BookmarkMenuOnALeftClickOpensTheURL()
+    Public Sub Step12_BookmarkMenuOnALeftClickOpensTheURL()
         Dim objIconWindow As Control = CType(GetType(NotifyIcon).GetField("window", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(mobNotifyIcon), Control)
         Dim LeftMouseUpAt As Action(Of System.Drawing.Point) = Sub(ptOnIcon)
                                                     OnUI(Sub() Cursor.Position = objIconWindow.PointToScreen(ptOnIcon))
@@ -141,7 +141,7 @@ Partial Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J13_NoticeShowsTitleTextAndLinkForItsTimeThenCloses()
+    Public Sub Step13_NoticeShowsTitleTextAndLinkForItsTimeThenCloses()
         Assert.True(Wait.Until(Function() Not gblnNoticeShowing, 20))
         Dim dtStart As DateTime = Now
         ShowNotice("Bookmarks checked", 5, W.Root & "/help/faq.html", "Checked")
@@ -162,7 +162,7 @@ Partial Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J14_BackupReadBackByRestoreGivesTheSameBookmarks()
+    Public Sub Step14_BackupReadBackByRestoreGivesTheSameBookmarks()
         Dim strFile As String = Path.Combine(W.Folder, "backup.html")
         Dim arrURLs() As String = W.ServerURLs().OrderBy(Function(s) s).ToArray()
         AnswerNextDialog("Save", strFile)

@@ -11,7 +11,7 @@ Imports PriveTro.My.Resources
 Partial Public Class ProgramTests
 
     <Fact>
-    Public Sub J20_SettingsKeepOneBrowserAndLocateItsBookmarks()
+    Public Sub Step20_SettingsKeepOneBrowserAndLocateItsBookmarks()
         Dim frm As frmSettings = OpenSettings()
         ' Without Opera's key in HKLM the browser check turns Opera off, and Firefox is the last browser
         Registry.LocalMachine.DeleteSubKeyTree("SOFTWARE\Opera Software")
@@ -39,7 +39,7 @@ Partial Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J21_SettingsProxyCustomServerAndTestConnection()
+    Public Sub Step21_SettingsProxyCustomServerAndTestConnection()
         Dim objListener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         objListener.Start()
         Dim strClosed As String = "127.0.0.1:" & CType(objListener.LocalEndpoint, Net.IPEndPoint).Port & "/www"
@@ -101,7 +101,7 @@ Partial Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J22_SettingsIntervalOptionsDisplayAndLanguage()
+    Public Sub Step22_SettingsIntervalOptionsDisplayAndLanguage()
         Dim strLanguage As String = CStr(GetRegistryKey("Language"))
         Dim objFirst As MenuItem = PopupMenu.MenuItems(0)
         Dim frm As frmSettings = OpenSettings()
@@ -133,7 +133,7 @@ Partial Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J23_StatusShowsUptimeSyncsCountsAndTheNextAutoSync()
+    Public Sub Step23_StatusShowsUptimeSyncsCountsAndTheNextAutoSync()
         Dim asked As Func(Of Boolean) = Answer(Language.AutomaticSynchronization)
         ClickMenu(Language.AutomaticSynchronization)
         Assert.True(asked())
@@ -161,7 +161,7 @@ Partial Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J24_AboutShowsVersionAndSerialNumber()
+    Public Sub Step24_AboutShowsVersionAndSerialNumber()
         ClickMenu(Language.AboutPriveTro)
         Dim frm As frmAbout = Application.OpenForms.OfType(Of frmAbout)().First()
         Assert.Equal("3.0", frm.txtbClientVersion.Text)
@@ -172,7 +172,7 @@ Partial Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J25_UpdateAnnouncedByTheServerIsDownloadedAndNotAskedAgain()
+    Public Sub Step25_UpdateAnnouncedByTheServerIsDownloadedAndNotAskedAgain()
         Assert.Equal("setup.exe", CStr(GetRegistryKey("UpdatePath")))
         Assert.Equal("3.0.0.12.1", CStr(GetRegistryKey("UpdateVersion")))
         Dim Check4Updates As MethodInfo = GetType(modMain).GetMethod("Check4Updates", BindingFlags.NonPublic Or BindingFlags.Static)
@@ -208,7 +208,7 @@ Partial Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J26_WebPagesOpenInTheRegisteredBrowser()
+    Public Sub Step26_WebPagesOpenInTheRegisteredBrowser()
         RegisterBrowser()
         OnUI(Sub() BookTree.tvPopup.Nodes.Clear())
         For Each strItem As String In {Language.SearchFavorites, Language.RestoreDeletedLinks, Language.FindDuplicateLinks, Language.FindDeadLinks, _
@@ -232,7 +232,7 @@ Partial Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J27_HideNotifyIconHidesAndShowsTheIcon()
+    Public Sub Step27_HideNotifyIconHidesAndShowsTheIcon()
         Dim asked As Func(Of Boolean) = Answer("Hide Tray Icon")
         ClickMenu(Language.HideNotifyIcon)
         Assert.True(asked())
@@ -246,15 +246,15 @@ Partial Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J28_WarningWithErrorReportsOnReachesTheServer()
+    Public Sub Step28_WarningWithErrorReportsOnReachesTheServer()
         Dim frm As frmSettings = OpenSettings()
         OnUI(Sub() frm.ckbErrorReporting.Checked = True)
         CloseSettings(frm)
-        LogIT("J28 test warning", EventLogEntryType.Warning)
+        LogIT("Test warning", EventLogEntryType.Warning)
         Dim strReport As String = File.ReadAllText(Path.Combine(W.Folder, "errorlog.txt"))
         Assert.Contains("Email: " & TestWorld.Email & vbCrLf, strReport)
         Assert.Contains("SN: " & CStr(GetRegistryKey("SN")) & vbCrLf & "LTU", strReport)
-        Assert.Contains("ETYPE: Warning" & vbCrLf & "ETEXT: J28 test warning" & vbCrLf, strReport)
+        Assert.Contains("ETYPE: Warning" & vbCrLf & "ETEXT: Test warning" & vbCrLf, strReport)
         frm = OpenSettings()
         OnUI(Sub() frm.ckbErrorReporting.Checked = False)
         CloseSettings(frm)

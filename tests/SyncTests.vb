@@ -2,7 +2,7 @@ Imports PriveTro
 
 Partial Public Class ProgramTests
     <Fact>
-    Public Sub J05_AutomaticSyncStartsOnABookmarkFileChange()
+    Public Sub Step05_AutomaticSyncStartsOnABookmarkFileChange()
         AnswerNextDialog("OK")
         OnUI(Sub() mobContextMenu.MenuItems(MenuItems.AutoSync).PerformClick())
         Assert.True(Wait.Until(Function() gblnAutoSyncSelected AndAlso gintState = State.IDLE, 10))
@@ -16,7 +16,7 @@ Partial Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J06_AnotherRequestReceivesTheStoredSet()
+    Public Sub Step06_AnotherRequestReceivesTheStoredSet()
         Dim blnParsed As Boolean
         ' A message with four fields shows, and the parse goes on to the end
         AnswerNextDialog("OK")
@@ -28,14 +28,14 @@ Partial Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub J07_ErrorReportIsStoredByTheServer()
+    Public Sub Step07_ErrorReportIsStoredByTheServer()
         Server.PostErrorLog("Warning", "disk full")
         Dim strLog As String = Path.Combine(W.Folder, "errorlog.txt")
         Assert.True(Wait.Until(Function() File.ReadAllText(strLog).Contains("disk full"), 10))
     End Sub
 
     <Fact>
-    Public Sub J15_ChangesWhileFirefoxRunsAreBankedAndReachItsFileAfterwards()
+    Public Sub Step15_ChangesWhileFirefoxRunsAreBankedAndReachItsFileAfterwards()
         Dim strBank As String = Path.Combine(W.Folder, "ff", TestWorld.Email & ".bmsadd.xml")
         File.WriteAllText(Path.Combine(W.Folder, "ff", "prefs.js"), "user_pref(""browser.places.importBookmarksHTML"", false);" & vbLf)
         Dim strFirefox As String = Path.Combine(W.Folder, "firefox")
