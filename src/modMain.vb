@@ -321,11 +321,11 @@ End Sub
     Private Sub mobContextMenu_Popup(ByVal sender As Object, ByVal e As EventArgs) Handles mobContextMenu.Popup
         gblnContextMenuShowing = True
         If gintState <> State.IDLE Then
-            mobContextMenu.MenuItems(MenuItems.TellAFriend - 6).MenuItems(SubMenuItems.Backup).Enabled = False
-            mobContextMenu.MenuItems(MenuItems.TellAFriend - 6).MenuItems(SubMenuItems.Restore).Enabled = False
+            mobContextMenu.MenuItems(MenuItems.Tools).MenuItems(SubMenuItems.Backup).Enabled = False
+            mobContextMenu.MenuItems(MenuItems.Tools).MenuItems(SubMenuItems.Restore).Enabled = False
         Else
-            mobContextMenu.MenuItems(MenuItems.TellAFriend - 6).MenuItems(SubMenuItems.Backup).Enabled = True
-            mobContextMenu.MenuItems(MenuItems.TellAFriend - 6).MenuItems(SubMenuItems.Restore).Enabled = True
+            mobContextMenu.MenuItems(MenuItems.Tools).MenuItems(SubMenuItems.Backup).Enabled = True
+            mobContextMenu.MenuItems(MenuItems.Tools).MenuItems(SubMenuItems.Restore).Enabled = True
         End If
     End Sub
 

@@ -205,7 +205,7 @@ Partial Module modMain
         End If
         Dim objAdd As New Hashtable, objDelete As New Hashtable
         Dim arrSets() As Hashtable = {Nothing, mobIEBrowser.Bookmarks, mobFFBrowser.Bookmarks, mobNSBrowser.Bookmarks, mobMZBrowser.Bookmarks, mobOPBrowser.Bookmarks}
-        For intBrowser As Int32 = 1 To 5
+        For intBrowser As Int32 = BrowserType.IE To BrowserType.Opera
             If garrSyncBrowser(intBrowser) Then
                 Synchronizer.CopyTo(mobMasterCopy, mobBookmarks)
                 Synchronizer.DiffBookmarkSets(arrSets(intBrowser), TokenState.MASTERSTALE)

@@ -981,13 +981,13 @@ Module modTools
 
             Action = reg.GetValue("DefaultMergeAction")
             Select Case Action
-                Case 0
+                Case DefaultMergeAction.AlwaysAsk
                     Return ""
-                Case 1
+                Case DefaultMergeAction.AlwaysMergeBookmarks
                     Return "Merge"
-                Case 2
+                Case DefaultMergeAction.PreferServerBookmarks
                     Return "OWLocal"
-                Case 3
+                Case DefaultMergeAction.PreferLocalBookmarks
                     Return "OWServer"
                 Case Else
                     Return ""
