@@ -669,7 +669,7 @@ Public Class BMSSynchronizer
                             ' Regex.Replace rewrites every occurrence of this character, not just
                             ' the first. Example: with replacement text r, "a:b:c" becomes
                             ' "arbrc".
-                            Bookmark.Name = Regex.Replace(Bookmark.Name, pattern, CStr(gintReplacementCharacter))
+                            Bookmark.Name = Regex.Replace(Bookmark.Name, pattern, CStr(gchrReplacementCharacter))
                         End If
                     Next
 

@@ -47,7 +47,7 @@ Partial Module modMain
     Public gintSequenceNumber As Int64
     Public gblnDebug As Boolean
     Public gdtLastSync As DateTime
-    Public gintReplacementCharacter As Char
+    Public gchrReplacementCharacter As Char
     Public gdtStartTime As DateTime = DateTime.Now
     Public gchrSortPrefix As Char
     Public gintDefaultBrowser As Int32
@@ -212,7 +212,7 @@ Public Sub Main()
         End If
 
 
-        gintReplacementCharacter = " "c
+        gchrReplacementCharacter = " "c
         mobNotifyIcon = New NotifyIcon
         mobNotifyIcon.Visible = False
         mobNotifyIcon.Icon = GetEmbeddedIcon("PriveTro.SyncStale.ico")
@@ -355,7 +355,7 @@ End Sub
     End Sub
 
     Private Sub mobNotifyIcon_Click(ByVal sender As Object, ByVal e As EventArgs)
-        Dim sngTargetHorizontal, sngTargetVertical As Int32
+        Dim intTargetHorizontal, intTargetVertical As Int32
         Try
             If Not mobNotifyIcon.ContextMenu Is Nothing Then
                 If gblnContextMenuShowing = False Then
@@ -375,10 +375,10 @@ End Sub
                         End If
                     Else
                         If gblnInCriticalProcess = False Then
-                            sngTargetHorizontal = Cursor.Position.X - 3
-                            sngTargetVertical = Cursor.Position.Y - 28
-                            If sngTargetHorizontal < 0 Then sngTargetHorizontal = 0
-                            If sngTargetVertical < 0 Then sngTargetVertical = 0
+                            intTargetHorizontal = Cursor.Position.X - 3
+                            intTargetVertical = Cursor.Position.Y - 28
+                            If intTargetHorizontal < 0 Then intTargetHorizontal = 0
+                            If intTargetVertical < 0 Then intTargetVertical = 0
                             If Not PopupControl Is Nothing Then
                                 mobNotifyIcon.ContextMenu = PopupMenu
 
