@@ -157,8 +157,8 @@ Module modTools
             SetRegistryKey("Subscription", "")
 
             If String.Compare(CStr(GetRegistryKey("Language")), "") = 0 Then
-                SetUICulture(Globalization.CultureInfo.CurrentCulture.Name.ToString)
-                SetRegistryKey("Language", Globalization.CultureInfo.CurrentCulture.Name.ToString)
+                SetUICulture(Globalization.CultureInfo.CurrentCulture.Name)
+                SetRegistryKey("Language", Globalization.CultureInfo.CurrentCulture.Name)
             Else
                 SetUICulture(CStr(GetRegistryKey("Language")))
             End If
@@ -475,15 +475,14 @@ Module modTools
     End Function
 
     Friend Function GetRoot() As String
-        Dim reg, regSN As RegistryKey, strUSN As String
+        Dim reg, regSN As RegistryKey
 
         reg = Registry.CurrentUser.OpenSubKey("Software\NorvoVik\PriveTro", True)
         If (reg Is Nothing) Then
             reg = Registry.CurrentUser.CreateSubKey("Software\NorvoVik\PriveTro")
         End If
-        strUSN = AddTrailing(CType(reg.GetValue("Root"), String), "/"c)
 
-        Return strUSN
+        Return AddTrailing(CType(reg.GetValue("Root"), String), "/"c)
 
     End Function
 
@@ -507,16 +506,15 @@ Module modTools
     Friend Function SetRoot(ByVal Server As String) As Boolean
 
 
-        Dim reg, regSN As RegistryKey, intSN As String, strSN As String
+        Dim reg, regSN As RegistryKey, strSN As String
 
 
-        intSN = Server
         Try
             reg = Registry.CurrentUser.OpenSubKey("Software\NorvoVik\PriveTro", True)
             If (reg Is Nothing) Then
                 reg = Registry.CurrentUser.CreateSubKey("Software\NorvoVik\PriveTro")
             End If
-            reg.SetValue("Root", intSN)
+            reg.SetValue("Root", Server)
             Return True
         Catch ex As Exception
             Throw ex
@@ -773,7 +771,7 @@ Module modTools
     End Function
 
     Friend Function GetPopupForeColor() As System.Drawing.Color
-        Dim reg, regSN As RegistryKey, strSN As String, intSN As System.Drawing.Color
+        Dim reg, regSN As RegistryKey, strSN As String
         strSN = ""
 
         Try
@@ -784,8 +782,7 @@ Module modTools
             strSN = CType(reg.GetValue("Popup ForeColor"), String)
             If strSN Is Nothing Then strSN = "WindowText"
 
-            intSN = Drawing.Color.FromName(strSN)
-            Return intSN
+            Return Drawing.Color.FromName(strSN)
         Catch
 
         End Try
@@ -805,7 +802,7 @@ Module modTools
             End If
 
             If String.Compare(CType(GetRegistryKey("ErrorLog"), String), "True") = 0 AndAlso String.Compare(CType(GetRegistryKey("SendErrorReports"), String), "True") = 0 AndAlso (logtype = EventLogEntryType.Error Or logtype = EventLogEntryType.Warning) Then
-                Server.PostErrorLog(logtype.ToString, strErrMsg.ToString)
+                Server.PostErrorLog(logtype.ToString, strErrMsg)
             End If
         Catch ex As Exception
             Dim w32ex As System.ComponentModel.Win32Exception = TryCast(ex, System.ComponentModel.Win32Exception)
