@@ -835,9 +835,9 @@ End Sub
 
     Private Sub ShowNotice_Raised(ByVal Message As String) Handles Synchronizer.ShowNotice
         Try
-            Dim nType As New BMSNotification
-            nType.Message = Message
-            nType.ShowNotice()
+            Dim objNotice As New BMSNotification
+            objNotice.Message = Message
+            objNotice.ShowNotice()
             gintState = State.SYNC
         Catch Ex As Exception
             Throw Ex
@@ -859,12 +859,12 @@ End Sub
     Friend Sub ShowNotice(ByVal Message As String, ByVal DisplayTime As Int32, Optional ByVal URL As String = "http://www.norvovik.com", Optional Title As String = "")
         Try
             If Title = "" Then Title = My.Resources.Language.PriveTroNotice
-            Dim nType As New BMSNotification
-            nType.Message = Message
-            nType.DisplayTime = DisplayTime
-            nType.URL = URL
-            nType.Title = Title
-            nType.ShowNotice()
+            Dim objNotice As New BMSNotification
+            objNotice.Message = Message
+            objNotice.DisplayTime = DisplayTime
+            objNotice.URL = URL
+            objNotice.Title = Title
+            objNotice.ShowNotice()
         Catch Ex As Exception
             Throw Ex
         End Try

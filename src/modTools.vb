@@ -7,7 +7,7 @@ Module modTools
     Friend Function OpenDocument(ByVal DocName As String) As Boolean
 
         Dim proc As New Process
-        Dim sb As New ProcessStartInfo
+        Dim psi As New ProcessStartInfo
 
         Dim regKey As RegistryKey
         Dim strDefault As String
@@ -19,11 +19,11 @@ Module modTools
                 strDefault = regKey.GetValue("command", "iexplore.exe")
                 If strDefault <> "" Then
 
-                    sb.CreateNoWindow = True
-                    sb.UseShellExecute = True
-                    sb.FileName = GetDefaultBrowser()
-                    sb.Arguments = Trim(DocName)
-                    proc.StartInfo = sb
+                    psi.CreateNoWindow = True
+                    psi.UseShellExecute = True
+                    psi.FileName = GetDefaultBrowser()
+                    psi.Arguments = Trim(DocName)
+                    proc.StartInfo = psi
                     proc.Start()
                 End If
             End If
@@ -36,15 +36,15 @@ Module modTools
     Public Function OpenFolder(ByVal DocName As String) As Boolean
 
         Dim proc As New Process
-        Dim sb As New ProcessStartInfo
+        Dim psi As New ProcessStartInfo
 
         Try
-            sb.CreateNoWindow = True
-            sb.UseShellExecute = True
-            sb.FileName = "explorer.exe"
+            psi.CreateNoWindow = True
+            psi.UseShellExecute = True
+            psi.FileName = "explorer.exe"
 
-            sb.Arguments = Trim(DocName)
-            proc.StartInfo = sb
+            psi.Arguments = Trim(DocName)
+            proc.StartInfo = psi
             proc.Start()
         Catch ex As Exception
             Throw ex
@@ -847,22 +847,22 @@ Module modTools
     End Function
 
     Friend Function GetBrowserFlag(ByVal Browser As Integer) As CheckState
-        Dim reg As RegistryKey, strX As String
-        strX = ""
+        Dim reg As RegistryKey, strBrowser As String
+        strBrowser = ""
 
         Select Case Browser
             Case BrowserType.IE
-                strX = "IE"
+                strBrowser = "IE"
             Case BrowserType.Firefox
-                strX = "Firefox"
+                strBrowser = "Firefox"
             Case BrowserType.AOL
-                strX = "AOL"
+                strBrowser = "AOL"
             Case BrowserType.Mozilla
-                strX = "Mozilla"
+                strBrowser = "Mozilla"
             Case BrowserType.Netscape
-                strX = "Netscape"
+                strBrowser = "Netscape"
             Case BrowserType.Opera
-                strX = "Opera"
+                strBrowser = "Opera"
         End Select
 
         Try
@@ -871,7 +871,7 @@ Module modTools
                 reg = Registry.CurrentUser.CreateSubKey("Software\NorvoVik\PriveTro")
             End If
             Dim strSN As String
-            strSN = CType(reg.GetValue("Sync" & strX), String)
+            strSN = CType(reg.GetValue("Sync" & strBrowser), String)
             If strSN = "True" Then Return CheckState.Checked
             If strSN = "False" Then Return CheckState.Unchecked
             Return CheckState.Indeterminate
@@ -882,16 +882,16 @@ Module modTools
 
     Friend Function GetCheckState(ByVal key As String) As CheckState
         Try
-            Dim reg, regSN As RegistryKey, strX As String
+            Dim reg, regSN As RegistryKey, strValue As String
             reg = Registry.CurrentUser.OpenSubKey("Software\NorvoVik\PriveTro", True)
 
             If (reg Is Nothing) Then
                 reg = Registry.CurrentUser.CreateSubKey("Software\NorvoVik\PriveTro")
             End If
 
-            strX = CType(reg.GetValue(key), String)
-            If strX = "True" Then Return CheckState.Checked
-            If strX = "False" Then Return CheckState.Unchecked
+            strValue = CType(reg.GetValue(key), String)
+            If strValue = "True" Then Return CheckState.Checked
+            If strValue = "False" Then Return CheckState.Unchecked
             Return CheckState.Indeterminate
         Catch ex As Exception
             Throw ex
@@ -899,22 +899,22 @@ Module modTools
     End Function
 
     Friend Function SetBrowserFlag(ByVal Browser As Integer, ByVal State As CheckState) As Boolean
-        Dim reg, regSN As RegistryKey, strX As String
-        strX = ""
+        Dim reg, regSN As RegistryKey, strBrowser As String
+        strBrowser = ""
 
         Select Case Browser
             Case BrowserType.IE
-                strX = "IE"
+                strBrowser = "IE"
             Case BrowserType.Firefox
-                strX = "Firefox"
+                strBrowser = "Firefox"
             Case BrowserType.AOL
-                strX = "AOL"
+                strBrowser = "AOL"
             Case BrowserType.Mozilla
-                strX = "Mozilla"
+                strBrowser = "Mozilla"
             Case BrowserType.Netscape
-                strX = "Netscape"
+                strBrowser = "Netscape"
             Case BrowserType.Opera
-                strX = "Opera"
+                strBrowser = "Opera"
         End Select
 
         Try
@@ -924,8 +924,8 @@ Module modTools
                 reg = Registry.CurrentUser.CreateSubKey("Software\NorvoVik\PriveTro")
             End If
 
-            If State = CheckState.Checked Then reg.SetValue("Sync" & strX, "True")
-            If State = CheckState.Unchecked Then reg.SetValue("Sync" & strX, "False")
+            If State = CheckState.Checked Then reg.SetValue("Sync" & strBrowser, "True")
+            If State = CheckState.Unchecked Then reg.SetValue("Sync" & strBrowser, "False")
             Return True
         Catch
 
