@@ -47,7 +47,7 @@ Partial Module modMain
     Public gintSequenceNumber As Int64
     Public gblnDebug As Boolean
     Public gdtLastSync As DateTime
-    Public gintReplacementCharacter As Char
+    Public gchrReplacementCharacter As Char
     Public gdtStartTime As DateTime = DateTime.Now
     Public gchrSortPrefix As Char
     Public gintDefaultBrowser As Int32
@@ -212,7 +212,7 @@ Public Sub Main()
         End If
 
 
-        gintReplacementCharacter = " "c
+        gchrReplacementCharacter = " "c
         mobNotifyIcon = New NotifyIcon
         mobNotifyIcon.Visible = False
         mobNotifyIcon.Icon = GetEmbeddedIcon("PriveTro.SyncStale.ico")
@@ -321,11 +321,11 @@ End Sub
     Private Sub mobContextMenu_Popup(ByVal sender As Object, ByVal e As EventArgs) Handles mobContextMenu.Popup
         gblnContextMenuShowing = True
         If gintState <> State.IDLE Then
-            mobContextMenu.MenuItems(MenuItems.TellAFriend - 6).MenuItems(SubMenuItems.Backup).Enabled = False
-            mobContextMenu.MenuItems(MenuItems.TellAFriend - 6).MenuItems(SubMenuItems.Restore).Enabled = False
+            mobContextMenu.MenuItems(MenuItems.Tools).MenuItems(SubMenuItems.Backup).Enabled = False
+            mobContextMenu.MenuItems(MenuItems.Tools).MenuItems(SubMenuItems.Restore).Enabled = False
         Else
-            mobContextMenu.MenuItems(MenuItems.TellAFriend - 6).MenuItems(SubMenuItems.Backup).Enabled = True
-            mobContextMenu.MenuItems(MenuItems.TellAFriend - 6).MenuItems(SubMenuItems.Restore).Enabled = True
+            mobContextMenu.MenuItems(MenuItems.Tools).MenuItems(SubMenuItems.Backup).Enabled = True
+            mobContextMenu.MenuItems(MenuItems.Tools).MenuItems(SubMenuItems.Restore).Enabled = True
         End If
     End Sub
 
@@ -355,7 +355,7 @@ End Sub
     End Sub
 
     Private Sub mobNotifyIcon_Click(ByVal sender As Object, ByVal e As EventArgs)
-        Dim sngTargetHorizontal, sngTargetVertical As Int32
+        Dim intTargetHorizontal, intTargetVertical As Int32
         Try
             If Not mobNotifyIcon.ContextMenu Is Nothing Then
                 If gblnContextMenuShowing = False Then
@@ -375,10 +375,10 @@ End Sub
                         End If
                     Else
                         If gblnInCriticalProcess = False Then
-                            sngTargetHorizontal = Cursor.Position.X - 3
-                            sngTargetVertical = Cursor.Position.Y - 28
-                            If sngTargetHorizontal < 0 Then sngTargetHorizontal = 0
-                            If sngTargetVertical < 0 Then sngTargetVertical = 0
+                            intTargetHorizontal = Cursor.Position.X - 3
+                            intTargetVertical = Cursor.Position.Y - 28
+                            If intTargetHorizontal < 0 Then intTargetHorizontal = 0
+                            If intTargetVertical < 0 Then intTargetVertical = 0
                             If Not PopupControl Is Nothing Then
                                 mobNotifyIcon.ContextMenu = PopupMenu
 
@@ -835,9 +835,9 @@ End Sub
 
     Private Sub ShowNotice_Raised(ByVal Message As String) Handles Synchronizer.ShowNotice
         Try
-            Dim nType As New BMSNotification
-            nType.Message = Message
-            nType.ShowNotice()
+            Dim objNotice As New BMSNotification
+            objNotice.Message = Message
+            objNotice.ShowNotice()
             gintState = State.SYNC
         Catch Ex As Exception
             Throw Ex
@@ -859,12 +859,12 @@ End Sub
     Friend Sub ShowNotice(ByVal Message As String, ByVal DisplayTime As Int32, Optional ByVal URL As String = "http://www.norvovik.com", Optional Title As String = "")
         Try
             If Title = "" Then Title = My.Resources.Language.PriveTroNotice
-            Dim nType As New BMSNotification
-            nType.Message = Message
-            nType.DisplayTime = DisplayTime
-            nType.URL = URL
-            nType.Title = Title
-            nType.ShowNotice()
+            Dim objNotice As New BMSNotification
+            objNotice.Message = Message
+            objNotice.DisplayTime = DisplayTime
+            objNotice.URL = URL
+            objNotice.Title = Title
+            objNotice.ShowNotice()
         Catch Ex As Exception
             Throw Ex
         End Try
