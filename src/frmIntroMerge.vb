@@ -25,14 +25,14 @@ Public Class frmIntroMerge
         ' next time.
         If ckbDoNotAsk.Checked Then
             If rbMerge.Checked Then
-                SetIntroMergeFlag(1)
+                SetIntroMergeFlag(DefaultMergeAction.AlwaysMergeBookmarks)
             ElseIf rbOverwriteLocal.Checked Then
-                SetIntroMergeFlag(2)
+                SetIntroMergeFlag(DefaultMergeAction.PreferServerBookmarks)
             ElseIf rbOverwriteServer.Checked Then
-                SetIntroMergeFlag(3)
+                SetIntroMergeFlag(DefaultMergeAction.PreferLocalBookmarks)
             End If
         Else
-            SetIntroMergeFlag(0)
+            SetIntroMergeFlag(DefaultMergeAction.AlwaysAsk)
         End If
         Close()
     End Sub

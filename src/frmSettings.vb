@@ -157,7 +157,7 @@ Partial Public Class frmSettings
 
             If GetRegistryKey("IllegalCharacterAction") Is Nothing Then
 
-                cboIllegalCharacters.SelectedIndex = 0
+                cboIllegalCharacters.SelectedIndex = IllegalChars.Ignore
 
             Else
 
@@ -171,14 +171,14 @@ Partial Public Class frmSettings
 
             If GetRegistryKey("DefaultMergeAction") Is Nothing Then
                 ' When no merge action is stored, the third of the four items is selected.
-                cboDefaultMergeAction.SelectedIndex = 2
+                cboDefaultMergeAction.SelectedIndex = DefaultMergeAction.PreferServerBookmarks
             Else
                 cboDefaultMergeAction.SelectedIndex = Val(GetRegistryKey("DefaultMergeAction"))
             End If
 
             If GetRegistryKey("ProxySettings") Is Nothing Then
 
-                cboProxySettings.SelectedIndex = 0
+                cboProxySettings.SelectedIndex = Proxy.Automatic
 
             Else
 
@@ -186,7 +186,7 @@ Partial Public Class frmSettings
 
                 ' Indexes 1 and 2 are Proxy.HTTP and Proxy.Socks, the only modes here whose
                 ' address and port are typed by hand.
-                If (cboProxySettings.SelectedIndex = 1) Or (cboProxySettings.SelectedIndex = 2) Then
+                If (cboProxySettings.SelectedIndex = Proxy.HTTP) Or (cboProxySettings.SelectedIndex = Proxy.Socks) Then
                     txtbAddress.Visible = True
                     lblAddress.Visible = True
                     txtbPort.Visible = True
@@ -1315,34 +1315,34 @@ Partial Public Class frmSettings
                 ' The cases follow the Language enum numbers. Indexes 8 and 9 have no case, so
                 ' choosing them changes no culture but still sets blnLanguageChanged.
                 Select Case cboLanguage.SelectedIndex
-                    Case 0
+                    Case Language.English
                         SetUICulture("en-US")
                         SetRegistryKey("Language", "en-US")
-                    Case 4
+                    Case Language.French
                         SetUICulture("fr-FR")
                         SetRegistryKey("Language", "fr-FR")
-                    Case 7
+                    Case Language.Italian
                         SetUICulture("it-IT")
                         SetRegistryKey("Language", "it-IT")
-                    Case 11
+                    Case Language.Russian
                         SetUICulture("ru-RU")
                         SetRegistryKey("Language", "ru-RU")
-                    Case 10
+                    Case Language.Portuguese
                         SetUICulture("pt-BR")
                         SetRegistryKey("Language", "pt-BR")
-                    Case 3
+                    Case Language.Dutch
                         SetUICulture("nl-NL")
                         SetRegistryKey("Language", "nl-NL")
-                    Case 1
+                    Case Language.Danish
                         SetUICulture("da-DK")
                         SetRegistryKey("Language", "da-DK")
-                    Case 2
+                    Case Language.German
                         SetUICulture("de-DE")
                         SetRegistryKey("Language", "de-DE")
-                    Case 5
+                    Case Language.Czech
                         SetUICulture("cs-CZ")
                         SetRegistryKey("Language", "cs-CZ")
-                    Case 6
+                    Case Language.Spanish
                         SetUICulture("es-ES")
                         SetRegistryKey("Language", "es-ES")
                 End Select

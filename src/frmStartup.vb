@@ -39,7 +39,7 @@ Public Class frmStartup
                 mobNotifyIcon.Icon = GetEmbeddedIcon("PriveTro.SyncStale.ico")
                 'When shutting down, we want to be more responsive to events, so
                 '  change the polling interval.
-                gintState = 10
+                gintState = State.TERMINATE
                 ConfigTimers()
 
                 ' We have to integrate our application with the shutdown.

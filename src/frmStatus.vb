@@ -117,14 +117,14 @@ Public Class frmStatus
             ' the auto-sync-disabled text. Only state 6 shows either of them. Any other state
             ' shows gstrStatus and the in-progress text. The countdown folds hours into minutes,
             ' so 1 hour 5 minutes 20 seconds reads "65 minutes 20 seconds".
-            If mobContextMenu.MenuItems.Item(1).Checked = True Then
+            If mobContextMenu.MenuItems.Item(MenuItems.AutoSync).Checked = True Then
                 'UPDATE STATUS WINDOW WITH TIMER INFO
-                If gintState <> 6 Then
+                If gintState <> State.IDLE Then
                     Me.txtbStatusMessage.Text = gstrStatus : txtbLastSynced.Text = My.Resources.Language.SynchronizationInProgress
                 Else : Me.txtbStatusMessage.Text = String.Format("{0:#}", Convert.ToString(TimeRemaining.Minutes + (TimeRemaining.Hours * 60)) & " minutes " & Convert.ToString(TimeRemaining.Seconds) & " seconds until next auto-sync") : txtbLastSynced.Text = gstrStatus
                 End If
             Else
-                If gintState <> 6 Then
+                If gintState <> State.IDLE Then
                     Me.txtbStatusMessage.Text = gstrStatus : txtbLastSynced.Text = My.Resources.Language.SynchronizationInProgress
                 Else : Me.txtbStatusMessage.Text = My.Resources.Language.AutoSyncDisabled : txtbLastSynced.Text = gstrStatus
                 End If
