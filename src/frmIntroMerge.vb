@@ -14,7 +14,7 @@ Public Class frmIntroMerge
         InitializeComponent()
     End Sub
 
-    Private Sub frmMerge_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmIntroMerge_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' mobBookmarks and mobServerBookmarks must be filled before this form loads.
         lblBookmarks.Text = My.Resources.Language.IntroMerge1 & " " & mobBookmarks.Count.ToString() & " " & My.Resources.Language.IntroMerge2 & " " & mobServerBookmarks.Count.ToString() & " " & My.Resources.Language.IntroMerge3
         SetWorkingMemory(glngMaxMemory, glngMinMemory)

@@ -7,7 +7,7 @@ Public Class frmProxy
         InitializeComponent()
     End Sub
 
-    Private Sub frmMerge_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmProxy_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         txtbProxyUser.Text = CStr(GetRegistryKey("ProxyUser"))
         txtbProxyPassword.Text = CStr(GetRegistryKey("ProxyPass"))
         txtbProxyServer.Text = CStr(GetRegistryKey("HTTPProxy"))
@@ -65,7 +65,7 @@ Public Class frmProxy
         SetWorkingMemory(glngMaxMemory, glngMinMemory)
     End Sub
 
-    Private Sub txtbProxyServer_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtbProxyServer.Validated
+    Private Sub txtbProxyServer_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtbProxyServer.Validated
         If Not txtbProxyServer.Text Is Nothing Then
             SetRegistryKey("HTTPProxy", txtbProxyServer.Text)
         End If

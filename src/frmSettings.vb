@@ -686,7 +686,7 @@ Partial Public Class frmSettings
     ''' Bound to Leave, not Click: it clears the test result when the user leaves the Connection
     ''' tab.
     ''' </summary>
-    Private Sub tabConnection_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tabConnection.Leave
+    Private Sub tabConnection_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tabConnection.Leave
 
         txtbResponse.Text = ""
 
@@ -957,7 +957,7 @@ Partial Public Class frmSettings
     End Sub
 
 
-    Private Sub cboDuplicateDefaultAction_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboDefaultMergeAction.SelectedIndexChanged
+    Private Sub cboDefaultMergeAction_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboDefaultMergeAction.SelectedIndexChanged
 
         If blnFormLoaded Then
             If cboDefaultMergeAction.SelectedIndex >= 0 Then

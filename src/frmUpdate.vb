@@ -11,7 +11,7 @@ Public Class frmUpdate
         ' Add any initialization after the InitializeComponent() call.
 
     End Sub
-    Private Sub frmUpgrade_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmUpdate_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         SetWorkingMemory(glngMaxMemory, glngMinMemory)
 
