@@ -7,8 +7,7 @@ Public Class frmIntroMerge
 
         ' UI culture is set from the stored language before InitializeComponent, because
         ' ApplyResources reads localized texts for the current UI culture.
-        Dim sysCinfo As System.Globalization.CultureInfo = New System.Globalization.CultureInfo(CStr(GetRegistryKey("Language")))
-        System.Threading.Thread.CurrentThread.CurrentUICulture = sysCinfo
+        System.Threading.Thread.CurrentThread.CurrentUICulture = New System.Globalization.CultureInfo(CStr(GetRegistryKey("Language")))
 
         ' This call is required by the Windows Form Designer.
         InitializeComponent()

@@ -7,8 +7,7 @@ Public Class frmMerge
 
         ' Must run before InitializeComponent, so ApplyResources picks texts for the stored
         ' language.
-        Dim sysCinfo As System.Globalization.CultureInfo = New System.Globalization.CultureInfo(CStr(GetRegistryKey("Language")))
-        System.Threading.Thread.CurrentThread.CurrentUICulture = sysCinfo
+        System.Threading.Thread.CurrentThread.CurrentUICulture = New System.Globalization.CultureInfo(CStr(GetRegistryKey("Language")))
 
         ' This call is required by the Windows Form Designer.
         InitializeComponent()

@@ -34,8 +34,7 @@ Public Class frmProxy
     End Sub
 
     Private Sub txtbProxyPassword_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtbProxyPassword.Validated
-        Dim strPassword As String = txtbProxyPassword.Text
-        SetProxyPassword(strPassword)
+        SetProxyPassword(txtbProxyPassword.Text)
     End Sub
 
     Private Sub txtbProxyUser_Validating(ByVal sender As Object, ByVal e As CancelEventArgs) Handles txtbProxyUser.Validating
@@ -54,8 +53,7 @@ Public Class frmProxy
 
     Private Sub ckbSavePassword_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ckbSavePassword.CheckedChanged
         If ckbSavePassword.Checked Then
-            Dim strPassword As String = txtbProxyPassword.Text
-            SetRegistryKey("ProxyPass", strPassword)
+            SetRegistryKey("ProxyPass", txtbProxyPassword.Text)
         Else
             SetRegistryKey("ProxyPass", "")
         End If

@@ -1079,11 +1079,9 @@ Partial Public Class frmSettings
     Private Sub pbViewIE_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pbViewIE.Click
 
         Dim objOFD As New OpenFileDialog
-        Dim strRegistryKey As Char
         Dim strRegistryValue As String = ""
         Dim strBookmarkDirectory As String = ""
 
-        strRegistryKey = Nothing
         objOFD.InitialDirectory = System.Environment.CurrentDirectory
         objOFD.Filter = "IE Favorites Directory | *.*"
         objOFD.FilterIndex = 1

@@ -27,8 +27,7 @@ Public Class frmUpdate
         lstrURL = DeleteTrailing(CStr(GetRegistryValue("Software\NorvoVik\PriveTro", "Root")), "/"c)
         Dim lstrVerNumber As String = CStr(GetRegistryValue("Software\NorvoVik\PriveTro", "UpdateVersion"))
         Dim lstrPath As String = CStr(GetRegistryValue("Software\NorvoVik\PriveTro", "UpdatePath"))
-        Dim lstrTempPath As String = lstrPath
-        Dim larrVersions As Array = lstrTempPath.Split("/"c)
+        Dim larrVersions As Array = lstrPath.Split("/"c)
         Dim larrVersion As Array = lstrVerNumber.Split("."c)
         If larrVersion.Length < 5 Then
             Me.Close()
