@@ -1079,14 +1079,14 @@ Partial Public Class frmSettings
     Private Sub pbViewIE_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pbViewIE.Click
 
         Dim objOFD As New OpenFileDialog
-        Dim strRegistryValue As String = ""
+        Dim strFileName As String = ""
         Dim strBookmarkDirectory As String = ""
 
         objOFD.InitialDirectory = System.Environment.CurrentDirectory
         objOFD.Filter = "IE Favorites Directory | *.*"
         objOFD.FilterIndex = 1
         objOFD.RestoreDirectory = True
-        objOFD.FileName = strRegistryValue
+        objOFD.FileName = strFileName
         ' Replaces the InitialDirectory set above, so only this assignment takes effect. The same
         ' holds in the other pickers.
         objOFD.InitialDirectory = Environment.GetFolderPath(Environment.SpecialFolder.Favorites)
@@ -1118,21 +1118,21 @@ Partial Public Class frmSettings
     Private Sub pbViewNS_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pbViewNS.Click
 
         Dim objOFD As New OpenFileDialog
-        Dim strRegistryKey As Char
-        Dim strRegistryValue As String
+        Dim chrSeparator As Char
+        Dim strFileName As String
         Dim intIndex As Integer
         Dim strBookmarkDirectory As String
         Dim strNetscapeDir As String
 
-        strRegistryKey = IO.Path.DirectorySeparatorChar
-        strRegistryValue = "bookmarks.html"
+        chrSeparator = IO.Path.DirectorySeparatorChar
+        strFileName = "bookmarks.html"
         strNetscapeDir = ""
 
         objOFD.InitialDirectory = System.Environment.CurrentDirectory
         objOFD.Filter = "Netscape bookmarks file (bookmarks.html) | bookmarks.html"
         objOFD.FilterIndex = 1
         objOFD.RestoreDirectory = True
-        objOFD.FileName = strRegistryValue
+        objOFD.FileName = strFileName
         objOFD.InitialDirectory = mobNSBrowser.GetNSFavoritesDir
         objOFD.Title = "Select Netscape Bookmarks Storage Directory"
         objOFD.Multiselect = False
@@ -1142,9 +1142,9 @@ Partial Public Class frmSettings
             If objOFD.ShowDialog() = DialogResult.OK Then
                 ' Cuts the path at the last path separator to keep the folder; for example
                 ' "C:\Profiles\a\bookmarks.html" gives "C:\Profiles\a".
-                intIndex = objOFD.FileName.LastIndexOf(strRegistryKey)
+                intIndex = objOFD.FileName.LastIndexOf(chrSeparator)
                 strBookmarkDirectory = objOFD.FileName.Remove(intIndex)
-                strNetscapeDir = DeleteTrailing(strBookmarkDirectory, strRegistryKey)
+                strNetscapeDir = DeleteTrailing(strBookmarkDirectory, chrSeparator)
 
                 SetRegistryKey("NetscapeDir", strNetscapeDir)
                 ' Re-enables a browser that ConfigBrowserVersions may have disabled, but does not
@@ -1165,21 +1165,21 @@ Partial Public Class frmSettings
     Private Sub pbViewMZ_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pbViewMZ.Click
 
         Dim objOFD As New OpenFileDialog
-        Dim strRegistryKey As Char
-        Dim strRegistryValue As String
+        Dim chrSeparator As Char
+        Dim strFileName As String
         Dim intIndex As Integer
         Dim strBookmarkDirectory As String
         Dim strMozillaDir As String
 
-        strRegistryKey = IO.Path.DirectorySeparatorChar
-        strRegistryValue = "bookmarks.html"
+        chrSeparator = IO.Path.DirectorySeparatorChar
+        strFileName = "bookmarks.html"
         strMozillaDir = ""
 
         objOFD.InitialDirectory = System.Environment.CurrentDirectory
         objOFD.Filter = "Mozilla bookmarks file (bookmarks.html) | bookmarks.html"
         objOFD.FilterIndex = 1
         objOFD.RestoreDirectory = True
-        objOFD.FileName = strRegistryValue
+        objOFD.FileName = strFileName
         objOFD.InitialDirectory = mobMZBrowser.GetMZFavoritesDir
         objOFD.Title = "Select Mozilla Bookmarks Storage Directory"
         objOFD.Multiselect = False
@@ -1187,9 +1187,9 @@ Partial Public Class frmSettings
         Try
 
             If objOFD.ShowDialog() = DialogResult.OK Then
-                intIndex = objOFD.FileName.LastIndexOf(strRegistryKey)
+                intIndex = objOFD.FileName.LastIndexOf(chrSeparator)
                 strBookmarkDirectory = objOFD.FileName.Remove(intIndex)
-                strMozillaDir = DeleteTrailing(strBookmarkDirectory, strRegistryKey)
+                strMozillaDir = DeleteTrailing(strBookmarkDirectory, chrSeparator)
                 SetRegistryKey("MozillaDir", strMozillaDir)
                 ckbMozilla.Enabled = True
                 ckbMozilla.ForeColor = System.Drawing.Color.Black
@@ -1207,21 +1207,21 @@ Partial Public Class frmSettings
     Private Sub pbViewFF_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pbViewFF.Click
 
         Dim objOFD As New OpenFileDialog
-        Dim strRegistryKey As Char
-        Dim strRegistryValue As String
+        Dim chrSeparator As Char
+        Dim strFileName As String
         Dim intIndex As Integer
         Dim strBookmarkDirectory As String
         Dim strFirefoxDir As String
 
-        strRegistryKey = IO.Path.DirectorySeparatorChar
-        strRegistryValue = "bookmarks.html"
+        chrSeparator = IO.Path.DirectorySeparatorChar
+        strFileName = "bookmarks.html"
         strFirefoxDir = ""
 
         objOFD.InitialDirectory = System.Environment.CurrentDirectory
         objOFD.Filter = "Firefox bookmarks file (bookmarks.html) | bookmarks.html"
         objOFD.FilterIndex = 1
         objOFD.RestoreDirectory = True
-        objOFD.FileName = strRegistryValue
+        objOFD.FileName = strFileName
         objOFD.InitialDirectory = mobFFBrowser.GetFFFavoritesDir
         objOFD.Title = "Select Firefox Bookmarks Storage Directory"
         objOFD.Multiselect = False
@@ -1229,9 +1229,9 @@ Partial Public Class frmSettings
         Try
 
             If objOFD.ShowDialog() = DialogResult.OK Then
-                intIndex = objOFD.FileName.LastIndexOf(strRegistryKey)
+                intIndex = objOFD.FileName.LastIndexOf(chrSeparator)
                 strBookmarkDirectory = objOFD.FileName.Remove(intIndex)
-                strFirefoxDir = DeleteTrailing(strBookmarkDirectory, strRegistryKey)
+                strFirefoxDir = DeleteTrailing(strBookmarkDirectory, chrSeparator)
                 SetRegistryKey("FirefoxDir", strFirefoxDir)
                 ckbFirefox.Enabled = True
                 ckbFirefox.ForeColor = System.Drawing.Color.Black
@@ -1249,21 +1249,21 @@ Partial Public Class frmSettings
     Private Sub pbViewOP_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pbViewOP.Click
 
         Dim objOFD As New OpenFileDialog
-        Dim strRegistryKey As Char
-        Dim strRegistryValue As String
+        Dim chrSeparator As Char
+        Dim strFileName As String
         Dim intIndex As Integer
         Dim strBookmarkDirectory As String
         Dim strOperaDir As String
 
-        strRegistryKey = IO.Path.DirectorySeparatorChar
-        strRegistryValue = "bookmarks.adr"
+        chrSeparator = IO.Path.DirectorySeparatorChar
+        strFileName = "bookmarks.adr"
         strOperaDir = ""
 
         objOFD.InitialDirectory = System.Environment.CurrentDirectory
         objOFD.Filter = "Opera bookmarks file (bookmarks.adr) | bookmarks.adr"
         objOFD.FilterIndex = 1
         objOFD.RestoreDirectory = True
-        objOFD.FileName = strRegistryValue
+        objOFD.FileName = strFileName
         objOFD.InitialDirectory = mobOPBrowser.GetOPFavoritesDir
         objOFD.Title = "Select Opera Bookmarks Storage Directory"
         objOFD.Multiselect = False
@@ -1271,9 +1271,9 @@ Partial Public Class frmSettings
         Try
 
             If objOFD.ShowDialog() = DialogResult.OK Then
-                intIndex = objOFD.FileName.LastIndexOf(strRegistryKey)
+                intIndex = objOFD.FileName.LastIndexOf(chrSeparator)
                 strBookmarkDirectory = objOFD.FileName.Remove(intIndex)
-                strOperaDir = DeleteTrailing(strBookmarkDirectory, strRegistryKey)
+                strOperaDir = DeleteTrailing(strBookmarkDirectory, chrSeparator)
                 SetRegistryKey("OperaDir", strOperaDir)
                 ckbOpera.Enabled = True
                 ckbOpera.ForeColor = System.Drawing.Color.Black
@@ -1509,16 +1509,16 @@ Partial Public Class frmSettings
         If blnFormLoaded Then
 
             If nudSyncInterval IsNot Nothing Then
-                Dim glngIdleTime As Long
+                Dim lngIdleTime As Long
 
                 gdtLastSync = Now()
                 ' Converts minutes to milliseconds; for example 60 × 60000 = 3,600,000.
                 ' gdtLastSync is reset just before, so the next automatic sync is counted from
                 ' this change.
-                glngIdleTime = CLng(nudSyncInterval.Value * 60000)
+                lngIdleTime = CLng(nudSyncInterval.Value * 60000)
 
-                SetRegistryKey("UIdleTime", glngIdleTime.ToString)
-                glngAutoSyncInterval = glngIdleTime
+                SetRegistryKey("UIdleTime", lngIdleTime.ToString)
+                glngAutoSyncInterval = lngIdleTime
 
                 mobTimer.Interval = glngAutoSyncInterval
                 blnSyncIntervalChanged = True

@@ -27,14 +27,14 @@ Public Class frmUpdate
         lstrURL = DeleteTrailing(CStr(GetRegistryValue("Software\NorvoVik\PriveTro", "Root")), "/"c)
         Dim lstrVerNumber As String = CStr(GetRegistryValue("Software\NorvoVik\PriveTro", "UpdateVersion"))
         Dim lstrPath As String = CStr(GetRegistryValue("Software\NorvoVik\PriveTro", "UpdatePath"))
-        Dim larrVersions As Array = lstrPath.Split("/"c)
+        Dim larrPathParts As Array = lstrPath.Split("/"c)
         Dim larrVersion As Array = lstrVerNumber.Split("."c)
         If larrVersion.Length < 5 Then
             Me.Close()
             Exit Sub
         End If
         Dim lsngVersion As Double = larrVersion(larrVersion.Length - 2) + larrVersion(larrVersion.Length - 1) / 10
-        lstrFileName = larrVersions(larrVersions.Length - 1)
+        lstrFileName = larrPathParts(larrPathParts.Length - 1)
         Try
             Using lobjClient As New System.Net.WebClient
                 If System.IO.File.Exists(Application.StartupPath & "/" & lstrFileName) Then
