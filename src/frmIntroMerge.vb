@@ -7,14 +7,13 @@ Public Class frmIntroMerge
 
         ' UI culture is set from the stored language before InitializeComponent, because
         ' ApplyResources reads localized texts for the current UI culture.
-        Dim sysCinfo As System.Globalization.CultureInfo = New System.Globalization.CultureInfo(CStr(GetRegistryKey("Language")))
-        System.Threading.Thread.CurrentThread.CurrentUICulture = sysCinfo
+        System.Threading.Thread.CurrentThread.CurrentUICulture = New System.Globalization.CultureInfo(CStr(GetRegistryKey("Language")))
 
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
     End Sub
 
-    Private Sub frmMerge_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmIntroMerge_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' mobBookmarks and mobServerBookmarks must be filled before this form loads.
         lblBookmarks.Text = My.Resources.Language.IntroMerge1 & " " & mobBookmarks.Count.ToString() & " " & My.Resources.Language.IntroMerge2 & " " & mobServerBookmarks.Count.ToString() & " " & My.Resources.Language.IntroMerge3
         SetWorkingMemory(glngMaxMemory, glngMinMemory)
@@ -25,14 +24,14 @@ Public Class frmIntroMerge
         ' next time.
         If ckbDoNotAsk.Checked Then
             If rbMerge.Checked Then
-                SetIntroMergeFlag(1)
+                SetIntroMergeFlag(DefaultMergeAction.AlwaysMergeBookmarks)
             ElseIf rbOverwriteLocal.Checked Then
-                SetIntroMergeFlag(2)
+                SetIntroMergeFlag(DefaultMergeAction.PreferServerBookmarks)
             ElseIf rbOverwriteServer.Checked Then
-                SetIntroMergeFlag(3)
+                SetIntroMergeFlag(DefaultMergeAction.PreferLocalBookmarks)
             End If
         Else
-            SetIntroMergeFlag(0)
+            SetIntroMergeFlag(DefaultMergeAction.AlwaysAsk)
         End If
         Close()
     End Sub

@@ -7,7 +7,7 @@ Public Class frmProxy
         InitializeComponent()
     End Sub
 
-    Private Sub frmMerge_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmProxy_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         txtbProxyUser.Text = CStr(GetRegistryKey("ProxyUser"))
         txtbProxyPassword.Text = CStr(GetRegistryKey("ProxyPass"))
         txtbProxyServer.Text = CStr(GetRegistryKey("HTTPProxy"))
@@ -34,8 +34,7 @@ Public Class frmProxy
     End Sub
 
     Private Sub txtbProxyPassword_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtbProxyPassword.Validated
-        Dim strPassword As String = txtbProxyPassword.Text
-        SetProxyPassword(strPassword)
+        SetProxyPassword(txtbProxyPassword.Text)
     End Sub
 
     Private Sub txtbProxyUser_Validating(ByVal sender As Object, ByVal e As CancelEventArgs) Handles txtbProxyUser.Validating
@@ -54,8 +53,7 @@ Public Class frmProxy
 
     Private Sub ckbSavePassword_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ckbSavePassword.CheckedChanged
         If ckbSavePassword.Checked Then
-            Dim strPassword As String = txtbProxyPassword.Text
-            SetRegistryKey("ProxyPass", strPassword)
+            SetRegistryKey("ProxyPass", txtbProxyPassword.Text)
         Else
             SetRegistryKey("ProxyPass", "")
         End If
@@ -65,7 +63,7 @@ Public Class frmProxy
         SetWorkingMemory(glngMaxMemory, glngMinMemory)
     End Sub
 
-    Private Sub txtbProxyServer_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtbProxyServer.Validated
+    Private Sub txtbProxyServer_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtbProxyServer.Validated
         If Not txtbProxyServer.Text Is Nothing Then
             SetRegistryKey("HTTPProxy", txtbProxyServer.Text)
         End If

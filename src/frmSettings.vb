@@ -157,7 +157,7 @@ Partial Public Class frmSettings
 
             If GetRegistryKey("IllegalCharacterAction") Is Nothing Then
 
-                cboIllegalCharacters.SelectedIndex = 0
+                cboIllegalCharacters.SelectedIndex = IllegalChars.Ignore
 
             Else
 
@@ -171,14 +171,14 @@ Partial Public Class frmSettings
 
             If GetRegistryKey("DefaultMergeAction") Is Nothing Then
                 ' When no merge action is stored, the third of the four items is selected.
-                cboDefaultMergeAction.SelectedIndex = 2
+                cboDefaultMergeAction.SelectedIndex = DefaultMergeAction.PreferServerBookmarks
             Else
                 cboDefaultMergeAction.SelectedIndex = Val(GetRegistryKey("DefaultMergeAction"))
             End If
 
             If GetRegistryKey("ProxySettings") Is Nothing Then
 
-                cboProxySettings.SelectedIndex = 0
+                cboProxySettings.SelectedIndex = Proxy.Automatic
 
             Else
 
@@ -186,7 +186,7 @@ Partial Public Class frmSettings
 
                 ' Indexes 1 and 2 are Proxy.HTTP and Proxy.Socks, the only modes here whose
                 ' address and port are typed by hand.
-                If (cboProxySettings.SelectedIndex = 1) Or (cboProxySettings.SelectedIndex = 2) Then
+                If (cboProxySettings.SelectedIndex = Proxy.HTTP) Or (cboProxySettings.SelectedIndex = Proxy.Socks) Then
                     txtbAddress.Visible = True
                     lblAddress.Visible = True
                     txtbPort.Visible = True
@@ -686,7 +686,7 @@ Partial Public Class frmSettings
     ''' Bound to Leave, not Click: it clears the test result when the user leaves the Connection
     ''' tab.
     ''' </summary>
-    Private Sub tabConnection_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tabConnection.Leave
+    Private Sub tabConnection_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tabConnection.Leave
 
         txtbResponse.Text = ""
 
@@ -957,7 +957,7 @@ Partial Public Class frmSettings
     End Sub
 
 
-    Private Sub cboDuplicateDefaultAction_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboDefaultMergeAction.SelectedIndexChanged
+    Private Sub cboDefaultMergeAction_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboDefaultMergeAction.SelectedIndexChanged
 
         If blnFormLoaded Then
             If cboDefaultMergeAction.SelectedIndex >= 0 Then
@@ -1079,16 +1079,14 @@ Partial Public Class frmSettings
     Private Sub pbViewIE_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pbViewIE.Click
 
         Dim objOFD As New OpenFileDialog
-        Dim strRegistryKey As Char
-        Dim strRegistryValue As String = ""
+        Dim strFileName As String = ""
         Dim strBookmarkDirectory As String = ""
 
-        strRegistryKey = Nothing
         objOFD.InitialDirectory = System.Environment.CurrentDirectory
         objOFD.Filter = "IE Favorites Directory | *.*"
         objOFD.FilterIndex = 1
         objOFD.RestoreDirectory = True
-        objOFD.FileName = strRegistryValue
+        objOFD.FileName = strFileName
         ' Replaces the InitialDirectory set above, so only this assignment takes effect. The same
         ' holds in the other pickers.
         objOFD.InitialDirectory = Environment.GetFolderPath(Environment.SpecialFolder.Favorites)
@@ -1120,21 +1118,21 @@ Partial Public Class frmSettings
     Private Sub pbViewNS_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pbViewNS.Click
 
         Dim objOFD As New OpenFileDialog
-        Dim strRegistryKey As Char
-        Dim strRegistryValue As String
+        Dim chrSeparator As Char
+        Dim strFileName As String
         Dim intIndex As Integer
         Dim strBookmarkDirectory As String
         Dim strNetscapeDir As String
 
-        strRegistryKey = IO.Path.DirectorySeparatorChar
-        strRegistryValue = "bookmarks.html"
+        chrSeparator = IO.Path.DirectorySeparatorChar
+        strFileName = "bookmarks.html"
         strNetscapeDir = ""
 
         objOFD.InitialDirectory = System.Environment.CurrentDirectory
         objOFD.Filter = "Netscape bookmarks file (bookmarks.html) | bookmarks.html"
         objOFD.FilterIndex = 1
         objOFD.RestoreDirectory = True
-        objOFD.FileName = strRegistryValue
+        objOFD.FileName = strFileName
         objOFD.InitialDirectory = mobNSBrowser.GetNSFavoritesDir
         objOFD.Title = "Select Netscape Bookmarks Storage Directory"
         objOFD.Multiselect = False
@@ -1144,9 +1142,9 @@ Partial Public Class frmSettings
             If objOFD.ShowDialog() = DialogResult.OK Then
                 ' Cuts the path at the last path separator to keep the folder; for example
                 ' "C:\Profiles\a\bookmarks.html" gives "C:\Profiles\a".
-                intIndex = objOFD.FileName.LastIndexOf(strRegistryKey)
+                intIndex = objOFD.FileName.LastIndexOf(chrSeparator)
                 strBookmarkDirectory = objOFD.FileName.Remove(intIndex)
-                strNetscapeDir = DeleteTrailing(strBookmarkDirectory, strRegistryKey)
+                strNetscapeDir = DeleteTrailing(strBookmarkDirectory, chrSeparator)
 
                 SetRegistryKey("NetscapeDir", strNetscapeDir)
                 ' Re-enables a browser that ConfigBrowserVersions may have disabled, but does not
@@ -1167,21 +1165,21 @@ Partial Public Class frmSettings
     Private Sub pbViewMZ_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pbViewMZ.Click
 
         Dim objOFD As New OpenFileDialog
-        Dim strRegistryKey As Char
-        Dim strRegistryValue As String
+        Dim chrSeparator As Char
+        Dim strFileName As String
         Dim intIndex As Integer
         Dim strBookmarkDirectory As String
         Dim strMozillaDir As String
 
-        strRegistryKey = IO.Path.DirectorySeparatorChar
-        strRegistryValue = "bookmarks.html"
+        chrSeparator = IO.Path.DirectorySeparatorChar
+        strFileName = "bookmarks.html"
         strMozillaDir = ""
 
         objOFD.InitialDirectory = System.Environment.CurrentDirectory
         objOFD.Filter = "Mozilla bookmarks file (bookmarks.html) | bookmarks.html"
         objOFD.FilterIndex = 1
         objOFD.RestoreDirectory = True
-        objOFD.FileName = strRegistryValue
+        objOFD.FileName = strFileName
         objOFD.InitialDirectory = mobMZBrowser.GetMZFavoritesDir
         objOFD.Title = "Select Mozilla Bookmarks Storage Directory"
         objOFD.Multiselect = False
@@ -1189,9 +1187,9 @@ Partial Public Class frmSettings
         Try
 
             If objOFD.ShowDialog() = DialogResult.OK Then
-                intIndex = objOFD.FileName.LastIndexOf(strRegistryKey)
+                intIndex = objOFD.FileName.LastIndexOf(chrSeparator)
                 strBookmarkDirectory = objOFD.FileName.Remove(intIndex)
-                strMozillaDir = DeleteTrailing(strBookmarkDirectory, strRegistryKey)
+                strMozillaDir = DeleteTrailing(strBookmarkDirectory, chrSeparator)
                 SetRegistryKey("MozillaDir", strMozillaDir)
                 ckbMozilla.Enabled = True
                 ckbMozilla.ForeColor = System.Drawing.Color.Black
@@ -1209,21 +1207,21 @@ Partial Public Class frmSettings
     Private Sub pbViewFF_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pbViewFF.Click
 
         Dim objOFD As New OpenFileDialog
-        Dim strRegistryKey As Char
-        Dim strRegistryValue As String
+        Dim chrSeparator As Char
+        Dim strFileName As String
         Dim intIndex As Integer
         Dim strBookmarkDirectory As String
         Dim strFirefoxDir As String
 
-        strRegistryKey = IO.Path.DirectorySeparatorChar
-        strRegistryValue = "bookmarks.html"
+        chrSeparator = IO.Path.DirectorySeparatorChar
+        strFileName = "bookmarks.html"
         strFirefoxDir = ""
 
         objOFD.InitialDirectory = System.Environment.CurrentDirectory
         objOFD.Filter = "Firefox bookmarks file (bookmarks.html) | bookmarks.html"
         objOFD.FilterIndex = 1
         objOFD.RestoreDirectory = True
-        objOFD.FileName = strRegistryValue
+        objOFD.FileName = strFileName
         objOFD.InitialDirectory = mobFFBrowser.GetFFFavoritesDir
         objOFD.Title = "Select Firefox Bookmarks Storage Directory"
         objOFD.Multiselect = False
@@ -1231,9 +1229,9 @@ Partial Public Class frmSettings
         Try
 
             If objOFD.ShowDialog() = DialogResult.OK Then
-                intIndex = objOFD.FileName.LastIndexOf(strRegistryKey)
+                intIndex = objOFD.FileName.LastIndexOf(chrSeparator)
                 strBookmarkDirectory = objOFD.FileName.Remove(intIndex)
-                strFirefoxDir = DeleteTrailing(strBookmarkDirectory, strRegistryKey)
+                strFirefoxDir = DeleteTrailing(strBookmarkDirectory, chrSeparator)
                 SetRegistryKey("FirefoxDir", strFirefoxDir)
                 ckbFirefox.Enabled = True
                 ckbFirefox.ForeColor = System.Drawing.Color.Black
@@ -1251,21 +1249,21 @@ Partial Public Class frmSettings
     Private Sub pbViewOP_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pbViewOP.Click
 
         Dim objOFD As New OpenFileDialog
-        Dim strRegistryKey As Char
-        Dim strRegistryValue As String
+        Dim chrSeparator As Char
+        Dim strFileName As String
         Dim intIndex As Integer
         Dim strBookmarkDirectory As String
         Dim strOperaDir As String
 
-        strRegistryKey = IO.Path.DirectorySeparatorChar
-        strRegistryValue = "bookmarks.adr"
+        chrSeparator = IO.Path.DirectorySeparatorChar
+        strFileName = "bookmarks.adr"
         strOperaDir = ""
 
         objOFD.InitialDirectory = System.Environment.CurrentDirectory
         objOFD.Filter = "Opera bookmarks file (bookmarks.adr) | bookmarks.adr"
         objOFD.FilterIndex = 1
         objOFD.RestoreDirectory = True
-        objOFD.FileName = strRegistryValue
+        objOFD.FileName = strFileName
         objOFD.InitialDirectory = mobOPBrowser.GetOPFavoritesDir
         objOFD.Title = "Select Opera Bookmarks Storage Directory"
         objOFD.Multiselect = False
@@ -1273,9 +1271,9 @@ Partial Public Class frmSettings
         Try
 
             If objOFD.ShowDialog() = DialogResult.OK Then
-                intIndex = objOFD.FileName.LastIndexOf(strRegistryKey)
+                intIndex = objOFD.FileName.LastIndexOf(chrSeparator)
                 strBookmarkDirectory = objOFD.FileName.Remove(intIndex)
-                strOperaDir = DeleteTrailing(strBookmarkDirectory, strRegistryKey)
+                strOperaDir = DeleteTrailing(strBookmarkDirectory, chrSeparator)
                 SetRegistryKey("OperaDir", strOperaDir)
                 ckbOpera.Enabled = True
                 ckbOpera.ForeColor = System.Drawing.Color.Black
@@ -1315,34 +1313,34 @@ Partial Public Class frmSettings
                 ' The cases follow the Language enum numbers. Indexes 8 and 9 have no case, so
                 ' choosing them changes no culture but still sets blnLanguageChanged.
                 Select Case cboLanguage.SelectedIndex
-                    Case 0
+                    Case Language.English
                         SetUICulture("en-US")
                         SetRegistryKey("Language", "en-US")
-                    Case 4
+                    Case Language.French
                         SetUICulture("fr-FR")
                         SetRegistryKey("Language", "fr-FR")
-                    Case 7
+                    Case Language.Italian
                         SetUICulture("it-IT")
                         SetRegistryKey("Language", "it-IT")
-                    Case 11
+                    Case Language.Russian
                         SetUICulture("ru-RU")
                         SetRegistryKey("Language", "ru-RU")
-                    Case 10
+                    Case Language.Portuguese
                         SetUICulture("pt-BR")
                         SetRegistryKey("Language", "pt-BR")
-                    Case 3
+                    Case Language.Dutch
                         SetUICulture("nl-NL")
                         SetRegistryKey("Language", "nl-NL")
-                    Case 1
+                    Case Language.Danish
                         SetUICulture("da-DK")
                         SetRegistryKey("Language", "da-DK")
-                    Case 2
+                    Case Language.German
                         SetUICulture("de-DE")
                         SetRegistryKey("Language", "de-DE")
-                    Case 5
+                    Case Language.Czech
                         SetUICulture("cs-CZ")
                         SetRegistryKey("Language", "cs-CZ")
-                    Case 6
+                    Case Language.Spanish
                         SetUICulture("es-ES")
                         SetRegistryKey("Language", "es-ES")
                 End Select
@@ -1511,16 +1509,16 @@ Partial Public Class frmSettings
         If blnFormLoaded Then
 
             If nudSyncInterval IsNot Nothing Then
-                Dim glngIdleTime As Long
+                Dim lngIdleTime As Long
 
                 gdtLastSync = Now()
                 ' Converts minutes to milliseconds; for example 60 × 60000 = 3,600,000.
                 ' gdtLastSync is reset just before, so the next automatic sync is counted from
                 ' this change.
-                glngIdleTime = CLng(nudSyncInterval.Value * 60000)
+                lngIdleTime = CLng(nudSyncInterval.Value * 60000)
 
-                SetRegistryKey("UIdleTime", glngIdleTime.ToString)
-                glngAutoSyncInterval = glngIdleTime
+                SetRegistryKey("UIdleTime", lngIdleTime.ToString)
+                glngAutoSyncInterval = lngIdleTime
 
                 mobTimer.Interval = glngAutoSyncInterval
                 blnSyncIntervalChanged = True
