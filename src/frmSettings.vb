@@ -716,12 +716,9 @@ Partial Public Class frmSettings
             If ckbInternetExplorer.CheckState = CheckState.Unchecked Then
                 Dim intResult As MsgBoxResult
 
-                ' The three style flags combine to 48 Or 2 Or 1 = 51. That is Exclamation with the
-                ' Yes/No/Cancel buttons (3), so the result is compared with Yes rather than with
-                ' OK or Abort.
                 intResult = MsgBox(My.Resources.Language.BookmarkEditingFunctionsRequireIE + ControlChars.NewLine + ControlChars.NewLine + _
                 "Do you wish to continue disabling Internet Explorer?", _
-                MsgBoxStyle.Exclamation Or MsgBoxStyle.AbortRetryIgnore Or MsgBoxStyle.OkCancel, _
+                MsgBoxStyle.Exclamation Or MsgBoxStyle.YesNoCancel, _
                 "Please Confirm Selection")
                 ' Only Yes goes ahead; No and Cancel re-check the box.
                 If intResult = MsgBoxResult.Yes Then
