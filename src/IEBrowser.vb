@@ -54,7 +54,7 @@ Public Class IEBrowser : Inherits BMSBrowser
         '---Write the IE bookmark hashtable to the IE control file
         gstrStatus = My.Resources.Language.WritingIEControlFile
         If gblnWriteXBELControlFile = True Then
-            ControlFile.Write(IEBookmarks, 1)
+            ControlFile.Write(IEBookmarks, BrowserType.IE)
         End If
 
         gstrStatus = My.Resources.Language.WritingIEBookmarks
@@ -153,7 +153,7 @@ Public Class IEBrowser : Inherits BMSBrowser
         '---Write the IE bookmark hashtable to the IE control file
         gstrStatus = My.Resources.Language.WritingIEControlFile
         If gblnWriteXBELControlFile = True Then
-            ControlFile.Write(IEBookmarks, 1)
+            ControlFile.Write(IEBookmarks, BrowserType.IE)
         End If
 
         gstrStatus = My.Resources.Language.WritingIEBookmarks
@@ -703,7 +703,7 @@ Public Class IEBrowser : Inherits BMSBrowser
                     ' The watch is stopped before the state changes, so the favorites written
                     ' during the sync do not raise these events again.
                     mobIEBrowser.StopWatch()
-                    gintSyncTriggeredBy = 1
+                    gintSyncTriggeredBy = BrowserType.IE
                     gintState = State.SYNC
             End Select
             ConfigTimers()
@@ -722,7 +722,7 @@ Public Class IEBrowser : Inherits BMSBrowser
             Select Case gintState
                 Case State.IDLE
                     mobIEBrowser.StopWatch()
-                    gintSyncTriggeredBy = 1
+                    gintSyncTriggeredBy = BrowserType.IE
                     gintState = State.SYNC
             End Select
             ConfigTimers()
@@ -739,7 +739,7 @@ Public Class IEBrowser : Inherits BMSBrowser
             Select Case gintState
                 Case State.IDLE
                     mobIEBrowser.StopWatch()
-                    gintSyncTriggeredBy = 1
+                    gintSyncTriggeredBy = BrowserType.IE
                     gintState = State.SYNC
             End Select
             ConfigTimers()
