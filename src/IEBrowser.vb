@@ -135,7 +135,7 @@ Public Class IEBrowser : Inherits BMSBrowser
                 If rVal = MsgBoxResult.No Then
                     SetRegistryKey("IllegalIECharacterWarning", "Ignore")
                 End If
-                LogIT(nex.Message.ToString, EventLogEntryType.Information)
+                LogIT(nex.Message, EventLogEntryType.Information)
             End If
         Catch ex
             Return False
@@ -240,7 +240,7 @@ Public Class IEBrowser : Inherits BMSBrowser
             ' above.
             Return True
         Catch nex
-            LogIT(nex.Message.ToString, EventLogEntryType.Information)
+            LogIT(nex.Message, EventLogEntryType.Information)
         Catch ex
             Return False
         End Try
@@ -318,7 +318,7 @@ Public Class IEBrowser : Inherits BMSBrowser
                     End If
 
                 Else
-                    LogIT(objDirectory.Name.ToString & " " & My.Resources.Language.IsAHiddenDirectory, EventLogEntryType.Information)
+                    LogIT(objDirectory.Name & " " & My.Resources.Language.IsAHiddenDirectory, EventLogEntryType.Information)
                 End If
                 If Not strParentDirectory Is Nothing Then
                     'add the bookmarks in this directory
@@ -423,7 +423,7 @@ Public Class IEBrowser : Inherits BMSBrowser
                         GetLinks(path & strSubDirName)
                     End If
                 Else
-                    LogIT(objCurDirectory.Name.ToString & " " & My.Resources.Language.IsAHiddenDirectory, EventLogEntryType.Information)
+                    LogIT(objCurDirectory.Name & " " & My.Resources.Language.IsAHiddenDirectory, EventLogEntryType.Information)
                 End If
             Next
             Return True
@@ -481,7 +481,7 @@ Public Class IEBrowser : Inherits BMSBrowser
                                     ' Trim strips leading and trailing separators, so "News\Tech\"
                                     ' becomes "News\Tech". The root path "\" trims to "" and is
                                     ' stored as "\".
-                                    strPath = path.Trim(CType("\", Char))
+                                    strPath = path.Trim("\"c)
                                 End If
                                 If strPath = "" Then
                                     strPath = "\"
@@ -497,15 +497,15 @@ Public Class IEBrowser : Inherits BMSBrowser
                         End If
                     End If
                 Else
-                    LogIT(objFile.FullName.ToString & " " & My.Resources.Language.IsAHiddenFile, EventLogEntryType.Information)
+                    LogIT(objFile.FullName & " " & My.Resources.Language.IsAHiddenFile, EventLogEntryType.Information)
                 End If
             Next
 
         Catch dnf As DirectoryNotFoundException
             'might happen in sandboxies where path not created
-            LogIT(dnf.Message.ToString, EventLogEntryType.Information)
+            LogIT(dnf.Message, EventLogEntryType.Information)
         Catch ua As UnauthorizedAccessException
-            LogIT(ua.Message.ToString, EventLogEntryType.Information)
+            LogIT(ua.Message, EventLogEntryType.Information)
         Catch ex As Exception
             ' Any other exception ends the scan of this folder, and the shortcuts not yet read
             ' from it are not loaded.
@@ -759,7 +759,7 @@ Public Class IEBrowser : Inherits BMSBrowser
             'only singular watch errors will be reported by
             'privetro because they are likely caused by filenames
         Else
-            LogIT(ErrMsg.ToString, EventLogEntryType.Warning)
+            LogIT(ErrMsg, EventLogEntryType.Warning)
         End If
     End Sub
 
@@ -820,8 +820,8 @@ Public Class IEBrowser : Inherits BMSBrowser
                         ' relative folder with its separators. For example, "C:\F\News\Site.url"
                         ' under "C:\F" gives "\News\", and a file in the root gives "\".
                         strPath = DeleteLeading(Mid(fi.FullName, strFolder.Length + 1, _
-                            fi.FullName.Length - fi.Name.Length - strFolder.Length), CType("\", Char))
-                        strKey = DeleteTrailing(strPath, CType("\", Char)) & AddLeading(strName, CType("\", Char)) & strURL
+                            fi.FullName.Length - fi.Name.Length - strFolder.Length), "\"c)
+                        strKey = DeleteTrailing(strPath, "\"c) & AddLeading(strName, "\"c) & strURL
 
                         If Not mobBookmarks.ContainsKey(strKey) Then
                             fi.Delete()

@@ -872,6 +872,6 @@ Public Class OPBrowser
 
     Private Sub objOPWatcher_FileWatchError(ByVal ErrMsg As String) Handles objOPWatcher.FileWatchError
         'An error has occured with the Watcher so exit
-        LogIT(ErrMsg.ToString, EventLogEntryType.Warning)
+        LogIT(ErrMsg, EventLogEntryType.Warning)
     End Sub
 End Class
