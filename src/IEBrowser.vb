@@ -63,7 +63,6 @@ Public Class IEBrowser : Inherits BMSBrowser
 
                 For Each objDictionaryEntry In mobBookmarks
                     If Not objDictionaryEntry.Value Is Nothing Then
-                        objCurBookmark = New BMSBookmark
                         objCurBookmark = CType(objDictionaryEntry.Value, BMSBookmark)
                         ' Entries with an empty name are skipped. The result of each WriteFavorite
                         ' is not checked, so True means the loop finished, not that every shortcut
@@ -384,7 +383,6 @@ Public Class IEBrowser : Inherits BMSBrowser
 #Region " Event Handlers "
     Private Function GetDirectories(ByVal path As String) As Boolean
         Dim objDirectory As DirectoryInfo
-        Dim objParentDirectories As New BMSBookmark
         Dim objCurDirectory As DirectoryInfo
         Dim arrDirectories() As DirectoryInfo
         Dim arrFiles() As FileInfo
@@ -439,7 +437,6 @@ Public Class IEBrowser : Inherits BMSBrowser
     Private Function GetLinks(ByVal path As String) As Boolean
         Dim objDirectory As DirectoryInfo
         Dim objFile As FileInfo
-        Dim arrFubar() As String
         Dim arrDirectories() As DirectoryInfo
         Dim arrFiles() As FileInfo
         Dim Line As String 'current line being read in
@@ -454,7 +451,6 @@ Public Class IEBrowser : Inherits BMSBrowser
             arrDirectories = objDirectory.GetDirectories()
             arrFiles = objDirectory.GetFiles()
             For Each objFile In arrFiles
-                ReDim arrFubar(1)
                 If (objFile.Attributes And FileAttributes.Hidden) <> FileAttributes.Hidden Then
                     ' Only this exact lower-case name is skipped. Other non-hidden files are read,
                     ' but only names ending in ".URL", in any case, become bookmarks.

@@ -320,7 +320,6 @@ Public Class OPBrowser
     End Function
 
     Friend Function GetOPFavoritesDir() As String
-        Dim alReturn As New ArrayList
         Try
             ' Check the (bool) value whether or not to Sync Opera
             If String.Compare(GetRegistryKey("SyncOpera"), "True") = 0 Then
@@ -345,7 +344,6 @@ Public Class OPBrowser
         '****************************************
         ' Get Preferences from Opera
         '****************************************
-        Dim alReturn As New ArrayList
         Dim intFTPRulesStart As Integer
         Dim intFTPPortRulesStart As Integer
         Dim intHTTPProxyRulesStart As Integer
@@ -584,8 +582,6 @@ Public Class OPBrowser
             i = BookTree.tvPopup.GetNodeCount(False)        'Get the count of the Main Treeview Nodes only
             If i > 0 Then
                 'Write the Bookmarks (master table) out from the menu node
-                Dim objBookmark As New BMSBookmark
-                Dim htBookmarkTree As New SortedList
                 WriteAllMenuNodes(BookTree.tvPopup.Nodes, owrite)
             Else
                 LogIT("Internal master Bookmark table is empty, Opera write failed", EventLogEntryType.Warning)
@@ -723,7 +719,6 @@ Public Class OPBrowser
                     strDisplayPath = DeleteLeading((tnNode.FullPath.Remove(0, arrPath(0).length)), "\"c)
                     'Check to see if the target folder container was modified
                     If OPBookmarksTree.ContainsKey(strDisplayPath) Then
-                        OPFolderNode = New OPFolder
                         OPFolderNode = CType(OPBookmarksTree(strDisplayPath), OPFolder)
                         'Write out the Write table to the OPBrowser
                         If OPFolderNode.ID <> "" Then
