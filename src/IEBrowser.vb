@@ -210,7 +210,7 @@ Public Class IEBrowser : Inherits BMSBrowser
             If Not File.Exists(strNewBookmark) And Bookmark.Name <> "" Then
                 If Not Synchronizer.ContainsIllegalCharacter(CType(Bookmark.Name, String)) Then
                     Try
-                        ' The folder was checked at 182. This checks the full file path, since the
+                        ' The folder was checked above. This checks the full file path, since the
                         ' name can also contain "..".
                         If IsInsideFavorites(strNewBookmark) Then
                             objSWR = File.CreateText(strNewBookmark)

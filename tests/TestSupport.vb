@@ -19,7 +19,7 @@ Public Class ProgramFirstOrderer
 End Class
 
 ''' <summary>
-''' Runs the tests of a class in the order of their names (J01_..., J02_...).
+''' Runs the tests of a class in the order of their names.
 ''' </summary>
 Public Class ByNameOrderer
     Implements Xunit.Sdk.ITestCaseOrderer
