@@ -146,7 +146,6 @@ Public Class IEBrowser : Inherits BMSBrowser
     'output - returns true for success
     Friend Function AddFavorites() As Boolean
         Dim objDictionaryEntry As DictionaryEntry
-        Dim objCurBookmark As DictionaryEntry
         Dim ex As Exception
 
         '---Write the IE bookmark hashtable to the IE control file
@@ -161,9 +160,8 @@ Public Class IEBrowser : Inherits BMSBrowser
 
                 For Each objDictionaryEntry In mobBookmarks
                     'write the bookmark found in base to the browser
-                    objCurBookmark = objDictionaryEntry
-                    If Not (objCurBookmark.Value Is Nothing) Then
-                        AddFavorite(objCurBookmark.Value)
+                    If Not (objDictionaryEntry.Value Is Nothing) Then
+                        AddFavorite(objDictionaryEntry.Value)
                     End If
                 Next
                 AddFavorites = True

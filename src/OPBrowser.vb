@@ -637,7 +637,6 @@ Public Class OPBrowser
             Dim tnNode As TreeNode
             Dim OPFolderNode As OPFolder
             For Each tnNode In Nodes
-                NSBookmark = New BMSBookmark
                 'I'm treating the treenodes tagged as BMSFolders as folders
                 'Check to see if current node is a Folder/Bookmark and act accordingly
                 If tnNode.Tag IsNot Nothing Then    'tagged as Bookmark
