@@ -54,7 +54,7 @@ Public Class IEBrowser : Inherits BMSBrowser
         '---Write the IE bookmark hashtable to the IE control file
         gstrStatus = My.Resources.Language.WritingIEControlFile
         If gblnWriteXBELControlFile = True Then
-            ControlFile.Write(IEBookmarks, 1)
+            ControlFile.Write(IEBookmarks, BrowserType.IE)
         End If
 
         gstrStatus = My.Resources.Language.WritingIEBookmarks
@@ -63,7 +63,6 @@ Public Class IEBrowser : Inherits BMSBrowser
 
                 For Each objDictionaryEntry In mobBookmarks
                     If Not objDictionaryEntry.Value Is Nothing Then
-                        objCurBookmark = New BMSBookmark
                         objCurBookmark = CType(objDictionaryEntry.Value, BMSBookmark)
                         ' Entries with an empty name are skipped. The result of each WriteFavorite
                         ' is not checked, so True means the loop finished, not that every shortcut
@@ -135,7 +134,7 @@ Public Class IEBrowser : Inherits BMSBrowser
                 If rVal = MsgBoxResult.No Then
                     SetRegistryKey("IllegalIECharacterWarning", "Ignore")
                 End If
-                LogIT(nex.Message.ToString, EventLogEntryType.Information)
+                LogIT(nex.Message, EventLogEntryType.Information)
             End If
         Catch ex
             Return False
@@ -147,13 +146,12 @@ Public Class IEBrowser : Inherits BMSBrowser
     'output - returns true for success
     Friend Function AddFavorites() As Boolean
         Dim objDictionaryEntry As DictionaryEntry
-        Dim objCurBookmark As DictionaryEntry
         Dim ex As Exception
 
         '---Write the IE bookmark hashtable to the IE control file
         gstrStatus = My.Resources.Language.WritingIEControlFile
         If gblnWriteXBELControlFile = True Then
-            ControlFile.Write(IEBookmarks, 1)
+            ControlFile.Write(IEBookmarks, BrowserType.IE)
         End If
 
         gstrStatus = My.Resources.Language.WritingIEBookmarks
@@ -162,9 +160,8 @@ Public Class IEBrowser : Inherits BMSBrowser
 
                 For Each objDictionaryEntry In mobBookmarks
                     'write the bookmark found in base to the browser
-                    objCurBookmark = objDictionaryEntry
-                    If Not (objCurBookmark.Value Is Nothing) Then
-                        AddFavorite(objCurBookmark.Value)
+                    If Not (objDictionaryEntry.Value Is Nothing) Then
+                        AddFavorite(objDictionaryEntry.Value)
                     End If
                 Next
                 AddFavorites = True
@@ -211,7 +208,7 @@ Public Class IEBrowser : Inherits BMSBrowser
             If Not File.Exists(strNewBookmark) And Bookmark.Name <> "" Then
                 If Not Synchronizer.ContainsIllegalCharacter(CType(Bookmark.Name, String)) Then
                     Try
-                        ' The folder was checked at 182. This checks the full file path, since the
+                        ' The folder was checked above. This checks the full file path, since the
                         ' name can also contain "..".
                         If IsInsideFavorites(strNewBookmark) Then
                             objSWR = File.CreateText(strNewBookmark)
@@ -240,7 +237,7 @@ Public Class IEBrowser : Inherits BMSBrowser
             ' above.
             Return True
         Catch nex
-            LogIT(nex.Message.ToString, EventLogEntryType.Information)
+            LogIT(nex.Message, EventLogEntryType.Information)
         Catch ex
             Return False
         End Try
@@ -318,7 +315,7 @@ Public Class IEBrowser : Inherits BMSBrowser
                     End If
 
                 Else
-                    LogIT(objDirectory.Name.ToString & " " & My.Resources.Language.IsAHiddenDirectory, EventLogEntryType.Information)
+                    LogIT(objDirectory.Name & " " & My.Resources.Language.IsAHiddenDirectory, EventLogEntryType.Information)
                 End If
                 If Not strParentDirectory Is Nothing Then
                     'add the bookmarks in this directory
@@ -384,7 +381,6 @@ Public Class IEBrowser : Inherits BMSBrowser
 #Region " Event Handlers "
     Private Function GetDirectories(ByVal path As String) As Boolean
         Dim objDirectory As DirectoryInfo
-        Dim objParentDirectories As New BMSBookmark
         Dim objCurDirectory As DirectoryInfo
         Dim arrDirectories() As DirectoryInfo
         Dim arrFiles() As FileInfo
@@ -423,7 +419,7 @@ Public Class IEBrowser : Inherits BMSBrowser
                         GetLinks(path & strSubDirName)
                     End If
                 Else
-                    LogIT(objCurDirectory.Name.ToString & " " & My.Resources.Language.IsAHiddenDirectory, EventLogEntryType.Information)
+                    LogIT(objCurDirectory.Name & " " & My.Resources.Language.IsAHiddenDirectory, EventLogEntryType.Information)
                 End If
             Next
             Return True
@@ -439,7 +435,6 @@ Public Class IEBrowser : Inherits BMSBrowser
     Private Function GetLinks(ByVal path As String) As Boolean
         Dim objDirectory As DirectoryInfo
         Dim objFile As FileInfo
-        Dim arrFubar() As String
         Dim arrDirectories() As DirectoryInfo
         Dim arrFiles() As FileInfo
         Dim Line As String 'current line being read in
@@ -454,7 +449,6 @@ Public Class IEBrowser : Inherits BMSBrowser
             arrDirectories = objDirectory.GetDirectories()
             arrFiles = objDirectory.GetFiles()
             For Each objFile In arrFiles
-                ReDim arrFubar(1)
                 If (objFile.Attributes And FileAttributes.Hidden) <> FileAttributes.Hidden Then
                     ' Only this exact lower-case name is skipped. Other non-hidden files are read,
                     ' but only names ending in ".URL", in any case, become bookmarks.
@@ -481,7 +475,7 @@ Public Class IEBrowser : Inherits BMSBrowser
                                     ' Trim strips leading and trailing separators, so "News\Tech\"
                                     ' becomes "News\Tech". The root path "\" trims to "" and is
                                     ' stored as "\".
-                                    strPath = path.Trim(CType("\", Char))
+                                    strPath = path.Trim("\"c)
                                 End If
                                 If strPath = "" Then
                                     strPath = "\"
@@ -497,15 +491,15 @@ Public Class IEBrowser : Inherits BMSBrowser
                         End If
                     End If
                 Else
-                    LogIT(objFile.FullName.ToString & " " & My.Resources.Language.IsAHiddenFile, EventLogEntryType.Information)
+                    LogIT(objFile.FullName & " " & My.Resources.Language.IsAHiddenFile, EventLogEntryType.Information)
                 End If
             Next
 
         Catch dnf As DirectoryNotFoundException
             'might happen in sandboxies where path not created
-            LogIT(dnf.Message.ToString, EventLogEntryType.Information)
+            LogIT(dnf.Message, EventLogEntryType.Information)
         Catch ua As UnauthorizedAccessException
-            LogIT(ua.Message.ToString, EventLogEntryType.Information)
+            LogIT(ua.Message, EventLogEntryType.Information)
         Catch ex As Exception
             ' Any other exception ends the scan of this folder, and the shortcuts not yet read
             ' from it are not loaded.
@@ -703,7 +697,7 @@ Public Class IEBrowser : Inherits BMSBrowser
                     ' The watch is stopped before the state changes, so the favorites written
                     ' during the sync do not raise these events again.
                     mobIEBrowser.StopWatch()
-                    gintSyncTriggeredBy = 1
+                    gintSyncTriggeredBy = BrowserType.IE
                     gintState = State.SYNC
             End Select
             ConfigTimers()
@@ -722,7 +716,7 @@ Public Class IEBrowser : Inherits BMSBrowser
             Select Case gintState
                 Case State.IDLE
                     mobIEBrowser.StopWatch()
-                    gintSyncTriggeredBy = 1
+                    gintSyncTriggeredBy = BrowserType.IE
                     gintState = State.SYNC
             End Select
             ConfigTimers()
@@ -739,7 +733,7 @@ Public Class IEBrowser : Inherits BMSBrowser
             Select Case gintState
                 Case State.IDLE
                     mobIEBrowser.StopWatch()
-                    gintSyncTriggeredBy = 1
+                    gintSyncTriggeredBy = BrowserType.IE
                     gintState = State.SYNC
             End Select
             ConfigTimers()
@@ -759,7 +753,7 @@ Public Class IEBrowser : Inherits BMSBrowser
             'only singular watch errors will be reported by
             'privetro because they are likely caused by filenames
         Else
-            LogIT(ErrMsg.ToString, EventLogEntryType.Warning)
+            LogIT(ErrMsg, EventLogEntryType.Warning)
         End If
     End Sub
 
@@ -820,8 +814,8 @@ Public Class IEBrowser : Inherits BMSBrowser
                         ' relative folder with its separators. For example, "C:\F\News\Site.url"
                         ' under "C:\F" gives "\News\", and a file in the root gives "\".
                         strPath = DeleteLeading(Mid(fi.FullName, strFolder.Length + 1, _
-                            fi.FullName.Length - fi.Name.Length - strFolder.Length), CType("\", Char))
-                        strKey = DeleteTrailing(strPath, CType("\", Char)) & AddLeading(strName, CType("\", Char)) & strURL
+                            fi.FullName.Length - fi.Name.Length - strFolder.Length), "\"c)
+                        strKey = DeleteTrailing(strPath, "\"c) & AddLeading(strName, "\"c) & strURL
 
                         If Not mobBookmarks.ContainsKey(strKey) Then
                             fi.Delete()
