@@ -884,7 +884,7 @@ Public Class CMBrowser
         Catch fcEx As Exception
         End Try
     End Sub
-    Friend Function TriggerImportBookmarksHTML(Optional ByVal flag As Boolean = False) As Boolean
+    Friend Function TriggerImportBookmarksHTML(Optional ByVal enableImport As Boolean = False) As Boolean
         Dim strPrefFile As String
         Dim strTempFile As String
         Dim Dir As String = GetCMFavoritesDir()
@@ -914,7 +914,7 @@ Public Class CMBrowser
             If file.BaseStream.Length > 0 Then
                 Do While file.Peek() <> -1
                     strLine = Trim(file.ReadLine)
-                    If flag Then
+                    If enableImport Then
                         'Turn ON the option to sync with the bookmarks.html file
                         If strLine.Contains("user_pref(""browser.places.importBookmarksHTML") Then
                             strLine = "user_pref(""browser.places.importBookmarksHTML"", true);"
@@ -931,7 +931,7 @@ Public Class CMBrowser
                 Loop
             End If
             If blnFound = False Then
-                If flag Then
+                If enableImport Then
                     strLine = "user_pref(""browser.places.importBookmarksHTML"", true);"
                 Else
                     strLine = "user_pref(""browser.places.importBookmarksHTML"", false);"
@@ -970,7 +970,7 @@ Public Class CMBrowser
         Finally
         End Try
     End Function
-    Friend Function ExportBookmarksHTML(Optional ByVal flag As Boolean = False) As Boolean
+    Friend Function ExportBookmarksHTML(Optional ByVal enableExport As Boolean = False) As Boolean
         Dim strPrefFile As String
         Dim strTempFile As String
         Dim Dir As String = GetCMFavoritesDir()
@@ -1000,7 +1000,7 @@ Public Class CMBrowser
             If file.BaseStream.Length > 0 Then
                 Do While file.Peek() <> -1
                     strLine = Trim(file.ReadLine)
-                    If flag Then
+                    If enableExport Then
                         'Turn ON the export to the bookmarks.html file
                         If strLine.Contains("user_pref(""browser.bookmarks.autoExportHTML") Then
                             strLine = "user_pref(""browser.bookmarks.autoExportHTML"", true);"
@@ -1017,7 +1017,7 @@ Public Class CMBrowser
                 Loop
             End If
             If blnFound = False Then
-                If flag Then
+                If enableExport Then
                     strLine = "user_pref(""browser.bookmarks.autoExportHTML"", true);"
                 Else
                     strLine = "user_pref(""browser.bookmarks.autoExportHTML"", false);"

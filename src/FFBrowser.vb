@@ -1090,12 +1090,12 @@ Public Class FFBrowser
 
     End Sub
 
-    Friend Function TriggerImportBookmarksHTML(Optional ByVal flag As Boolean = False) As Boolean
+    Friend Function TriggerImportBookmarksHTML(Optional ByVal enableImport As Boolean = False) As Boolean
         Dim reader As StreamReader = Nothing
         Dim writer As StreamWriter = Nothing
         Dim buffer As New ArrayList
         Dim line As String = ""
-        Dim blnFlag As Boolean = False
+        Dim blnFound As Boolean = False
 
         Dim firefoxdefdir As String = GetFFFavoritesDir()
         Dim FF_prefs As String
@@ -1125,16 +1125,16 @@ Public Class FFBrowser
             If reader.BaseStream.Length > 0 Then
                 While reader.Peek <> -1
                     line = Trim(reader.ReadLine())
-                    If flag = True Then
+                    If enableImport = True Then
                         If line.Contains("user_pref(""browser.places.importBookmarksHTML") Then
                             line = "user_pref(""browser.places.importBookmarksHTML"", true);"
-                            blnFlag = True
+                            blnFound = True
                         End If
 
                     Else
                         If line.Contains("user_pref(""browser.places.importBookmarksHTML") Then
                             line = "user_pref(""browser.places.importBookmarksHTML"", false);"
-                            blnFlag = True
+                            blnFound = True
                         End If
                     End If
 
@@ -1142,8 +1142,8 @@ Public Class FFBrowser
                 End While
             End If
 
-            If blnFlag = False Then
-                If flag = True Then
+            If blnFound = False Then
+                If enableImport = True Then
                     line = "user_pref(""browser.places.importBookmarksHTML"", true);"
                 Else
                     line = "user_pref(""browser.places.importBookmarksHTML"", false);"
@@ -1199,12 +1199,12 @@ Public Class FFBrowser
 
     End Function
 
-    Friend Function ExportBookmarksHTML(Optional ByVal flag As Boolean = False) As Boolean
+    Friend Function ExportBookmarksHTML(Optional ByVal enableExport As Boolean = False) As Boolean
         Dim reader As StreamReader = Nothing
         Dim writer As StreamWriter = Nothing
         Dim buffer As New ArrayList
         Dim line As String = ""
-        Dim blnFlag As Boolean = False
+        Dim blnFound As Boolean = False
 
         Dim firefoxdefdir As String = GetFFFavoritesDir()
         Dim FF_prefs As String
@@ -1235,17 +1235,17 @@ Public Class FFBrowser
             If reader.BaseStream.Length > 0 Then
                 While reader.Peek <> -1
                     line = Trim(reader.ReadLine())
-                    If flag = True Then
+                    If enableExport = True Then
                         If line.Contains("user_pref(""browser.bookmarks.autoExportHTML") Then
                             line = "user_pref(""browser.bookmarks.autoExportHTML"", true);"
-                            blnFlag = True
+                            blnFound = True
                         End If
 
                     Else
 
                         If line.Contains("user_pref(""browser.bookmarks.autoExportHTML") Then
                             line = "user_pref(""browser.bookmarks.autoExportHTML"", false);"
-                            blnFlag = True
+                            blnFound = True
                         End If
 
                     End If
@@ -1255,9 +1255,9 @@ Public Class FFBrowser
                 End While
             End If
 
-            If blnFlag = False Then
+            If blnFound = False Then
                 '---  if the line is not present (due to circumstances?)
-                If flag = True Then
+                If enableExport = True Then
                     line = "user_pref(""browser.bookmarks.autoExportHTML"", true);"
                 Else
                     line = "user_pref(""browser.bookmarks.autoExportHTML"", false);"
