@@ -1065,7 +1065,7 @@ Public Class FFBrowser
                 If entry = 0 Then
                     '--- checks for the file being updated more than once before import?
                     Select Case gintState
-                        Case 6
+                        Case State.IDLE
                             modMain.mobFFBrowser.StopWatch()
                             gintSyncTriggeredBy = BrowserType.Firefox
                             gintState = State.SYNC

@@ -520,36 +520,36 @@ Public Class NSBrowser
 
         Try
             gstrStatus = My.Resources.Language.WritingNetscapeBookmarks
-            If IsRunning(3) Then
+            If IsRunning(BrowserType.Netscape) Then
                 'Cannot be executed if browser is currently running
-                If gintSyncTriggeredBy <> 3 Then
+                If gintSyncTriggeredBy <> BrowserType.Netscape Then
                     'a trigger other than running browser detected 
                     Try
                         objXMLfile = File.CreateText(strInternalFile)
                     Catch ex
                         LogIT("NSBrowser.WriteFavorites.CreateInternalFile - " & ex.ToString(), EventLogEntryType.Warning)
                     End Try
-                    garrIsBrowserCurrent(3) = False
+                    garrIsBrowserCurrent(BrowserType.Netscape) = False
                 Else
                     'trigger is Netscape running
                     If File.Exists(strInternalFile) Then
                         Try
                             File.Delete(strInternalFile)
                             objXMLfile = File.CreateText(strInternalFile)
-                            garrIsBrowserCurrent(3) = False
+                            garrIsBrowserCurrent(BrowserType.Netscape) = False
                             Exit Try
                         Catch ex
                             LogIT("NSBrowser.WriteFavorites.ReCreateInternalFile - " & ex.ToString(), EventLogEntryType.Warning)
                             Exit Try
                         End Try
                     Else
-                        garrIsBrowserCurrent(3) = True
+                        garrIsBrowserCurrent(BrowserType.Netscape) = True
                         Return True
                     End If
                 End If
             Else
                 'Not starting from running browser
-                If gintSyncTriggeredBy <> 3 Then
+                If gintSyncTriggeredBy <> BrowserType.Netscape Then
                     'Netscape WriteFavorites request triggered by other than current setting
                     Try
                         If File.Exists(strBookmarkFile) Then
@@ -576,7 +576,7 @@ Public Class NSBrowser
                             Dim objPersist As New BMSPersist
                             objPersist.FlushAddDeleteBanks(mobNSBrowser.GetNSFavoritesDir())
 
-                            garrIsBrowserCurrent(3) = True
+                            garrIsBrowserCurrent(BrowserType.Netscape) = True
                             Return True
                         Else
                             Return True
@@ -589,7 +589,7 @@ Public Class NSBrowser
             If objXMLfile Is Nothing Then Return False
 
             If gblnWriteXBELControlFile = True Then
-                ControlFile.Write(NSBookmarks, 3)
+                ControlFile.Write(NSBookmarks, BrowserType.Netscape)
             End If
 
             'Begin assemble Bookmark list
@@ -617,13 +617,13 @@ Public Class NSBrowser
 
             objXMLfile.Close()
 
-            If IsRunning(3) = False Then 'Netscape is not running
+            If IsRunning(BrowserType.Netscape) = False Then 'Netscape is not running
 
-                If gintSyncTriggeredBy <> 3 Then
+                If gintSyncTriggeredBy <> BrowserType.Netscape Then
                     'Netscape WriteFavorites request triggered by other than current setting
                     File.Copy(strBookmarkFile & ".bms.tmp", strBookmarkFile, True)
                     File.Delete(strBookmarkFile & ".bms.tmp")
-                    garrIsBrowserCurrent(3) = True
+                    garrIsBrowserCurrent(BrowserType.Netscape) = True
                     'The file holds the whole set now: the banks are spent
                     Dim objBanks As New BMSPersist
                     objBanks.FlushAddDeleteBanks(mobNSBrowser.GetNSFavoritesDir())
@@ -1002,10 +1002,10 @@ Public Class NSBrowser
 
             If intCompare = 0 Then
                 Select Case gintState
-                    Case 6
+                    Case State.IDLE
                         mobNSBrowser.StopWatch()
-                        gintSyncTriggeredBy = 3
-                        gintState = 8
+                        gintSyncTriggeredBy = BrowserType.Netscape
+                        gintState = State.SYNC
                 End Select
                 ConfigTimers()
             End If
