@@ -785,7 +785,7 @@ Public Class CMBrowser
                     intTag = Line.IndexOf(strTag2)
                     If intTag <> -1 Then
                         strLine = Line.Substring(intTag + strTag2.Length)
-                        strRetVal = DeleteTrailing(strLine, CChar(CStr(">")))
+                        strRetVal = DeleteTrailing(strLine, ">"c)
                         'this is the tag
                         mobCMBrowser.BookmarksDocumentType = strRetVal
                     End If
@@ -797,7 +797,7 @@ Public Class CMBrowser
                     intTag = Line.IndexOf(strTag2)
                     If intTag <> -1 Then
                         strLine = Line.Substring(intTag + strTag2.Length)
-                        strRetVal = DeleteTrailing(strLine, CChar(CStr(">")))
+                        strRetVal = DeleteTrailing(strLine, ">"c)
                         mobCMBrowser.BookmarksMetaTag = strRetVal
                     End If
                 Case "</DL"

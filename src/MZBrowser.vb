@@ -279,9 +279,9 @@ Public Class MZBrowser
                         fs.Close()
                         Dim LL As String = "directory"
                         Dim strResults As String = System.Text.Encoding.ASCII.GetString(bytData)
-                        Dim b1 As Integer = CInt(strResults.IndexOf("directory") + 10)
+                        Dim b1 As Integer = strResults.IndexOf("directory") + 10
                         If b1 > 0 Then
-                            Dim b2 As Integer = CInt(strResults.IndexOf(".slt") + 4)
+                            Dim b2 As Integer = strResults.IndexOf(".slt") + 4
                             mstrPath = strResults.Substring(b1, _
                                 b2 - b1)
                         End If

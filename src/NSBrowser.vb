@@ -402,49 +402,49 @@ Public Class NSBrowser
                     End If
 
                     If FTPProxy <> "" Then
-                        SetRegistryKey("FTPProxy", CStr(FTPProxy))
+                        SetRegistryKey("FTPProxy", FTPProxy)
                         FTPProxy = ""
                         intFTPProxy = 0
                     End If
 
                     If FTPProxyPort <> "" Then
-                        SetRegistryKey("FTPProxyPort", CStr(FTPProxyPort))
+                        SetRegistryKey("FTPProxyPort", FTPProxyPort)
                         FTPProxyPort = ""
                         intFTPProxyPort = 0
                     End If
 
                     If HTTPProxy <> "" Then
-                        SetRegistryKey("HTTPProxy", CStr(HTTPProxy))
+                        SetRegistryKey("HTTPProxy", HTTPProxy)
                         HTTPProxy = ""
                         intHTTPProxy = 0
                     End If
 
                     If HTTPProxyPort <> "" Then
-                        SetRegistryKey("HTTPProxyPort", CStr(HTTPProxyPort))
+                        SetRegistryKey("HTTPProxyPort", HTTPProxyPort)
                         HTTPProxyPort = ""
                         intHTTPProxyPort = 0
                     End If
 
                     If SOCKSProxy <> "" Then
-                        SetRegistryKey("SOCKSProxy", CStr(SOCKSProxy))
+                        SetRegistryKey("SOCKSProxy", SOCKSProxy)
                         SOCKSProxy = ""
                         intSOCKSProxy = 0
                     End If
 
                     If SOCKSProxyPort <> "" Then
-                        SetRegistryKey("SOCKSProxyPort", CStr(SOCKSProxyPort))
+                        SetRegistryKey("SOCKSProxyPort", SOCKSProxyPort)
                         SOCKSProxyPort = ""
                         intSOCKSProxyPort = 0
                     End If
 
                     If SSLProxy <> "" Then
-                        SetRegistryKey("SSLProxy", CStr(SSLProxy))
+                        SetRegistryKey("SSLProxy", SSLProxy)
                         SSLProxy = ""
                         intSSLProxy = 0
                     End If
 
                     If SSLProxyPort <> "" Then
-                        SetRegistryKey("SSLProxyPort", CStr(SSLProxyPort))
+                        SetRegistryKey("SSLProxyPort", SSLProxyPort)
                         SSLProxyPort = ""
                         intSSLProxyPort = 0
                     End If
@@ -672,7 +672,6 @@ Public Class NSBrowser
     Friend Sub WriteMenuNodes(ByVal Nodes As TreeNodeCollection, ByVal owrite As StreamWriter)
         Dim arrFullPath As Array
         Dim strURLPath As String
-        Dim objData As BMSBookmark
         Dim ID As String
 
         Try
@@ -685,15 +684,14 @@ Public Class NSBrowser
                 Dim linkData As New BMSBookmark
                 If Not objNode.Tag Is Nothing Then
                     linkData = CType(objNode.Tag, BMSBookmark)
-                    If CStr(linkData.URL) <> "" Then
+                    If linkData.URL <> "" Then
 
                         arrFullPath = Split(objNode.FullPath, "\")
                         strURLPath = DeleteLeading(objNode.FullPath.Remove(0, arrFullPath(0).length), "\"c)
                         If InStr(strURLPath, "\") = 0 Then strURLPath = "\" & strURLPath 'Root bookmarks are keyed "\" & Name & URL
 
-                        If NSBookmarks.ContainsKey(CStr(strURLPath & linkData.URL)) Then
-                            objData = CType(NSBookmarks.Item(CStr(strURLPath & linkData.URL)), BMSBookmark)
-                            linkData = objData
+                        If NSBookmarks.ContainsKey(strURLPath & linkData.URL) Then
+                            linkData = CType(NSBookmarks.Item(strURLPath & linkData.URL), BMSBookmark)
                         End If
 
                         owrite.Write(Write.OpenTerm() & "<A HREF=" & Chr(34) & linkData.URL & Chr(34))
@@ -889,10 +887,10 @@ Public Class NSBrowser
                         strID = Line.Substring(intID, Line.IndexOf("""", intID) - intID)
                         istrNamePath = System.Web.HttpUtility.HtmlDecode(Line.Substring(intName, Line.IndexOf("</H", intName) - intName))
 
-                        If Not NSBookmarksTree.ContainsKey(CStr(strID)) Then
-                            NSBookmarksTree.Add(CStr(strID), CStr(istrNamePath))
+                        If Not NSBookmarksTree.ContainsKey(strID) Then
+                            NSBookmarksTree.Add(strID, istrNamePath)
                             strCurrentNodeID = strID
-                            NSPath.Push(CStr(istrNamePath))
+                            NSPath.Push(istrNamePath)
                         End If
 
                     End If
