@@ -807,7 +807,7 @@ Public Class FFBrowser
     Private Function Parseline(ByVal Line As String) As FFBookmark
         Static oParseStack As New Stack
         Static strComment As String
-        Static strIndentation As String
+        Static strCurrentNodeID As String
         Const s_DL As String = "<DL>"
         Const s_DT As String = "<DT>"
         Const s_H As String = "<H"
@@ -829,20 +829,20 @@ Public Class FFBrowser
         Dim intEnd As Integer
         Dim intfeed As Integer
         Dim inticon As Integer
-        Dim intcreated As Integer
+        Dim intcharset As Integer
         Dim intpath As Integer
         Dim strType As String
-        Dim int1 As Integer
+        Dim intname As Integer
         Dim inthtml As Integer
         Dim intid As Integer
         Dim intstart As Integer
         Dim intmodified As Integer
-        Dim intadded As Integer
+        Dim intvisited As Integer
         Dim intpersonal As Integer
         Dim intlink As Integer
         Dim intshortcut As Integer
         Dim buffer As Array
-        Dim strShortcut As String
+        Dim strTag As String
         Dim strTest As String
         Dim strPath As String = ""
         Dim strTemp As String
@@ -853,12 +853,12 @@ Public Class FFBrowser
 
         Try
             If Line.Length > 0 Then
-                strShortcut = Line.Substring(0, 4)
+                strTag = Line.Substring(0, 4)
             Else
-                strShortcut = ""
+                strTag = ""
             End If
 
-            Select Case strShortcut
+            Select Case strTag
                 Case s_DL
                     strTest = "ID="
                     iStartPos = Line.IndexOf(strTest)
@@ -880,15 +880,15 @@ Public Class FFBrowser
                         '--- assume that DT followed by A is a link (no sub procesing)
                         If Line.IndexOf(" ID=") > 0 Then intid = Line.IndexOf(" ID=") + " ID=""".Length
                         If Line.IndexOf("A HREF=") > 0 Then intlink = Line.IndexOf("A HREF=") + "A HREF=""".Length
-                        If Line.IndexOf("LAST_CHARSET=") > 0 Then intcreated = Line.IndexOf("LAST_CHARSET=") + "LAST_CHARSET=""".Length
-                        If Line.IndexOf("LAST_VISIT=") > 0 Then intadded = Line.IndexOf("LAST_VISIT=") + "LAST_VISIT=""".Length
+                        If Line.IndexOf("LAST_CHARSET=") > 0 Then intcharset = Line.IndexOf("LAST_CHARSET=") + "LAST_CHARSET=""".Length
+                        If Line.IndexOf("LAST_VISIT=") > 0 Then intvisited = Line.IndexOf("LAST_VISIT=") + "LAST_VISIT=""".Length
                         If Line.IndexOf("LAST_MODIFIED=") > 0 Then intmodified = Line.IndexOf("LAST_MODIFIED=") + "LAST_MODIFIED=""".Length
                         If Line.IndexOf("ICON=") > 0 Then inticon = Line.IndexOf("ICON=") + "ICON=""".Length
                         If Line.IndexOf("FEEDURL=") > 0 Then intfeed = Line.IndexOf("FEEDURL=") + "FEEDURL=""".Length
                         If Line.IndexOf("SHORTCUTURL=") > 0 Then intshortcut = Line.IndexOf("SHORTCUTURL=") + "SHORTCUTURL=""".Length
-                        int1 = Line.IndexOf(""">") + 2
+                        intname = Line.IndexOf(""">") + 2
 
-                        strFFTitle = HttpUtility.HtmlDecode(Line.Substring(int1, Line.IndexOf("</A>", int1) - int1))
+                        strFFTitle = HttpUtility.HtmlDecode(Line.Substring(intname, Line.IndexOf("</A>", intname) - intname))
                         mFF.Name = strFFTitle
                         If intid > 0 Then mFF.ID = Line.Substring(intid, Line.IndexOf("""", intid) - intid)
                         mFF.URL = Line.Substring(intlink, Line.IndexOf("""", intlink) - intlink)
@@ -896,8 +896,8 @@ Public Class FFBrowser
                         If intshortcut > 0 Then mFF.ShortcutURL = Line.Substring(intshortcut, Line.IndexOf("""", intshortcut) - intshortcut)
                         If intfeed > 0 Then mFF.FeedURL = Line.Substring(intfeed, Line.IndexOf("""", intfeed) - intfeed)
                         If inticon > 0 Then mFF.Icon = Line.Substring(inticon, Line.IndexOf("""", inticon) - inticon)
-                        If intcreated > 0 Then mFF.CharSet = Line.Substring(intcreated, Line.IndexOf("""", intcreated) - intcreated)
-                        If intadded > 0 Then mFF.LastVisit = Line.Substring(intadded, Line.IndexOf("""", intadded) - intadded)
+                        If intcharset > 0 Then mFF.CharSet = Line.Substring(intcharset, Line.IndexOf("""", intcharset) - intcharset)
+                        If intvisited > 0 Then mFF.LastVisit = Line.Substring(intvisited, Line.IndexOf("""", intvisited) - intvisited)
                         If intmodified > 0 Then mFF.LastModified = Line.Substring(intmodified, Line.IndexOf("""", intmodified) - intmodified)
 
                         '--- parse the path for trees etc
@@ -913,7 +913,7 @@ Public Class FFBrowser
 
                         If String.Compare(strPath, "") = 0 Then strPath = "\"
 
-                        strIndentation = modTools.AddTrailing(strPath, "\"c) & mFF.Name & mFF.URL
+                        strCurrentNodeID = modTools.AddTrailing(strPath, "\"c) & mFF.Name & mFF.URL
                     End If
                     '--- work out if we are dealing with an Anchor or just a H type node (link or Folder)
                     strTest = s_H
@@ -928,7 +928,7 @@ Public Class FFBrowser
                         If Line.IndexOf("ADD_DATE=") > 0 Then intstart = Line.IndexOf("ADD_DATE=") + "ADD_DATE=""".Length
                         If Line.IndexOf("LAST_MODIFIED=") > 0 Then intmodified = Line.IndexOf("LAST_MODIFIED=") + "LAST_MODIFIED=""".Length
                         If Line.IndexOf("PERSONAL_TOOLBAR_FOLDER=") > 0 Then intpersonal = Line.IndexOf("PERSONAL_TOOLBAR_FOLDER=") + "PERSONAL_TOOLBAR_FOLDER=""".Length
-                        If Line.IndexOf(""">") > 0 Then int1 = Line.IndexOf(""">") + """>".Length
+                        If Line.IndexOf(""">") > 0 Then intname = Line.IndexOf(""">") + """>".Length
                         If inthtml > 0 Then strType = Line.Substring(inthtml, Line.IndexOf(" ", inthtml) - inthtml)
 
                         If intpersonal > 0 Then
@@ -939,16 +939,16 @@ Public Class FFBrowser
                             If intstart > 0 Then modMain.mobFFBrowser.PersonalToolbarAddDate = HttpUtility.HtmlDecode(Line.Substring(intstart, 10))
                             If intmodified > 0 Then modMain.mobFFBrowser.PersonalToolbarModifiedDate = HttpUtility.HtmlDecode(Line.Substring(intmodified, 10))
                             If intid > 0 Then modMain.mobFFBrowser.PersonalToolbarID = HttpUtility.HtmlDecode(Line.Substring(intid, 12))
-                            If int1 > 0 Then modMain.mobFFBrowser.PersonalToolbarName = HttpUtility.HtmlDecode(Line.Substring(int1, Line.Length - int1 - 5))
+                            If intname > 0 Then modMain.mobFFBrowser.PersonalToolbarName = HttpUtility.HtmlDecode(Line.Substring(intname, Line.Length - intname - 5))
                         End If
 
-                        strPath = HttpUtility.HtmlDecode(Line.Substring(int1, Line.IndexOf("</H", int1) - int1))
-                        strFFPath = modTools.AddTrailing(strPath, "\"c) & mFF.Name & mFF.URL & strIndentation
+                        strPath = HttpUtility.HtmlDecode(Line.Substring(intname, Line.IndexOf("</H", intname) - intname))
+                        strFFPath = modTools.AddTrailing(strPath, "\"c) & mFF.Name & mFF.URL & strCurrentNodeID
 
                         If Not FFBookmarksTree.ContainsKey(strFFPath) Then
                             '--- avoid duplicate dictionary entries 
                             FFBookmarksTree.Add(strFFPath, strPath)
-                            strIndentation = strFFPath
+                            strCurrentNodeID = strFFPath
                             oParseStack.Push(strPath)
                         End If
                     End If
@@ -980,11 +980,11 @@ Public Class FFBrowser
                     strComment = Line.Substring("<DD>".Length, Line.Length - "<DD>".Length)
 
                     '--- assume it links to the last title 
-                    If modMain.mobFFBrowser.FFBookmarks.ContainsKey(strIndentation) = True Then
-                        modMain.mobFFBrowser.FFBookmarks.Item(strIndentation).Comment = strComment
+                    If modMain.mobFFBrowser.FFBookmarks.ContainsKey(strCurrentNodeID) = True Then
+                        modMain.mobFFBrowser.FFBookmarks.Item(strCurrentNodeID).Comment = strComment
 
                     Else
-                        If String.Compare(modMain.mobFFBrowser.PersonalToolbarID, strIndentation) = 0 Then
+                        If String.Compare(modMain.mobFFBrowser.PersonalToolbarID, strCurrentNodeID) = 0 Then
                             modMain.mobFFBrowser.PersonalToolbarComments = strComment
                         End If
 

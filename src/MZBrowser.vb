@@ -433,8 +433,8 @@ Dim foStream As IO.StreamReader
     ''' </summary>
     Private Function Parseline(ByVal Line As String) As MZBookmark
         Dim intHREF As Integer
-        Dim intLastVisitPos As Integer
-        Dim intAdd_DatePos As Integer
+        Dim intLast_CharSetPos As Integer
+        Dim intLast_VisitPos As Integer
         Dim intFolderAdd_DatePos As Integer
         Dim intLast_ModifiedPos As Integer
         Dim intattr As Integer
@@ -454,8 +454,8 @@ Dim foStream As IO.StreamReader
         Dim mzReturn As MZBookmark = New MZBookmark()
         Static folderStack As New Stack()
         Dim tarray As System.Array
-        Static strTopic As String
-        Static strHREF As String
+        Static strComment As String
+        Static strCurrentNodeID As String
         Try
             If Line.Length > 0 Then
                 strToken = Line.Substring(0, 4)
@@ -475,8 +475,8 @@ Dim foStream As IO.StreamReader
                     If intHREF <> -1 Then
                         If Line.IndexOf(" ID=") > 0 Then intFirstElement = Line.IndexOf(" ID=") + 5
                         If Line.IndexOf("A HREF=") > 0 Then intHREF = Line.IndexOf("A HREF=") + 8
-                        If Line.IndexOf("LAST_CHARSET=") > 0 Then intLastVisitPos = Line.IndexOf("LAST_CHARSET=") + 14
-                        If Line.IndexOf("LAST_VISIT=") > 0 Then intAdd_DatePos = Line.IndexOf("LAST_VISIT=") + 12
+                        If Line.IndexOf("LAST_CHARSET=") > 0 Then intLast_CharSetPos = Line.IndexOf("LAST_CHARSET=") + 14
+                        If Line.IndexOf("LAST_VISIT=") > 0 Then intLast_VisitPos = Line.IndexOf("LAST_VISIT=") + 12
                         If Line.IndexOf("LAST_MODIFIED=") > 0 Then intLast_ModifiedPos = Line.IndexOf("LAST_MODIFIED=") + 15
                         If Line.IndexOf("ICON=") > 0 Then intICON = Line.IndexOf("ICON=") + 6
                         If Line.IndexOf("FEEDURL=") > 0 Then intfeedurl = Line.IndexOf("FEEDURL=") + 9
@@ -495,10 +495,10 @@ Dim foStream As IO.StreamReader
                                                Line.IndexOf("""", intfeedurl) - intfeedurl)
                         If intICON > 0 Then mzReturn.Icon = Line.Substring(intICON, _
                             Line.IndexOf("""", intICON) - intICON)
-                        If intLastVisitPos > 0 Then mzReturn.CharSet = Line.Substring(intLastVisitPos, _
-                                              Line.IndexOf("""", intLastVisitPos) - intLastVisitPos)
-                        If intAdd_DatePos > 0 Then mzReturn.LastVisit = Line.Substring(intAdd_DatePos, _
-                            Line.IndexOf("""", intAdd_DatePos) - intAdd_DatePos)
+                        If intLast_CharSetPos > 0 Then mzReturn.CharSet = Line.Substring(intLast_CharSetPos, _
+                                              Line.IndexOf("""", intLast_CharSetPos) - intLast_CharSetPos)
+                        If intLast_VisitPos > 0 Then mzReturn.LastVisit = Line.Substring(intLast_VisitPos, _
+                            Line.IndexOf("""", intLast_VisitPos) - intLast_VisitPos)
                         If intLast_ModifiedPos > 0 Then mzReturn.LastModified = Line.Substring(intLast_ModifiedPos, _
                             Line.IndexOf("""", intLast_ModifiedPos) - intLast_ModifiedPos)
 
@@ -510,7 +510,7 @@ Dim foStream As IO.StreamReader
                         strPath = DeleteTrailing(strPath, "\")
                         mzReturn.Path = HttpUtility.HtmlDecode(strPath)
                         If strPath = "" Then strPath = "\"
-                        strHREF = AddTrailing(strPath, "\") + mzReturn.Name + mzReturn.URL
+                        strCurrentNodeID = AddTrailing(strPath, "\") + mzReturn.Name + mzReturn.URL
                     End If
 
                     strtemp = "<H"
@@ -544,7 +544,7 @@ Dim foStream As IO.StreamReader
                                                Line.IndexOf("</H", intstartname) - intstartname))
                         If Not MZBookmarksTree.ContainsKey(strHREFName) Then
                             MZBookmarksTree.Add(strHREFName, strPath)
-                            strHREF = strHREFName
+                            strCurrentNodeID = strHREFName
                             folderStack.Push(strPath)
                         End If
                     End If
@@ -577,12 +577,12 @@ Dim foStream As IO.StreamReader
                         folderStack.Pop()
                     End If
                 Case "<DD>"
-                    strTopic = Line.Substring(4, Line.Length - 4)
-                    If mobMZBrowser.MZBookmarks.ContainsKey(strHREF) Then
-                        mobMZBrowser.MZBookmarks.Item(strHREF).Comment = strTopic
+                    strComment = Line.Substring(4, Line.Length - 4)
+                    If mobMZBrowser.MZBookmarks.ContainsKey(strCurrentNodeID) Then
+                        mobMZBrowser.MZBookmarks.Item(strCurrentNodeID).Comment = strComment
                     Else
-                        If String.Compare(mobMZBrowser.PersonalToolbarID, strHREF) = 0 Then
-                            mobMZBrowser.PersonalToolbarComments = strTopic
+                        If String.Compare(mobMZBrowser.PersonalToolbarID, strCurrentNodeID) = 0 Then
+                            mobMZBrowser.PersonalToolbarComments = strComment
                         End If
                     End If
 
