@@ -689,7 +689,7 @@ Public Class CMBrowser
         Dim strLine As String
         Dim strRetVal As String
         Dim strTag2 As String
-        Dim sPath As String
+        Dim strHeading As String
         Dim strPathSegment As String
         Dim Bookmark As New CMBookmark
         Static Paths As New Stack()
@@ -761,7 +761,7 @@ Public Class CMBrowser
                         If Line.IndexOf("LAST_MODIFIED=") > 0 Then intLastModified = Line.IndexOf("LAST_MODIFIED=") + 15
                         If Line.IndexOf("PERSONAL_TOOLBAR_FOLDER=") > 0 Then intPTF = Line.IndexOf("PERSONAL_TOOLBAR_FOLDER=") + 25
                         If Line.IndexOf("""" + ">") > 0 Then intH_NameBegin = Line.IndexOf("""" + ">") + 2
-                        If intH_Begin > 0 Then sPath = Line.Substring(intH_Begin, Line.IndexOf(" ", intH_Begin) - intH_Begin)
+                        If intH_Begin > 0 Then strHeading = Line.Substring(intH_Begin, Line.IndexOf(" ", intH_Begin) - intH_Begin)
                         If intPTF > 0 Then
                             Bookmark.IsPersonalFolder = HttpUtility.HtmlDecode(RemoveQuotes(Line.Substring(intPTF, 5)))
                         End If

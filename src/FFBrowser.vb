@@ -1053,7 +1053,7 @@ Public Class FFBrowser
 
     Private Sub objFFWatcher_FileChanged(ByVal FullPath As String) Handles objFFWatcher.FileChanged
         Dim FF As String
-        Dim entry As Integer
+        Dim intCompare As Integer
         Dim message As String
         Try
             Dim ff_file As String = ""
@@ -1061,8 +1061,8 @@ Public Class FFBrowser
             If gblnAutoSyncSelected = True Then
                 ff_file = GetFFBookmarksFile()
 
-                entry = String.Compare(FullPath, ff_file)
-                If entry = 0 Then
+                intCompare = String.Compare(FullPath, ff_file)
+                If intCompare = 0 Then
                     '--- checks for the file being updated more than once before import?
                     Select Case gintState
                         Case State.IDLE

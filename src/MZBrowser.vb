@@ -438,7 +438,7 @@ Dim foStream As IO.StreamReader
         Dim intFolderAdd_DatePos As Integer
         Dim intLast_ModifiedPos As Integer
         Dim intattr As Integer
-        Dim intFirstElement As Integer
+        Dim intID As Integer
         Dim intICON As Integer
         Dim intPersonalFolder As Integer
         Dim intfeedurl As Integer
@@ -473,7 +473,7 @@ Dim foStream As IO.StreamReader
                     strtemp = "<A HREF="
                     intHREF = Line.IndexOf(strtemp)
                     If intHREF <> -1 Then
-                        If Line.IndexOf(" ID=") > 0 Then intFirstElement = Line.IndexOf(" ID=") + 5
+                        If Line.IndexOf(" ID=") > 0 Then intID = Line.IndexOf(" ID=") + 5
                         If Line.IndexOf("A HREF=") > 0 Then intHREF = Line.IndexOf("A HREF=") + 8
                         If Line.IndexOf("LAST_CHARSET=") > 0 Then intLast_CharSetPos = Line.IndexOf("LAST_CHARSET=") + 14
                         If Line.IndexOf("LAST_VISIT=") > 0 Then intLast_VisitPos = Line.IndexOf("LAST_VISIT=") + 12
@@ -485,8 +485,8 @@ Dim foStream As IO.StreamReader
                         strHREFName = HttpUtility.HtmlDecode(Line.Substring(intstartname, _
                                                 Line.IndexOf("</A>", intstartname) - intstartname))
                         mzReturn.Name = strHREFName
-                        If intFirstElement > 0 Then mzReturn.ID = Line.Substring(intFirstElement, _
-                               Line.IndexOf("""", intFirstElement) - intFirstElement)
+                        If intID > 0 Then mzReturn.ID = Line.Substring(intID, _
+                               Line.IndexOf("""", intID) - intID)
                         mzReturn.URL = Line.Substring(intHREF, _
                                                 Line.IndexOf("""", intHREF) - intHREF)
                         If intShortcut > 0 Then mzReturn.ShortcutURL = Line.Substring(intShortcut, _
@@ -518,7 +518,7 @@ Dim foStream As IO.StreamReader
                     If intattr <> -1 Then
                         If Line.IndexOf("<H") > 0 Then intTopic = Line.IndexOf("<H") + 1
                         If Line.IndexOf("</H") > 0 Then intendname = Line.IndexOf("</H") + 2
-                        If Line.IndexOf(" ID=") > 0 Then intFirstElement = Line.IndexOf(" ID=") + 5
+                        If Line.IndexOf(" ID=") > 0 Then intID = Line.IndexOf(" ID=") + 5
                         If Line.IndexOf("LAST_MODIFIED=") > 0 Then intLast_ModifiedPos = Line.IndexOf("LAST_MODIFIED=") + 15
                         If Line.IndexOf("ADD_DATE=") > 0 Then intFolderAdd_DatePos = Line.IndexOf("ADD_DATE=") + 10
                         If Line.IndexOf("LAST_MODIFIED=") > 0 Then intLast_ModifiedPos = Line.IndexOf("LAST_MODIFIED=") + 15
@@ -533,13 +533,13 @@ Dim foStream As IO.StreamReader
                                                                Line.Substring(intFolderAdd_DatePos, 10))
                             If intLast_ModifiedPos > 0 Then mobMZBrowser.PersonalToolbarModifiedDate = HttpUtility.HtmlDecode( _
                                   Line.Substring(intLast_ModifiedPos, 10))
-                            If intFirstElement > 0 Then mobMZBrowser.PersonalToolbarID = HttpUtility.HtmlDecode( _
-                                         Line.Substring(intFirstElement, 12))
+                            If intID > 0 Then mobMZBrowser.PersonalToolbarID = HttpUtility.HtmlDecode( _
+                                         Line.Substring(intID, 12))
                             If intstartname > 0 Then mobMZBrowser.PersonalToolbarName = HttpUtility.HtmlDecode( _
                               Line.Substring(intstartname, Line.Length - intstartname - 5))
                         End If
-                        strHREFName = Line.Substring(intFirstElement, _
-                                                Line.IndexOf("""", intFirstElement) - intFirstElement)
+                        strHREFName = Line.Substring(intID, _
+                                                Line.IndexOf("""", intID) - intID)
                         strPath = HttpUtility.HtmlDecode(Line.Substring(intstartname, _
                                                Line.IndexOf("</H", intstartname) - intstartname))
                         If Not MZBookmarksTree.ContainsKey(strHREFName) Then
