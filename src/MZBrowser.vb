@@ -279,9 +279,9 @@ Public Class MZBrowser
                         fs.Close()
                         Dim LL As String = "directory"
                         Dim strResults As String = System.Text.Encoding.ASCII.GetString(bytData)
-                        Dim b1 As Integer = CInt(strResults.IndexOf("directory") + 10)
+                        Dim b1 As Integer = strResults.IndexOf("directory") + 10
                         If b1 > 0 Then
-                            Dim b2 As Integer = CInt(strResults.IndexOf(".slt") + 4)
+                            Dim b2 As Integer = strResults.IndexOf(".slt") + 4
                             mstrPath = strResults.Substring(b1, _
                                 b2 - b1)
                         End If
@@ -433,12 +433,12 @@ Dim foStream As IO.StreamReader
     ''' </summary>
     Private Function Parseline(ByVal Line As String) As MZBookmark
         Dim intHREF As Integer
-        Dim intLastVisitPos As Integer
-        Dim intAdd_DatePos As Integer
+        Dim intLast_CharSetPos As Integer
+        Dim intLast_VisitPos As Integer
         Dim intFolderAdd_DatePos As Integer
         Dim intLast_ModifiedPos As Integer
         Dim intattr As Integer
-        Dim intFirstElement As Integer
+        Dim intID As Integer
         Dim intICON As Integer
         Dim intPersonalFolder As Integer
         Dim intfeedurl As Integer
@@ -454,8 +454,8 @@ Dim foStream As IO.StreamReader
         Dim mzReturn As MZBookmark = New MZBookmark()
         Static folderStack As New Stack()
         Dim tarray As System.Array
-        Static strTopic As String
-        Static strHREF As String
+        Static strComment As String
+        Static strCurrentNodeID As String
         Try
             If Line.Length > 0 Then
                 strToken = Line.Substring(0, 4)
@@ -473,10 +473,10 @@ Dim foStream As IO.StreamReader
                     strtemp = "<A HREF="
                     intHREF = Line.IndexOf(strtemp)
                     If intHREF <> -1 Then
-                        If Line.IndexOf(" ID=") > 0 Then intFirstElement = Line.IndexOf(" ID=") + 5
+                        If Line.IndexOf(" ID=") > 0 Then intID = Line.IndexOf(" ID=") + 5
                         If Line.IndexOf("A HREF=") > 0 Then intHREF = Line.IndexOf("A HREF=") + 8
-                        If Line.IndexOf("LAST_CHARSET=") > 0 Then intLastVisitPos = Line.IndexOf("LAST_CHARSET=") + 14
-                        If Line.IndexOf("LAST_VISIT=") > 0 Then intAdd_DatePos = Line.IndexOf("LAST_VISIT=") + 12
+                        If Line.IndexOf("LAST_CHARSET=") > 0 Then intLast_CharSetPos = Line.IndexOf("LAST_CHARSET=") + 14
+                        If Line.IndexOf("LAST_VISIT=") > 0 Then intLast_VisitPos = Line.IndexOf("LAST_VISIT=") + 12
                         If Line.IndexOf("LAST_MODIFIED=") > 0 Then intLast_ModifiedPos = Line.IndexOf("LAST_MODIFIED=") + 15
                         If Line.IndexOf("ICON=") > 0 Then intICON = Line.IndexOf("ICON=") + 6
                         If Line.IndexOf("FEEDURL=") > 0 Then intfeedurl = Line.IndexOf("FEEDURL=") + 9
@@ -485,8 +485,8 @@ Dim foStream As IO.StreamReader
                         strHREFName = HttpUtility.HtmlDecode(Line.Substring(intstartname, _
                                                 Line.IndexOf("</A>", intstartname) - intstartname))
                         mzReturn.Name = strHREFName
-                        If intFirstElement > 0 Then mzReturn.ID = Line.Substring(intFirstElement, _
-                               Line.IndexOf("""", intFirstElement) - intFirstElement)
+                        If intID > 0 Then mzReturn.ID = Line.Substring(intID, _
+                               Line.IndexOf("""", intID) - intID)
                         mzReturn.URL = Line.Substring(intHREF, _
                                                 Line.IndexOf("""", intHREF) - intHREF)
                         If intShortcut > 0 Then mzReturn.ShortcutURL = Line.Substring(intShortcut, _
@@ -495,10 +495,10 @@ Dim foStream As IO.StreamReader
                                                Line.IndexOf("""", intfeedurl) - intfeedurl)
                         If intICON > 0 Then mzReturn.Icon = Line.Substring(intICON, _
                             Line.IndexOf("""", intICON) - intICON)
-                        If intLastVisitPos > 0 Then mzReturn.CharSet = Line.Substring(intLastVisitPos, _
-                                              Line.IndexOf("""", intLastVisitPos) - intLastVisitPos)
-                        If intAdd_DatePos > 0 Then mzReturn.LastVisit = Line.Substring(intAdd_DatePos, _
-                            Line.IndexOf("""", intAdd_DatePos) - intAdd_DatePos)
+                        If intLast_CharSetPos > 0 Then mzReturn.CharSet = Line.Substring(intLast_CharSetPos, _
+                                              Line.IndexOf("""", intLast_CharSetPos) - intLast_CharSetPos)
+                        If intLast_VisitPos > 0 Then mzReturn.LastVisit = Line.Substring(intLast_VisitPos, _
+                            Line.IndexOf("""", intLast_VisitPos) - intLast_VisitPos)
                         If intLast_ModifiedPos > 0 Then mzReturn.LastModified = Line.Substring(intLast_ModifiedPos, _
                             Line.IndexOf("""", intLast_ModifiedPos) - intLast_ModifiedPos)
 
@@ -510,7 +510,7 @@ Dim foStream As IO.StreamReader
                         strPath = DeleteTrailing(strPath, "\")
                         mzReturn.Path = HttpUtility.HtmlDecode(strPath)
                         If strPath = "" Then strPath = "\"
-                        strHREF = AddTrailing(strPath, "\") + mzReturn.Name + mzReturn.URL
+                        strCurrentNodeID = AddTrailing(strPath, "\") + mzReturn.Name + mzReturn.URL
                     End If
 
                     strtemp = "<H"
@@ -518,7 +518,7 @@ Dim foStream As IO.StreamReader
                     If intattr <> -1 Then
                         If Line.IndexOf("<H") > 0 Then intTopic = Line.IndexOf("<H") + 1
                         If Line.IndexOf("</H") > 0 Then intendname = Line.IndexOf("</H") + 2
-                        If Line.IndexOf(" ID=") > 0 Then intFirstElement = Line.IndexOf(" ID=") + 5
+                        If Line.IndexOf(" ID=") > 0 Then intID = Line.IndexOf(" ID=") + 5
                         If Line.IndexOf("LAST_MODIFIED=") > 0 Then intLast_ModifiedPos = Line.IndexOf("LAST_MODIFIED=") + 15
                         If Line.IndexOf("ADD_DATE=") > 0 Then intFolderAdd_DatePos = Line.IndexOf("ADD_DATE=") + 10
                         If Line.IndexOf("LAST_MODIFIED=") > 0 Then intLast_ModifiedPos = Line.IndexOf("LAST_MODIFIED=") + 15
@@ -533,18 +533,18 @@ Dim foStream As IO.StreamReader
                                                                Line.Substring(intFolderAdd_DatePos, 10))
                             If intLast_ModifiedPos > 0 Then mobMZBrowser.PersonalToolbarModifiedDate = HttpUtility.HtmlDecode( _
                                   Line.Substring(intLast_ModifiedPos, 10))
-                            If intFirstElement > 0 Then mobMZBrowser.PersonalToolbarID = HttpUtility.HtmlDecode( _
-                                         Line.Substring(intFirstElement, 12))
+                            If intID > 0 Then mobMZBrowser.PersonalToolbarID = HttpUtility.HtmlDecode( _
+                                         Line.Substring(intID, 12))
                             If intstartname > 0 Then mobMZBrowser.PersonalToolbarName = HttpUtility.HtmlDecode( _
                               Line.Substring(intstartname, Line.Length - intstartname - 5))
                         End If
-                        strHREFName = Line.Substring(intFirstElement, _
-                                                Line.IndexOf("""", intFirstElement) - intFirstElement)
+                        strHREFName = Line.Substring(intID, _
+                                                Line.IndexOf("""", intID) - intID)
                         strPath = HttpUtility.HtmlDecode(Line.Substring(intstartname, _
                                                Line.IndexOf("</H", intstartname) - intstartname))
                         If Not MZBookmarksTree.ContainsKey(strHREFName) Then
                             MZBookmarksTree.Add(strHREFName, strPath)
-                            strHREF = strHREFName
+                            strCurrentNodeID = strHREFName
                             folderStack.Push(strPath)
                         End If
                     End If
@@ -577,12 +577,12 @@ Dim foStream As IO.StreamReader
                         folderStack.Pop()
                     End If
                 Case "<DD>"
-                    strTopic = Line.Substring(4, Line.Length - 4)
-                    If mobMZBrowser.MZBookmarks.ContainsKey(strHREF) Then
-                        mobMZBrowser.MZBookmarks.Item(strHREF).Comment = strTopic
+                    strComment = Line.Substring(4, Line.Length - 4)
+                    If mobMZBrowser.MZBookmarks.ContainsKey(strCurrentNodeID) Then
+                        mobMZBrowser.MZBookmarks.Item(strCurrentNodeID).Comment = strComment
                     Else
-                        If String.Compare(mobMZBrowser.PersonalToolbarID, strHREF) = 0 Then
-                            mobMZBrowser.PersonalToolbarComments = strTopic
+                        If String.Compare(mobMZBrowser.PersonalToolbarID, strCurrentNodeID) = 0 Then
+                            mobMZBrowser.PersonalToolbarComments = strComment
                         End If
                     End If
 
@@ -628,10 +628,10 @@ Dim foStream As IO.StreamReader
             intCheck = String.Compare(FullPath, strMZFavorites)
             If intCheck = 0 Then
                 Select Case gintState
-                    Case 6
+                    Case State.IDLE
                         mobMZBrowser.StopWatch()
-                        gintSyncTriggeredBy = 4
-                        gintState = 8
+                        gintSyncTriggeredBy = BrowserType.Mozilla
+                        gintState = State.SYNC
                 End Select
                 ConfigTimers()
             End If
@@ -723,21 +723,21 @@ Dim foStream As IO.StreamReader
                 'Bookmark File
                 gstrStatus = My.Resources.Language.WritingMozillaBookmarks
 
-                If IsRunning(4) Then
-                    If gintSyncTriggeredBy <> 4 Then
+                If IsRunning(BrowserType.Mozilla) Then
+                    If gintSyncTriggeredBy <> BrowserType.Mozilla Then
                         'Write to the file if Mozilla is running
                         owrite = File.CreateText(strInternalFile)
-                        garrIsBrowserCurrent(4) = False
+                        garrIsBrowserCurrent(BrowserType.Mozilla) = False
                     Else
                         If File.Exists(strInternalFile) Then
-                            garrIsBrowserCurrent(4) = False
+                            garrIsBrowserCurrent(BrowserType.Mozilla) = False
                         Else
-                            garrIsBrowserCurrent(4) = True
+                            garrIsBrowserCurrent(BrowserType.Mozilla) = True
                         End If
                         Return True
                     End If
                 Else
-                    If gintSyncTriggeredBy <> 4 Then
+                    If gintSyncTriggeredBy <> BrowserType.Mozilla Then
                         File.Copy(strBookmarkFile, strBookmarkFile + ".bms.bak", True)
                         owrite = File.CreateText(strBookmarkFile + ".bms.tmp")
                     Else
@@ -745,7 +745,7 @@ Dim foStream As IO.StreamReader
                             File.Copy(strBookmarkFile, strBookmarkFile + ".bms.bak", True)
                             File.Copy(strInternalFile, strBookmarkFile, True)
                             File.Delete(strInternalFile)
-                            garrIsBrowserCurrent(4) = True
+                            garrIsBrowserCurrent(BrowserType.Mozilla) = True
                             Return True
                         Else
                             Return True
@@ -755,7 +755,7 @@ Dim foStream As IO.StreamReader
                 End If
 
                 'write out header stuff.  ~ bookmarks.bms has a nonstandard meta tag
-                If gblnWriteXBELControlFile Then ControlFile.Write(MZBookmarks, 4)
+                If gblnWriteXBELControlFile Then ControlFile.Write(MZBookmarks, BrowserType.Mozilla)
                 owrite.WriteLine("<!DOCTYPE " + mobMZBrowser.BookmarksDocumentType + ">")
 
                 strCommentline = "<!-- This file was automatically generated by PriveTro." + vbCrLf + _
@@ -783,11 +783,11 @@ Dim foStream As IO.StreamReader
 
                 owrite.Close()
 
-                If Not IsRunning(4) Then
-                    If Not gintSyncTriggeredBy = 4 Then
+                If Not IsRunning(BrowserType.Mozilla) Then
+                    If Not gintSyncTriggeredBy = BrowserType.Mozilla Then
                         File.Copy(strBookmarkFile + ".bms.tmp", strBookmarkFile, True)
                         File.Delete(strBookmarkFile + ".bms.tmp")
-                        garrIsBrowserCurrent(4) = True
+                        garrIsBrowserCurrent(BrowserType.Mozilla) = True
                     End If
                 End If
                 If Not (owrite Is Nothing) Then

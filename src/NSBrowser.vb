@@ -402,49 +402,49 @@ Public Class NSBrowser
                     End If
 
                     If FTPProxy <> "" Then
-                        SetRegistryKey("FTPProxy", CStr(FTPProxy))
+                        SetRegistryKey("FTPProxy", FTPProxy)
                         FTPProxy = ""
                         intFTPProxy = 0
                     End If
 
                     If FTPProxyPort <> "" Then
-                        SetRegistryKey("FTPProxyPort", CStr(FTPProxyPort))
+                        SetRegistryKey("FTPProxyPort", FTPProxyPort)
                         FTPProxyPort = ""
                         intFTPProxyPort = 0
                     End If
 
                     If HTTPProxy <> "" Then
-                        SetRegistryKey("HTTPProxy", CStr(HTTPProxy))
+                        SetRegistryKey("HTTPProxy", HTTPProxy)
                         HTTPProxy = ""
                         intHTTPProxy = 0
                     End If
 
                     If HTTPProxyPort <> "" Then
-                        SetRegistryKey("HTTPProxyPort", CStr(HTTPProxyPort))
+                        SetRegistryKey("HTTPProxyPort", HTTPProxyPort)
                         HTTPProxyPort = ""
                         intHTTPProxyPort = 0
                     End If
 
                     If SOCKSProxy <> "" Then
-                        SetRegistryKey("SOCKSProxy", CStr(SOCKSProxy))
+                        SetRegistryKey("SOCKSProxy", SOCKSProxy)
                         SOCKSProxy = ""
                         intSOCKSProxy = 0
                     End If
 
                     If SOCKSProxyPort <> "" Then
-                        SetRegistryKey("SOCKSProxyPort", CStr(SOCKSProxyPort))
+                        SetRegistryKey("SOCKSProxyPort", SOCKSProxyPort)
                         SOCKSProxyPort = ""
                         intSOCKSProxyPort = 0
                     End If
 
                     If SSLProxy <> "" Then
-                        SetRegistryKey("SSLProxy", CStr(SSLProxy))
+                        SetRegistryKey("SSLProxy", SSLProxy)
                         SSLProxy = ""
                         intSSLProxy = 0
                     End If
 
                     If SSLProxyPort <> "" Then
-                        SetRegistryKey("SSLProxyPort", CStr(SSLProxyPort))
+                        SetRegistryKey("SSLProxyPort", SSLProxyPort)
                         SSLProxyPort = ""
                         intSSLProxyPort = 0
                     End If
@@ -520,36 +520,36 @@ Public Class NSBrowser
 
         Try
             gstrStatus = My.Resources.Language.WritingNetscapeBookmarks
-            If IsRunning(3) Then
+            If IsRunning(BrowserType.Netscape) Then
                 'Cannot be executed if browser is currently running
-                If gintSyncTriggeredBy <> 3 Then
+                If gintSyncTriggeredBy <> BrowserType.Netscape Then
                     'a trigger other than running browser detected 
                     Try
                         objXMLfile = File.CreateText(strInternalFile)
                     Catch ex
                         LogIT("NSBrowser.WriteFavorites.CreateInternalFile - " & ex.ToString(), EventLogEntryType.Warning)
                     End Try
-                    garrIsBrowserCurrent(3) = False
+                    garrIsBrowserCurrent(BrowserType.Netscape) = False
                 Else
                     'trigger is Netscape running
                     If File.Exists(strInternalFile) Then
                         Try
                             File.Delete(strInternalFile)
                             objXMLfile = File.CreateText(strInternalFile)
-                            garrIsBrowserCurrent(3) = False
+                            garrIsBrowserCurrent(BrowserType.Netscape) = False
                             Exit Try
                         Catch ex
                             LogIT("NSBrowser.WriteFavorites.ReCreateInternalFile - " & ex.ToString(), EventLogEntryType.Warning)
                             Exit Try
                         End Try
                     Else
-                        garrIsBrowserCurrent(3) = True
+                        garrIsBrowserCurrent(BrowserType.Netscape) = True
                         Return True
                     End If
                 End If
             Else
                 'Not starting from running browser
-                If gintSyncTriggeredBy <> 3 Then
+                If gintSyncTriggeredBy <> BrowserType.Netscape Then
                     'Netscape WriteFavorites request triggered by other than current setting
                     Try
                         If File.Exists(strBookmarkFile) Then
@@ -576,7 +576,7 @@ Public Class NSBrowser
                             Dim objPersist As New BMSPersist
                             objPersist.FlushAddDeleteBanks(mobNSBrowser.GetNSFavoritesDir())
 
-                            garrIsBrowserCurrent(3) = True
+                            garrIsBrowserCurrent(BrowserType.Netscape) = True
                             Return True
                         Else
                             Return True
@@ -589,7 +589,7 @@ Public Class NSBrowser
             If objXMLfile Is Nothing Then Return False
 
             If gblnWriteXBELControlFile = True Then
-                ControlFile.Write(NSBookmarks, 3)
+                ControlFile.Write(NSBookmarks, BrowserType.Netscape)
             End If
 
             'Begin assemble Bookmark list
@@ -617,13 +617,13 @@ Public Class NSBrowser
 
             objXMLfile.Close()
 
-            If IsRunning(3) = False Then 'Netscape is not running
+            If IsRunning(BrowserType.Netscape) = False Then 'Netscape is not running
 
-                If gintSyncTriggeredBy <> 3 Then
+                If gintSyncTriggeredBy <> BrowserType.Netscape Then
                     'Netscape WriteFavorites request triggered by other than current setting
                     File.Copy(strBookmarkFile & ".bms.tmp", strBookmarkFile, True)
                     File.Delete(strBookmarkFile & ".bms.tmp")
-                    garrIsBrowserCurrent(3) = True
+                    garrIsBrowserCurrent(BrowserType.Netscape) = True
                     'The file holds the whole set now: the banks are spent
                     Dim objBanks As New BMSPersist
                     objBanks.FlushAddDeleteBanks(mobNSBrowser.GetNSFavoritesDir())
@@ -672,7 +672,6 @@ Public Class NSBrowser
     Friend Sub WriteMenuNodes(ByVal Nodes As TreeNodeCollection, ByVal owrite As StreamWriter)
         Dim arrFullPath As Array
         Dim strURLPath As String
-        Dim objData As BMSBookmark
         Dim ID As String
 
         Try
@@ -685,15 +684,14 @@ Public Class NSBrowser
                 Dim linkData As New BMSBookmark
                 If Not objNode.Tag Is Nothing Then
                     linkData = CType(objNode.Tag, BMSBookmark)
-                    If CStr(linkData.URL) <> "" Then
+                    If linkData.URL <> "" Then
 
                         arrFullPath = Split(objNode.FullPath, "\")
                         strURLPath = DeleteLeading(objNode.FullPath.Remove(0, arrFullPath(0).length), "\"c)
                         If InStr(strURLPath, "\") = 0 Then strURLPath = "\" & strURLPath 'Root bookmarks are keyed "\" & Name & URL
 
-                        If NSBookmarks.ContainsKey(CStr(strURLPath & linkData.URL)) Then
-                            objData = CType(NSBookmarks.Item(CStr(strURLPath & linkData.URL)), BMSBookmark)
-                            linkData = objData
+                        If NSBookmarks.ContainsKey(strURLPath & linkData.URL) Then
+                            linkData = CType(NSBookmarks.Item(strURLPath & linkData.URL), BMSBookmark)
                         End If
 
                         owrite.Write(Write.OpenTerm() & "<A HREF=" & Chr(34) & linkData.URL & Chr(34))
@@ -889,10 +887,10 @@ Public Class NSBrowser
                         strID = Line.Substring(intID, Line.IndexOf("""", intID) - intID)
                         istrNamePath = System.Web.HttpUtility.HtmlDecode(Line.Substring(intName, Line.IndexOf("</H", intName) - intName))
 
-                        If Not NSBookmarksTree.ContainsKey(CStr(strID)) Then
-                            NSBookmarksTree.Add(CStr(strID), CStr(istrNamePath))
+                        If Not NSBookmarksTree.ContainsKey(strID) Then
+                            NSBookmarksTree.Add(strID, istrNamePath)
                             strCurrentNodeID = strID
-                            NSPath.Push(CStr(istrNamePath))
+                            NSPath.Push(istrNamePath)
                         End If
 
                     End If
@@ -1002,10 +1000,10 @@ Public Class NSBrowser
 
             If intCompare = 0 Then
                 Select Case gintState
-                    Case 6
+                    Case State.IDLE
                         mobNSBrowser.StopWatch()
-                        gintSyncTriggeredBy = 3
-                        gintState = 8
+                        gintSyncTriggeredBy = BrowserType.Netscape
+                        gintState = State.SYNC
                 End Select
                 ConfigTimers()
             End If
