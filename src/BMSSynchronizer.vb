@@ -320,7 +320,7 @@ Public Class BMSSynchronizer
             ' server {A,B} and mobBookmarks {B,C} give add A and delete C for state 0, and delete
             ' A and add C for state 1. Any other state leaves the lists as they are.
             Select Case State
-                Case 0
+                Case TokenState.LOCALSTALE
                     'First pass determines which bookmarks to ADD; in this case, those bookmarks in mobServerBookmarks
                     'that aren't in mobBookmarks
                     For Each objBookmarkInstance In mobServerBookmarks
@@ -349,7 +349,7 @@ Public Class BMSSynchronizer
 
                     Next
 
-                Case 1
+                Case TokenState.SERVERSTALE
                     'First pass determines which bookmarks to DELETE; in this case, those bookmarks in mobServerBookmarks
                     'that aren't in mobBookmarks
                     For Each objBookmarkInstance In mobServerBookmarks
@@ -378,7 +378,7 @@ Public Class BMSSynchronizer
 
                     Next
 
-                Case 4
+                Case TokenState.MERGE
                     'First pass determines which bookmarks to DELETE; in this case, those bookmarks in mobMasterCopy
                     'that aren't in mobBookmarks
                     For Each objBookmarkInstance In mobMasterCopy
@@ -493,7 +493,7 @@ Public Class BMSSynchronizer
             ' mobAddBookmarks. The target table must not be the same object as either list, since
             ' changing a Hashtable while For Each walks it throws InvalidOperationException.
             Select Case State
-                Case 0
+                Case TokenState.LOCALSTALE
                     'Remove ALL bookmarks in the mobDeleteBookmarks, subsequently removing Browser Bookmarks
                     For Each objBookmarkInstance In mobDeleteBookmarks
                         ' AndAlso makes URLEmpty run only for keys that pass the ContainsKey test,
@@ -511,7 +511,7 @@ Public Class BMSSynchronizer
                             mobBookmarks.Add(objBookmarkInstance.Key, objBookmarkInstance.Value)
                         End If
                     Next
-                Case 1
+                Case TokenState.SERVERSTALE
 
                     For Each objBookmarkInstance In mobDeleteBookmarks
                         If mobServerBookmarks.ContainsKey(objBookmarkInstance.Key) AndAlso (Not URLEmpty(CType(objBookmarkInstance.Value, BMSBookmark))) Then
@@ -525,7 +525,7 @@ Public Class BMSSynchronizer
                         End If
                     Next
 
-                Case 4
+                Case TokenState.MERGE
                     'Handles state where NO Sync has been applied and therefore the Master and Browser are completely in sync prior
                     'to the event.
                     'Remove ALL bookmarks in the mobDeleteBookmarks, subsequently removing Browser Bookmarks
@@ -657,7 +657,7 @@ Public Class BMSSynchronizer
             If Not Bookmark Is Nothing Then
                 ' Only the value 1 turns replacement on. Val yields 0 for text with no leading
                 ' number, so a non-numeric setting leaves names untouched.
-                If CInt(Val(GetRegistryKey("IllegalCharacterAction"))) = 1 Then
+                If CInt(Val(GetRegistryKey("IllegalCharacterAction"))) = IllegalChars.Replace Then
                     'Replace Illegal Characters with User Supplied Input
                     For Each pattern In IllegalCharacters
                         If Regex.IsMatch(Bookmark.Name, pattern) Then
@@ -922,13 +922,13 @@ Public Class BMSSynchronizer
                                 Synchronizer.CopyTo(mobMasterCopy, mobBookmarks)
                                 DiffBookmarkSets(mobFFBrowser.Bookmarks, TokenState.MASTERSTALE)
                             End If
-                            ApplyDifferences(0)
+                            ApplyDifferences(TokenState.LOCALSTALE)
                         Else
                             ' When Firefox is not running, mobBookmarks was not cleared, so it is
                             ' diffed as it stands, takes the browser's keys, and WriteFavorites is
                             ' then called.
                             DiffBookmarkSets(mobFFBrowser.Bookmarks, TokenState.MASTERSTALE)
-                            ApplyDifferences(0)
+                            ApplyDifferences(TokenState.LOCALSTALE)
                             mobFFBrowser.WriteFavorites()
                         End If
                     End If
@@ -942,14 +942,14 @@ Public Class BMSSynchronizer
                             Else
                                 Synchronizer.CopyTo(mobMasterCopy, mobBookmarks)
                             End If
-                            ApplyDifferences(0)
+                            ApplyDifferences(TokenState.LOCALSTALE)
                         ElseIf Not garrIsBrowserCurrent(3) Then
                             ' Here the delete list holds only keys absent from mobBookmarks, and
                             ' the add list holds only keys already in it. ApplyDifferences(0)
                             ' therefore leaves mobBookmarks unchanged before WriteFavorites is
                             ' called.
                             DiffBookmarkSets(mobNSBrowser.Bookmarks, TokenState.BROWSERSTALE)
-                            ApplyDifferences(0)
+                            ApplyDifferences(TokenState.LOCALSTALE)
                             mobNSBrowser.WriteFavorites()
                         Else
                             ' A browser that is not running and is already current needs no work
@@ -967,10 +967,10 @@ Public Class BMSSynchronizer
                             Else
                                 Synchronizer.CopyTo(mobMasterCopy, mobBookmarks)
                             End If
-                            ApplyDifferences(0)
+                            ApplyDifferences(TokenState.LOCALSTALE)
                         ElseIf Not garrIsBrowserCurrent(4) Then
                             DiffBookmarkSets(mobMZBrowser.Bookmarks, TokenState.BROWSERSTALE)
-                            ApplyDifferences(0)
+                            ApplyDifferences(TokenState.LOCALSTALE)
                             mobMZBrowser.WriteFavorites()
                         Else
                             Return False
@@ -986,10 +986,10 @@ Public Class BMSSynchronizer
                             Else
                                 Synchronizer.CopyTo(mobMasterCopy, mobBookmarks)
                             End If
-                            ApplyDifferences(0)
+                            ApplyDifferences(TokenState.LOCALSTALE)
                         ElseIf Not garrIsBrowserCurrent(5) Then
                             DiffBookmarkSets(mobOPBrowser.Bookmarks, TokenState.BROWSERSTALE)
-                            ApplyDifferences(0)
+                            ApplyDifferences(TokenState.LOCALSTALE)
                             mobOPBrowser.WriteFavorites()
                         Else
                             Return False
