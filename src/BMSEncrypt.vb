@@ -116,7 +116,7 @@ Public Class BMSEncrypt
         For Each b In data
             result1.Append(mChars(b Mod (mChars.Length - 1)))
         Next
-        GetUniqueID = Left(result1.ToString, 6)
+        GetUniqueID = Left(result1.ToString, ResultLength)
 
 
     End Function

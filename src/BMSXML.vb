@@ -16,19 +16,19 @@ Public Class BMSXML
 
         'Get proper name for browser so we can append it to our controlfile.
         Select Case browsertag
-            Case 6 'AOL
+            Case BrowserType.AOL
                 strBrowser = "aol"
-            Case 2 ' FireFox
+            Case BrowserType.Firefox
                 strBrowser = "firefox"
-            Case 1 ' IE
+            Case BrowserType.IE
                 strBrowser = "ie"
-            Case 4 ' Mozilla
+            Case BrowserType.Mozilla
                 strBrowser = "mozilla"
-            Case 3 ' Netscape
+            Case BrowserType.Netscape
                 strBrowser = "netscape"
-            Case 5 ' Opera
+            Case BrowserType.Opera
                 strBrowser = "opera"
-            Case 7 ' Sync
+            Case BrowserType.MasterSet
                 strBrowser = "syncit"
         End Select
 
@@ -104,7 +104,7 @@ Public Class BMSXML
 
     End Function
 
-    Friend Function Read(ByVal sNode As String, Optional ByVal browsertag% = 7) As Long
+    Friend Function Read(ByVal sNode As String, Optional ByVal browsertag% = BrowserType.MasterSet) As Long
         'Poor Mans PriveTro Control File Reader
         Dim b As New BMSBookmark
         Dim strBrowser As String = ""
@@ -114,19 +114,19 @@ Public Class BMSXML
         Dim strReturn As String = "-1"
 
         Select Case browsertag
-            Case 6 'AOL
+            Case BrowserType.AOL
                 strBrowser = "aol"
-            Case 2 ' FireFox
+            Case BrowserType.Firefox
                 strBrowser = "firefox"
-            Case 1 ' IE
+            Case BrowserType.IE
                 strBrowser = "ie"
-            Case 4 ' Mozilla
+            Case BrowserType.Mozilla
                 strBrowser = "mozilla"
-            Case 3 ' Netscape
+            Case BrowserType.Netscape
                 strBrowser = "netscape"
-            Case 5 ' Opera
+            Case BrowserType.Opera
                 strBrowser = "opera"
-            Case 7 ' Sync
+            Case BrowserType.MasterSet
                 strBrowser = "syncit"
         End Select
 
