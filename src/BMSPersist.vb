@@ -379,7 +379,7 @@ Public Class BMSPersist
                 Case "<DD>"
                     mstrComments = Line.Substring(4, Line.Length - 4)
                     If mobFFBrowser.FFBookmarks.ContainsKey(mstrLastKey) Then
-                        CType(mobFFBrowser.FFBookmarks(mstrLastKey), Object).Comment = mstrComments
+                        mobFFBrowser.FFBookmarks(mstrLastKey).Comment = mstrComments
                     Else
                         'Check Personal Toolbar object
                         If String.Compare(mobFFBrowser.PersonalToolbarID, mstrLastKey) = 0 Then

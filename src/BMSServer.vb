@@ -346,7 +346,7 @@ Public Class BMSServer
 
         For X As Integer = 1 To Len(CurrentLine)
             charLetter = Mid(CurrentLine, X, 1)
-            Select Case CType(charLetter, Char)
+            Select Case charLetter
                 Case CType(Qualifier, Char)
                     If boolQualifierOn Then
                         boolQualifierOn = False
@@ -501,80 +501,80 @@ Public Class BMSServer
                             While arrArguments.Count < 8
                                 arrArguments.Add("")
                             End While
-                            Dim style As Long = CType(OK_MESSAGE, Long)
+                            Dim style As Long = OK_MESSAGE
                             Dim iconStyle As Long = CType(0, Long)
                             Dim defaultButtonStyle As Long = CType(0, Long)
                             Dim modalityStyle As Long = CType(0, Long)
                             Dim result As MsgBoxResult
 
                             If arrArguments(3) = "MB_OK" Then
-                                style = CType(OK_MESSAGE, Long)
+                                style = OK_MESSAGE
                             End If
                             If arrArguments(3) = "MB_OKCANCEL" Then
-                                style = CType(OK_CANCEL_MESSAGE, Long)
+                                style = OK_CANCEL_MESSAGE
                             End If
                             If arrArguments(3) = "MB_RETRYCANCEL" Then
-                                style = CType(RETRY_CANCEL_MESSAGE, Long)
+                                style = RETRY_CANCEL_MESSAGE
                             End If
                             If arrArguments(3) = "MB_YESNO" Then
-                                style = CType(YES_NO_MESSAGE, Long)
+                                style = YES_NO_MESSAGE
                             End If
                             If arrArguments(3) = "MB_YESNOCANCEL" Then
-                                style = CType(YES_NO_CANCEL_MESSAGE, Long)
+                                style = YES_NO_CANCEL_MESSAGE
                             End If
                             If arrArguments(3) = "MB_CANCELTRYCONTINUE" Then
-                                style = CType(RETRY_CANCEL_MESSAGE, Long)
+                                style = RETRY_CANCEL_MESSAGE
                             End If
                             If arrArguments(3) = "MB_ABORTRETRYIGNORE" Then
-                                style = CType(ABORT_RETRY_IGNORE_MESSAGE, Long)
+                                style = ABORT_RETRY_IGNORE_MESSAGE
                             End If
 
                             ' Icon Styles
                             If arrArguments(4) = "MB_ICONEXCLAMATION" Then
-                                iconStyle = CType(EXCLAMATION_ICON, Long)
+                                iconStyle = EXCLAMATION_ICON
                             End If
                             If arrArguments(4) = "MB_ICONWARNING" Then
-                                iconStyle = CType(WARNING_ICON, Long)
+                                iconStyle = WARNING_ICON
                             End If
                             If arrArguments(4) = "MB_ICONINFORMATION" Then
-                                iconStyle = CType(INFORMATION_ICON, Long)
+                                iconStyle = INFORMATION_ICON
                             End If
                             If arrArguments(4) = "MB_ICONQUESTION" Then
-                                iconStyle = CType(QUESTION_ICON, Long)
+                                iconStyle = QUESTION_ICON
                             End If
                             If arrArguments(4) = "MB_ICONASTERISK" Then
-                                iconStyle = CType(ASTERISK_ICON, Long)
+                                iconStyle = ASTERISK_ICON
                             End If
                             If arrArguments(4) = "MB_ICONSTOP" Then
-                                iconStyle = CType(STOP_ICON, Long)
+                                iconStyle = STOP_ICON
                             End If
                             If arrArguments(4) = "MB_ICONERROR" Then
-                                iconStyle = CType(ERROR_ICON, Long)
+                                iconStyle = ERROR_ICON
                             End If
 
                             ' Default Button Styles
                             If arrArguments(5) = "MB_DEFBUTTON1" Then
-                                defaultButtonStyle = CType(BUTTON_1_DEFAULT, Long)
+                                defaultButtonStyle = BUTTON_1_DEFAULT
                             End If
                             If arrArguments(5) = "MB_DEFBUTTON2" Then
-                                defaultButtonStyle = CType(BUTTON_2_DEFAULT, Long)
+                                defaultButtonStyle = BUTTON_2_DEFAULT
                             End If
                             If arrArguments(5) = "MB_DEFBUTTON3" Then
-                                defaultButtonStyle = CType(BUTTON_3_DEFAULT, Long)
+                                defaultButtonStyle = BUTTON_3_DEFAULT
                             End If
 
                             ' Modality Styles
                             If arrArguments(6) = "MB_APPLMODAL" Then
-                                modalityStyle = CType(APPLICATION_MODAL, Long)
+                                modalityStyle = APPLICATION_MODAL
                             End If
                             If arrArguments(6) = "MB_SYSTEMMODAL" Then
-                                modalityStyle = CType(SYSTEM_MODAL, Long)
+                                modalityStyle = SYSTEM_MODAL
                             End If
                             If arrArguments(6) = "MB_RTLREADING" Then
-                                modalityStyle = CType(RIGHT_TO_LEFT_READING, Long)
+                                modalityStyle = RIGHT_TO_LEFT_READING
                             End If
                             If arrArguments(6) = "MB_SETFOREGROUND" Then
-                                modalityStyle = CType(SET_FOREGROUND_WINDOW, Long)
+                                modalityStyle = SET_FOREGROUND_WINDOW
                             End If
 
                             result = MsgBox(arrArguments(1), CType(style + iconStyle + defaultButtonStyle + modalityStyle, MsgBoxStyle), arrArguments(2))

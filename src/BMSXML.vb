@@ -264,7 +264,7 @@ Public Class BMSXML
                         Case XmlNodeType.Attribute
                         Case XmlNodeType.Element
                             If rdr.Name.ToString = "FullPath" Then
-                                url = CStr(rdr.ReadElementString.ToString)
+                                url = rdr.ReadElementString
                                 If Not mobExcludedBookmarks.ContainsKey(url) Then
                                     mobExcludedBookmarks.Add(url, Nothing)
                                 End If
