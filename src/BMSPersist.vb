@@ -181,8 +181,8 @@ Public Class BMSPersist
                         owrite.Write(">" & node.Text & "</H3>" & vbCrLf)
                         If mobFFBrowser.PersonalToolbarComments <> "" Then owrite.WriteLine("<DD>" & mobFFBrowser.PersonalToolbarComments)
                     Else
-                        Dim strright As String = "rdf:#$" & BMSEncrypt.GetUniqueID()
-                        owrite.Write("<H3 ID=""" & strright & """>" & node.Text & "</H3>" & vbCrLf)
+                        Dim strFolderID As String = "rdf:#$" & BMSEncrypt.GetUniqueID()
+                        owrite.Write("<H3 ID=""" & strFolderID & """>" & node.Text & "</H3>" & vbCrLf)
                     End If
                     WriteHTMLNodes(node.Nodes, owrite)
                 End If

@@ -43,7 +43,7 @@ Public Class BMSServer
                     If Not Proxy Is Nothing Then httpPostRequest.Proxy = Proxy
                 End If
 
-                Dim intToken As String = gintSequenceNumber.ToString
+                Dim strToken As String = gintSequenceNumber.ToString
 
                 httpPostRequest.Headers.Add("Content-Type", "application/x-www-form-urlencoded")
                 httpPostRequest.Headers.Add("user-agent", gstrAppAgent)
@@ -68,7 +68,7 @@ Public Class BMSServer
                     "&DBR=" & gintDefaultBrowser.ToString & _
                     "&VER=" & System.Environment.OSVersion.ToString & _
                     "&CharSet=utf-8" & _
-                    "&Token=" & intToken & "&"
+                    "&Token=" & strToken & "&"
 
                 Dim strID As String
                 For Each strID In arrSubscriptionIDs
@@ -126,7 +126,7 @@ Public Class BMSServer
                     If Not Proxy Is Nothing Then httpPostRequest.Proxy = Proxy
                 End If
 
-                Dim intToken As String = gintSequenceNumber.ToString
+                Dim strToken As String = gintSequenceNumber.ToString
 
                 httpPostRequest.Headers.Add("Content-Type", "application/x-www-form-urlencoded")
                 httpPostRequest.Headers.Add("user-agent", gstrAppAgent)
@@ -151,7 +151,7 @@ Public Class BMSServer
                     "&DBR=" & gintDefaultBrowser.ToString & _
                     "&VER=" & System.Environment.OSVersion.ToString & _
                     "&CharSet=utf-8" & _
-                    "&Token=" & intToken & "&"
+                    "&Token=" & strToken & "&"
 
                 Dim strID As String
                 For Each strID In arrSubscriptionIDs
@@ -211,11 +211,11 @@ Public Class BMSServer
                     httpPostRequest.Proxy = Nothing
                 End If
 
-                Dim intToken As String
+                Dim strToken As String
                 If RequestAll = True Then
-                    intToken = "-1"
+                    strToken = "-1"
                 Else
-                    intToken = gintToken.ToString
+                    strToken = gintToken.ToString
                 End If
 
 
@@ -243,7 +243,7 @@ Public Class BMSServer
                     "&VER=" & System.Environment.OSVersion.ToString & _
                     "&LNG=" & GetRegistryKey("Language").ToString & _
                     "&CharSet=utf-8" & _
-                    "&Token=" & intToken & "&"
+                    "&Token=" & strToken & "&"
 
 
                 Dim strID As String
@@ -866,8 +866,8 @@ Public Class BMSServer
 
         Catch ex As WebException
             If CType(GetRegistryKey("ProxyEnable"), Integer) = 1 Then
-                Dim frmPorxy As New frmProxy
-                frmPorxy.ShowDialog()
+                Dim oProxyForm As New frmProxy
+                oProxyForm.ShowDialog()
             End If
             Return My.Resources.Language.FailedToConnectToBookmarksSyncServer
         Catch x As Exception

@@ -12,7 +12,7 @@ Public Class BMSSynchronizer
 
 #Region "Constants"
     ''' <summary>
-    ''' Set by URLEmpty when a name is rewritten. ApplyDifferences clears it on entry and raises
+    ''' Set by ReplaceIllegalCharacters when a name is rewritten. ApplyDifferences clears it on entry and raises
     ''' ShowNotice once if it was set.
     ''' </summary>
     Private mBookmarkModified As Boolean 'Bookmark Modified during Sync
@@ -496,31 +496,31 @@ Public Class BMSSynchronizer
                 Case TokenState.LOCALSTALE
                     'Remove ALL bookmarks in the mobDeleteBookmarks, subsequently removing Browser Bookmarks
                     For Each objBookmarkInstance In mobDeleteBookmarks
-                        ' AndAlso makes URLEmpty run only for keys that pass the ContainsKey test,
+                        ' AndAlso makes ReplaceIllegalCharacters run only for keys that pass the ContainsKey test,
                         ' so only bookmarks actually removed or added here can be renamed and
                         ' logged. Each value must be a BMSBookmark, or CType throws
                         ' InvalidCastException.
-                        If mobBookmarks.ContainsKey(objBookmarkInstance.Key) AndAlso (Not URLEmpty(CType(objBookmarkInstance.Value, BMSBookmark))) Then
+                        If mobBookmarks.ContainsKey(objBookmarkInstance.Key) AndAlso (Not ReplaceIllegalCharacters(CType(objBookmarkInstance.Value, BMSBookmark))) Then
                             mobBookmarks.Remove(objBookmarkInstance.Key)
                         End If
                     Next
 
                     'Add ALL bookmarks in the mobAddBookmarks, subsequently adding Browser Bookmarks
                     For Each objBookmarkInstance In mobAddBookmarks
-                        If Not mobBookmarks.ContainsKey(objBookmarkInstance.Key) AndAlso (Not URLEmpty(CType(objBookmarkInstance.Value, BMSBookmark))) Then
+                        If Not mobBookmarks.ContainsKey(objBookmarkInstance.Key) AndAlso (Not ReplaceIllegalCharacters(CType(objBookmarkInstance.Value, BMSBookmark))) Then
                             mobBookmarks.Add(objBookmarkInstance.Key, objBookmarkInstance.Value)
                         End If
                     Next
                 Case TokenState.SERVERSTALE
 
                     For Each objBookmarkInstance In mobDeleteBookmarks
-                        If mobServerBookmarks.ContainsKey(objBookmarkInstance.Key) AndAlso (Not URLEmpty(CType(objBookmarkInstance.Value, BMSBookmark))) Then
+                        If mobServerBookmarks.ContainsKey(objBookmarkInstance.Key) AndAlso (Not ReplaceIllegalCharacters(CType(objBookmarkInstance.Value, BMSBookmark))) Then
                             mobServerBookmarks.Remove(objBookmarkInstance.Key)
                         End If
                     Next
 
                     For Each objBookmarkInstance In mobAddBookmarks
-                        If Not mobServerBookmarks.ContainsKey(objBookmarkInstance.Key) AndAlso (Not URLEmpty(CType(objBookmarkInstance.Value, BMSBookmark))) Then
+                        If Not mobServerBookmarks.ContainsKey(objBookmarkInstance.Key) AndAlso (Not ReplaceIllegalCharacters(CType(objBookmarkInstance.Value, BMSBookmark))) Then
                             mobServerBookmarks.Add(objBookmarkInstance.Key, objBookmarkInstance.Value)
                         End If
                     Next
@@ -530,13 +530,13 @@ Public Class BMSSynchronizer
                     'to the event.
                     'Remove ALL bookmarks in the mobDeleteBookmarks, subsequently removing Browser Bookmarks
                     For Each objBookmarkInstance In mobDeleteBookmarks
-                        If mobServerBookmarks.ContainsKey(objBookmarkInstance.Key) AndAlso (Not URLEmpty(CType(objBookmarkInstance.Value, BMSBookmark))) Then
+                        If mobServerBookmarks.ContainsKey(objBookmarkInstance.Key) AndAlso (Not ReplaceIllegalCharacters(CType(objBookmarkInstance.Value, BMSBookmark))) Then
                             mobServerBookmarks.Remove(objBookmarkInstance.Key)
                         End If
                     Next
 
                     For Each objBookmarkInstance In mobAddBookmarks
-                        If Not mobServerBookmarks.ContainsKey(objBookmarkInstance.Key) AndAlso (Not URLEmpty(CType(objBookmarkInstance.Value, BMSBookmark))) Then
+                        If Not mobServerBookmarks.ContainsKey(objBookmarkInstance.Key) AndAlso (Not ReplaceIllegalCharacters(CType(objBookmarkInstance.Value, BMSBookmark))) Then
                             mobServerBookmarks.Add(objBookmarkInstance.Key, objBookmarkInstance.Value)
                         End If
                     Next
@@ -643,7 +643,7 @@ Public Class BMSSynchronizer
     ''' mobIllegalAddBookmarks. The key the bookmark is stored under in the calling table is not
     ''' changed.
     ''' </summary>
-    Private Function URLEmpty(ByVal Bookmark As BMSBookmark) As Boolean
+    Private Function ReplaceIllegalCharacters(ByVal Bookmark As BMSBookmark) As Boolean
         ' Each entry is a regular expression tested separately against the name. The
         ' backslash-escaped entries ("\?", "\|", "\*", "\\", "\/") are metacharacters or the
         ' backslash itself, while "<", ">", the double quote and ":" match literally. This list
@@ -702,7 +702,7 @@ Public Class BMSSynchronizer
     End Function
 
     ''' <summary>
-    ''' Uses the same pattern list as URLEmpty and returns True at the first character found. An
+    ''' Uses the same pattern list as ReplaceIllegalCharacters and returns True at the first character found. An
     ''' empty title gives False, and a Nothing title makes Regex.IsMatch throw
     ''' ArgumentNullException.
     ''' </summary>

@@ -72,7 +72,7 @@ Public Class BMSWebRequest
     End Sub
 
     Private Sub ValidateSiteCompleteCallback(sender As Object, e As OpenReadCompletedEventArgs)
-        Dim strTitle As String = ""
+        Dim strIconURL As String = ""
         Dim strURL As String = ""
         Dim strIcon As String = ""
 
@@ -96,12 +96,12 @@ Public Class BMSWebRequest
                         End If
                         If (GetServerURL(mUri.AbsoluteUri).IndexOf("://") + 3) < GetServerURL(mUri.AbsoluteUri).Length Then
                             strIcon = GetServerURL(mUri.AbsoluteUri).Substring(GetServerURL(mUri.AbsoluteUri).IndexOf("://") + 3) & ".ico"
-                            strTitle = AddTrailing(GetServerURL(mUri.AbsoluteUri), "/"c) & "favicon.ico"
+                            strIconURL = AddTrailing(GetServerURL(mUri.AbsoluteUri), "/"c) & "favicon.ico"
                             ' Relative to the current working directory, which may differ from the
                             ' executable's folder.
                             strURL = AddTrailing(Environment.CurrentDirectory, "\"c) & "Icons\" & strIcon
                             Dim uriHost As Uri = Nothing
-                            If Uri.TryCreate(strTitle, UriKind.Absolute, uriHost) Then
+                            If Uri.TryCreate(strIconURL, UriKind.Absolute, uriHost) Then
                                 sender.DownloadFileAsync(uriHost, strURL)
                             End If
                         End If

@@ -230,7 +230,7 @@ Partial Module modMain
         gintSyncTriggeredBy = 0
         Synchronizer.WriteBookmarks()
         If gblnWriteXBELControlFile Then ControlFile.Write(mobBookmarks, BrowserType.MasterSet)
-        'Kept under each bookmark's name as it now is: URLEmpty renames a bookmark under its old key
+        'Kept under each bookmark's name as it now is: ReplaceIllegalCharacters renames a bookmark under its old key
         mobMasterCopy.Clear()
         For Each objBookmark As BMSBookmark In mobBookmarks.Values
             mobMasterCopy(AddTrailing(objBookmark.Path, "\"c) & objBookmark.Name & objBookmark.URL) = objBookmark
