@@ -94,8 +94,8 @@ Public Class BMSEncrypt
         cryptStream.Close()
 
         'try to display the results
-        Dim UTFtext2 As New System.Text.UTF8Encoding()
-        Return UTFtext2.GetString(result)
+        Dim plainTextEncoding As New System.Text.UTF8Encoding()
+        Return plainTextEncoding.GetString(result)
     End Function
     'Generates a unique 6 character ID
     Friend Overloads Shared Function GetUniqueID() As String

@@ -978,7 +978,7 @@ Public Class BMSServer
                 strCommands = strCommands & "F,""""" & ControlChars.CrLf
             End If
             For Each Entry In mobAddBookmarks
-                If Entry.Value Is Nothing Then GoTo explode
+                If Entry.Value Is Nothing Then GoTo NextAdd
                 oBookmark = CType(Entry.Value, BMSBookmark)
                 If oBookmark.Name Is Nothing Or oBookmark.Path Is Nothing Or oBookmark.URL Is Nothing Then
                     strName = oBookmark.Name
@@ -1000,12 +1000,12 @@ Public Class BMSServer
                     strPath = AddLeading(strPath, "\"c)
                     strCommands = strCommands & "A,""" & strPath & strName & """,""" & oBookmark.URL & """" & ControlChars.CrLf
                 End If
-explode:
+NextAdd:
             Next
 
             ' Did someone delete a bookmark back here waiting to go to the server?
             For Each Entry In mobDeleteBookmarks
-                If Entry.Value Is Nothing Then GoTo implode
+                If Entry.Value Is Nothing Then GoTo NextDelete
                 oBookmark = CType(Entry.Value, BMSBookmark)
                 If oBookmark.Name Is Nothing Or oBookmark.Path Is Nothing Or oBookmark.URL Is Nothing Then
                     strPath = CType(Entry.Key, String)
@@ -1019,7 +1019,7 @@ explode:
                     strPath = AddLeading(strPath, "\"c)
                     strCommands = strCommands & "D,""" & strPath & strName & """,""" & oBookmark.URL & """" & ControlChars.CrLf
                 End If
-implode:
+NextDelete:
             Next
 
 
@@ -1029,7 +1029,7 @@ implode:
         Try
 
             For Each Entry In mobIllegalAddBookmarks
-                If Entry.Value Is Nothing Then GoTo explodeIllegal
+                If Entry.Value Is Nothing Then GoTo NextIllegalAdd
                 oBookmark = CType(Entry.Value, BMSBookmark)
                 If oBookmark.Name Is Nothing Or oBookmark.Path Is Nothing Or oBookmark.URL Is Nothing Then
                     strPath = CType(Entry.Key, String)
@@ -1043,12 +1043,12 @@ implode:
                     strPath = AddLeading(strPath, "\"c)
                     strCommands = strCommands & "A,""" & strPath & strName & """,""" & oBookmark.URL & """" & ControlChars.CrLf
                 End If
-explodeIllegal:
+NextIllegalAdd:
             Next
 
             ' Did someone delete a bookmark back here waiting to go to the server?
             For Each Entry In mobIllegalDeleteBookmarks
-                If Entry.Value Is Nothing Then GoTo implodeIllegal
+                If Entry.Value Is Nothing Then GoTo NextIllegalDelete
                 oBookmark = CType(Entry.Value, BMSBookmark)
 
                 If oBookmark.Name Is Nothing Or oBookmark.Path Is Nothing Or oBookmark.URL Is Nothing Then
@@ -1064,7 +1064,7 @@ explodeIllegal:
                     strPath = AddLeading(strPath, "\"c)
                     strCommands = strCommands & "D,""" & strPath & strName & """,""" & oBookmark.URL & """" & ControlChars.CrLf
                 End If
-implodeIllegal:
+NextIllegalDelete:
             Next
 
             Return strCommands
