@@ -258,17 +258,17 @@ Public Class BMSPersist
         Dim aposition As Integer
         Dim hposition As Integer
 
-        Dim strFeedURL As Integer
-        Dim strIconPos As Integer
-        Dim strLastVisit As Integer
-        Dim strLastModified As Integer
-        Dim strLastCharSet As Integer
-        Dim strPersonalToolbar As Integer
-        Dim strAddDate As Integer
-        Dim strID As Integer
-        Dim strHREFPos As Integer
-        Dim strNamePos As Integer
-        Dim strShortcutPos As Integer
+        Dim intFeedURLPos As Integer
+        Dim intIconPos As Integer
+        Dim intLastVisitPos As Integer
+        Dim intLastModifiedPos As Integer
+        Dim intLastCharSetPos As Integer
+        Dim intPersonalToolbarPos As Integer
+        Dim intAddDatePos As Integer
+        Dim intIDPos As Integer
+        Dim intHREFPos As Integer
+        Dim intNamePos As Integer
+        Dim intShortcutPos As Integer
         Const cstrOpenAHREFElements As String = "<A HREF="
         Const cstrOpenHElements As String = "<H"
         Const cstrOpenDLElements As String = "<DL>"
@@ -290,25 +290,25 @@ Public Class BMSPersist
                     strtagval = cstrOpenAHREFElements
                     aposition = Line.IndexOf(strtagval)
                     If aposition <> -1 Then
-                        If Line.IndexOf(" ID=") > 0 Then strID = Line.IndexOf(" ID=") + 5
-                        If Line.IndexOf("A HREF=") > 0 Then strHREFPos = Line.IndexOf("A HREF=") + 8
-                        If Line.IndexOf("LAST_CHARSET=") > 0 Then strLastCharSet = Line.IndexOf("LAST_CHARSET=") + 14
-                        If Line.IndexOf("LAST_VISIT=") > 0 Then strLastVisit = Line.IndexOf("LAST_VISIT=") + 12
-                        If Line.IndexOf("LAST_MODIFIED=") > 0 Then strLastModified = Line.IndexOf("LAST_MODIFIED=") + 15
-                        If Line.IndexOf("ICON=") > 0 Then strIconPos = Line.IndexOf("ICON=") + 6
-                        If Line.IndexOf("FEEDURL=") > 0 Then strFeedURL = Line.IndexOf("FEEDURL=") + 9
-                        If Line.IndexOf("SHORTCUTURL=") > 0 Then strShortcutPos = Line.IndexOf("SHORTCUTURL=") + 13
-                        strNamePos = Line.IndexOf("""" & ">") + 2
-                        strFolderName = HttpUtility.HtmlDecode(Line.Substring(strNamePos, Line.IndexOf("</A>", strNamePos) - strNamePos))
+                        If Line.IndexOf(" ID=") > 0 Then intIDPos = Line.IndexOf(" ID=") + 5
+                        If Line.IndexOf("A HREF=") > 0 Then intHREFPos = Line.IndexOf("A HREF=") + 8
+                        If Line.IndexOf("LAST_CHARSET=") > 0 Then intLastCharSetPos = Line.IndexOf("LAST_CHARSET=") + 14
+                        If Line.IndexOf("LAST_VISIT=") > 0 Then intLastVisitPos = Line.IndexOf("LAST_VISIT=") + 12
+                        If Line.IndexOf("LAST_MODIFIED=") > 0 Then intLastModifiedPos = Line.IndexOf("LAST_MODIFIED=") + 15
+                        If Line.IndexOf("ICON=") > 0 Then intIconPos = Line.IndexOf("ICON=") + 6
+                        If Line.IndexOf("FEEDURL=") > 0 Then intFeedURLPos = Line.IndexOf("FEEDURL=") + 9
+                        If Line.IndexOf("SHORTCUTURL=") > 0 Then intShortcutPos = Line.IndexOf("SHORTCUTURL=") + 13
+                        intNamePos = Line.IndexOf("""" & ">") + 2
+                        strFolderName = HttpUtility.HtmlDecode(Line.Substring(intNamePos, Line.IndexOf("</A>", intNamePos) - intNamePos))
                         bmData.Name = strFolderName
-                        If strID > 0 Then bmData.ID = Line.Substring(strID, Line.IndexOf("""", strID) - strID)
-                        bmData.URL = Line.Substring(strHREFPos, Line.IndexOf("""", strHREFPos) - strHREFPos)
-                        If strShortcutPos > 0 Then bmData.ShortcutURL = Line.Substring(strShortcutPos, Line.IndexOf("""", strShortcutPos) - strShortcutPos)
-                        If strFeedURL > 0 Then bmData.FeedURL = Line.Substring(strFeedURL, Line.IndexOf("""", strFeedURL) - strFeedURL)
-                        If strIconPos > 0 Then bmData.Icon = Line.Substring(strIconPos, Line.IndexOf("""", strIconPos) - strIconPos)
-                        If strLastCharSet > 0 Then bmData.CharSet = Line.Substring(strLastCharSet, Line.IndexOf("""", strLastCharSet) - strLastCharSet)
-                        If strLastVisit > 0 Then bmData.LastVisit = Line.Substring(strLastVisit, Line.IndexOf("""", strLastVisit) - strLastVisit)
-                        If strLastModified > 0 Then bmData.LastModified = Line.Substring(strLastModified, Line.IndexOf("""", strLastModified) - strLastModified)
+                        If intIDPos > 0 Then bmData.ID = Line.Substring(intIDPos, Line.IndexOf("""", intIDPos) - intIDPos)
+                        bmData.URL = Line.Substring(intHREFPos, Line.IndexOf("""", intHREFPos) - intHREFPos)
+                        If intShortcutPos > 0 Then bmData.ShortcutURL = Line.Substring(intShortcutPos, Line.IndexOf("""", intShortcutPos) - intShortcutPos)
+                        If intFeedURLPos > 0 Then bmData.FeedURL = Line.Substring(intFeedURLPos, Line.IndexOf("""", intFeedURLPos) - intFeedURLPos)
+                        If intIconPos > 0 Then bmData.Icon = Line.Substring(intIconPos, Line.IndexOf("""", intIconPos) - intIconPos)
+                        If intLastCharSetPos > 0 Then bmData.CharSet = Line.Substring(intLastCharSetPos, Line.IndexOf("""", intLastCharSetPos) - intLastCharSetPos)
+                        If intLastVisitPos > 0 Then bmData.LastVisit = Line.Substring(intLastVisitPos, Line.IndexOf("""", intLastVisitPos) - intLastVisitPos)
+                        If intLastModifiedPos > 0 Then bmData.LastModified = Line.Substring(intLastModifiedPos, Line.IndexOf("""", intLastModifiedPos) - intLastModifiedPos)
                         arrFolders = mstackFolders.ToArray
                         Array.Reverse(arrFolders)
                         For Each foldername As String In arrFolders
@@ -327,27 +327,27 @@ Public Class BMSPersist
                     If aposition <> -1 Then
                         If Line.IndexOf(cstrOpenHElements) > 0 Then hposition = Line.IndexOf(cstrOpenHElements) + 1
                         If Line.IndexOf("</H") > 0 Then dlposition = Line.IndexOf("</H") + 2
-                        If Line.IndexOf(" ID=") > 0 Then strID = Line.IndexOf(" ID=") + 5
-                        If Line.IndexOf("LAST_MODIFIED=") > 0 Then strLastModified = Line.IndexOf("LAST_MODIFIED=") + 15
-                        If Line.IndexOf("ADD_DATE=") > 0 Then strAddDate = Line.IndexOf("ADD_DATE=") + 10
-                        If Line.IndexOf("LAST_MODIFIED=") > 0 Then strLastModified = Line.IndexOf("LAST_MODIFIED=") + 15
-                        If Line.IndexOf("PERSONAL_TOOLBAR_FOLDER=") > 0 Then strPersonalToolbar = Line.IndexOf("PERSONAL_TOOLBAR_FOLDER=") + 25
-                        If Line.IndexOf("""" & ">") > 0 Then strNamePos = Line.IndexOf("""" & ">") + 2
+                        If Line.IndexOf(" ID=") > 0 Then intIDPos = Line.IndexOf(" ID=") + 5
+                        If Line.IndexOf("LAST_MODIFIED=") > 0 Then intLastModifiedPos = Line.IndexOf("LAST_MODIFIED=") + 15
+                        If Line.IndexOf("ADD_DATE=") > 0 Then intAddDatePos = Line.IndexOf("ADD_DATE=") + 10
+                        If Line.IndexOf("LAST_MODIFIED=") > 0 Then intLastModifiedPos = Line.IndexOf("LAST_MODIFIED=") + 15
+                        If Line.IndexOf("PERSONAL_TOOLBAR_FOLDER=") > 0 Then intPersonalToolbarPos = Line.IndexOf("PERSONAL_TOOLBAR_FOLDER=") + 25
+                        If Line.IndexOf("""" & ">") > 0 Then intNamePos = Line.IndexOf("""" & ">") + 2
                         If hposition > 0 Then strHeadingTag = Line.Substring(hposition, Line.IndexOf(" ", hposition) - hposition)
-                        If strPersonalToolbar > 0 Then bmData.IsPersonalFolder = HttpUtility.HtmlDecode(RemoveQuotes(Line.Substring(strPersonalToolbar, 5)))
+                        If intPersonalToolbarPos > 0 Then bmData.IsPersonalFolder = HttpUtility.HtmlDecode(RemoveQuotes(Line.Substring(intPersonalToolbarPos, 5)))
                         If String.Compare(bmData.IsPersonalFolder, "true") = 0 Then
                             'NetScape
                             '<DT><H3 ADD_DATE="1173008122" LAST_MODIFIED="1173008122" PERSONAL_TOOLBAR_FOLDER="true">Bookmarks Toolbar</H3>
                             'Firefox
                             '<DT><H3 ADD_DATE="1173011307" LAST_MODIFIED="1173011307" ID="rdf:#$QgcQI2" PERSONAL_TOOLBAR_FOLDER="true">Bookmarks Toolbar
-                            If strAddDate > 0 Then mobFFBrowser.PersonalToolbarAddDate = HttpUtility.HtmlDecode(Line.Substring(strAddDate, 10))
-                            If strLastModified > 0 Then mobFFBrowser.PersonalToolbarModifiedDate = HttpUtility.HtmlDecode(Line.Substring(strLastModified, 10))
-                            If strID > 0 Then mobFFBrowser.PersonalToolbarID = HttpUtility.HtmlDecode(Line.Substring(strID, 12))
-                            If strNamePos > 0 Then mobFFBrowser.PersonalToolbarName = HttpUtility.HtmlDecode(Line.Substring(strNamePos, Line.Length - strNamePos - 5))
+                            If intAddDatePos > 0 Then mobFFBrowser.PersonalToolbarAddDate = HttpUtility.HtmlDecode(Line.Substring(intAddDatePos, 10))
+                            If intLastModifiedPos > 0 Then mobFFBrowser.PersonalToolbarModifiedDate = HttpUtility.HtmlDecode(Line.Substring(intLastModifiedPos, 10))
+                            If intIDPos > 0 Then mobFFBrowser.PersonalToolbarID = HttpUtility.HtmlDecode(Line.Substring(intIDPos, 12))
+                            If intNamePos > 0 Then mobFFBrowser.PersonalToolbarName = HttpUtility.HtmlDecode(Line.Substring(intNamePos, Line.Length - intNamePos - 5))
                         End If
-                        Path = Line.Substring(strID, Line.IndexOf("""", strID) - strID)
+                        Path = Line.Substring(intIDPos, Line.IndexOf("""", intIDPos) - intIDPos)
 
-                        strFullPath = HttpUtility.HtmlDecode(Line.Substring(strNamePos, Line.IndexOf("</H", strNamePos) - strNamePos))
+                        strFullPath = HttpUtility.HtmlDecode(Line.Substring(intNamePos, Line.IndexOf("</H", intNamePos) - intNamePos))
 
                         If Not mobFFBrowser.FFBookmarksTree.ContainsKey(Path) Then
                             mobFFBrowser.FFBookmarksTree.Add(Path, strFullPath)
