@@ -43,7 +43,7 @@ Public Class BMSServer
                     If Not Proxy Is Nothing Then httpPostRequest.Proxy = Proxy
                 End If
 
-                Dim intToken As String = gintSequenceNumber.ToString
+                Dim strToken As String = gintSequenceNumber.ToString
 
                 httpPostRequest.Headers.Add("Content-Type", "application/x-www-form-urlencoded")
                 httpPostRequest.Headers.Add("user-agent", gstrAppAgent)
@@ -60,15 +60,15 @@ Public Class BMSServer
                     "&NSDir=" & mobNSBrowser.GetNSFavoritesDir.ToString & _
                     "&MZDir=" & mobMZBrowser.GetMZFavoritesDir.ToString & _
                     "&OPDir=" & mobOPBrowser.GetOPFavoritesDir.ToString & _
-                    "&IEVer=" & GetBrowserVersionString(1) & _
-                    "&FFVer=" & GetBrowserVersionString(2) & _
-                    "&NSVer=" & GetBrowserVersionString(3) & _
-                    "&MZVer=" & GetBrowserVersionString(4) & _
-                    "&OPVer=" & GetBrowserVersionString(5) & _
+                    "&IEVer=" & GetBrowserVersionString(BrowserType.IE) & _
+                    "&FFVer=" & GetBrowserVersionString(BrowserType.Firefox) & _
+                    "&NSVer=" & GetBrowserVersionString(BrowserType.Netscape) & _
+                    "&MZVer=" & GetBrowserVersionString(BrowserType.Mozilla) & _
+                    "&OPVer=" & GetBrowserVersionString(BrowserType.Opera) & _
                     "&DBR=" & gintDefaultBrowser.ToString & _
                     "&VER=" & System.Environment.OSVersion.ToString & _
                     "&CharSet=utf-8" & _
-                    "&Token=" & intToken & "&"
+                    "&Token=" & strToken & "&"
 
                 Dim strID As String
                 For Each strID In arrSubscriptionIDs
@@ -126,7 +126,7 @@ Public Class BMSServer
                     If Not Proxy Is Nothing Then httpPostRequest.Proxy = Proxy
                 End If
 
-                Dim intToken As String = gintSequenceNumber.ToString
+                Dim strToken As String = gintSequenceNumber.ToString
 
                 httpPostRequest.Headers.Add("Content-Type", "application/x-www-form-urlencoded")
                 httpPostRequest.Headers.Add("user-agent", gstrAppAgent)
@@ -143,15 +143,15 @@ Public Class BMSServer
                     "&NSDir=" & mobNSBrowser.GetNSFavoritesDir.ToString & _
                     "&MZDir=" & mobMZBrowser.GetMZFavoritesDir.ToString & _
                     "&OPDir=" & mobOPBrowser.GetOPFavoritesDir.ToString & _
-                    "&IEVer=" & GetBrowserVersionString(1) & _
-                    "&FFVer=" & GetBrowserVersionString(2) & _
-                    "&NSVer=" & GetBrowserVersionString(3) & _
-                    "&MZVer=" & GetBrowserVersionString(4) & _
-                    "&OPVer=" & GetBrowserVersionString(5) & _
+                    "&IEVer=" & GetBrowserVersionString(BrowserType.IE) & _
+                    "&FFVer=" & GetBrowserVersionString(BrowserType.Firefox) & _
+                    "&NSVer=" & GetBrowserVersionString(BrowserType.Netscape) & _
+                    "&MZVer=" & GetBrowserVersionString(BrowserType.Mozilla) & _
+                    "&OPVer=" & GetBrowserVersionString(BrowserType.Opera) & _
                     "&DBR=" & gintDefaultBrowser.ToString & _
                     "&VER=" & System.Environment.OSVersion.ToString & _
                     "&CharSet=utf-8" & _
-                    "&Token=" & intToken & "&"
+                    "&Token=" & strToken & "&"
 
                 Dim strID As String
                 For Each strID In arrSubscriptionIDs
@@ -211,11 +211,11 @@ Public Class BMSServer
                     httpPostRequest.Proxy = Nothing
                 End If
 
-                Dim intToken As String
+                Dim strToken As String
                 If RequestAll = True Then
-                    intToken = "-1"
+                    strToken = "-1"
                 Else
-                    intToken = gintToken.ToString
+                    strToken = gintToken.ToString
                 End If
 
 
@@ -234,16 +234,16 @@ Public Class BMSServer
                     "&NSDir=" & mobNSBrowser.GetNSFavoritesDir.ToString & _
                     "&MZDir=" & mobMZBrowser.GetMZFavoritesDir.ToString & _
                     "&OPDir=" & mobOPBrowser.GetOPFavoritesDir.ToString & _
-                    "&IEVer=" & GetBrowserVersionString(1) & _
-                    "&FFVer=" & GetBrowserVersionString(2) & _
-                    "&NSVer=" & GetBrowserVersionString(3) & _
-                    "&MZVer=" & GetBrowserVersionString(4) & _
-                    "&OPVer=" & GetBrowserVersionString(5) & _
+                    "&IEVer=" & GetBrowserVersionString(BrowserType.IE) & _
+                    "&FFVer=" & GetBrowserVersionString(BrowserType.Firefox) & _
+                    "&NSVer=" & GetBrowserVersionString(BrowserType.Netscape) & _
+                    "&MZVer=" & GetBrowserVersionString(BrowserType.Mozilla) & _
+                    "&OPVer=" & GetBrowserVersionString(BrowserType.Opera) & _
                     "&DBR=" & gintDefaultBrowser.ToString & _
                     "&VER=" & System.Environment.OSVersion.ToString & _
                     "&LNG=" & GetRegistryKey("Language").ToString & _
                     "&CharSet=utf-8" & _
-                    "&Token=" & intToken & "&"
+                    "&Token=" & strToken & "&"
 
 
                 Dim strID As String
@@ -346,7 +346,7 @@ Public Class BMSServer
 
         For X As Integer = 1 To Len(CurrentLine)
             charLetter = Mid(CurrentLine, X, 1)
-            Select Case CType(charLetter, Char)
+            Select Case charLetter
                 Case CType(Qualifier, Char)
                     If boolQualifierOn Then
                         boolQualifierOn = False
@@ -501,80 +501,80 @@ Public Class BMSServer
                             While arrArguments.Count < 8
                                 arrArguments.Add("")
                             End While
-                            Dim style As Long = CType(OK_MESSAGE, Long)
+                            Dim style As Long = OK_MESSAGE
                             Dim iconStyle As Long = CType(0, Long)
                             Dim defaultButtonStyle As Long = CType(0, Long)
                             Dim modalityStyle As Long = CType(0, Long)
                             Dim result As MsgBoxResult
 
                             If arrArguments(3) = "MB_OK" Then
-                                style = CType(OK_MESSAGE, Long)
+                                style = OK_MESSAGE
                             End If
                             If arrArguments(3) = "MB_OKCANCEL" Then
-                                style = CType(OK_CANCEL_MESSAGE, Long)
+                                style = OK_CANCEL_MESSAGE
                             End If
                             If arrArguments(3) = "MB_RETRYCANCEL" Then
-                                style = CType(RETRY_CANCEL_MESSAGE, Long)
+                                style = RETRY_CANCEL_MESSAGE
                             End If
                             If arrArguments(3) = "MB_YESNO" Then
-                                style = CType(YES_NO_MESSAGE, Long)
+                                style = YES_NO_MESSAGE
                             End If
                             If arrArguments(3) = "MB_YESNOCANCEL" Then
-                                style = CType(YES_NO_CANCEL_MESSAGE, Long)
+                                style = YES_NO_CANCEL_MESSAGE
                             End If
                             If arrArguments(3) = "MB_CANCELTRYCONTINUE" Then
-                                style = CType(RETRY_CANCEL_MESSAGE, Long)
+                                style = RETRY_CANCEL_MESSAGE
                             End If
                             If arrArguments(3) = "MB_ABORTRETRYIGNORE" Then
-                                style = CType(ABORT_RETRY_IGNORE_MESSAGE, Long)
+                                style = ABORT_RETRY_IGNORE_MESSAGE
                             End If
 
                             ' Icon Styles
                             If arrArguments(4) = "MB_ICONEXCLAMATION" Then
-                                iconStyle = CType(EXCLAMATION_ICON, Long)
+                                iconStyle = EXCLAMATION_ICON
                             End If
                             If arrArguments(4) = "MB_ICONWARNING" Then
-                                iconStyle = CType(WARNING_ICON, Long)
+                                iconStyle = WARNING_ICON
                             End If
                             If arrArguments(4) = "MB_ICONINFORMATION" Then
-                                iconStyle = CType(INFORMATION_ICON, Long)
+                                iconStyle = INFORMATION_ICON
                             End If
                             If arrArguments(4) = "MB_ICONQUESTION" Then
-                                iconStyle = CType(QUESTION_ICON, Long)
+                                iconStyle = QUESTION_ICON
                             End If
                             If arrArguments(4) = "MB_ICONASTERISK" Then
-                                iconStyle = CType(ASTERISK_ICON, Long)
+                                iconStyle = ASTERISK_ICON
                             End If
                             If arrArguments(4) = "MB_ICONSTOP" Then
-                                iconStyle = CType(STOP_ICON, Long)
+                                iconStyle = STOP_ICON
                             End If
                             If arrArguments(4) = "MB_ICONERROR" Then
-                                iconStyle = CType(ERROR_ICON, Long)
+                                iconStyle = ERROR_ICON
                             End If
 
                             ' Default Button Styles
                             If arrArguments(5) = "MB_DEFBUTTON1" Then
-                                defaultButtonStyle = CType(BUTTON_1_DEFAULT, Long)
+                                defaultButtonStyle = BUTTON_1_DEFAULT
                             End If
                             If arrArguments(5) = "MB_DEFBUTTON2" Then
-                                defaultButtonStyle = CType(BUTTON_2_DEFAULT, Long)
+                                defaultButtonStyle = BUTTON_2_DEFAULT
                             End If
                             If arrArguments(5) = "MB_DEFBUTTON3" Then
-                                defaultButtonStyle = CType(BUTTON_3_DEFAULT, Long)
+                                defaultButtonStyle = BUTTON_3_DEFAULT
                             End If
 
                             ' Modality Styles
                             If arrArguments(6) = "MB_APPLMODAL" Then
-                                modalityStyle = CType(APPLICATION_MODAL, Long)
+                                modalityStyle = APPLICATION_MODAL
                             End If
                             If arrArguments(6) = "MB_SYSTEMMODAL" Then
-                                modalityStyle = CType(SYSTEM_MODAL, Long)
+                                modalityStyle = SYSTEM_MODAL
                             End If
                             If arrArguments(6) = "MB_RTLREADING" Then
-                                modalityStyle = CType(RIGHT_TO_LEFT_READING, Long)
+                                modalityStyle = RIGHT_TO_LEFT_READING
                             End If
                             If arrArguments(6) = "MB_SETFOREGROUND" Then
-                                modalityStyle = CType(SET_FOREGROUND_WINDOW, Long)
+                                modalityStyle = SET_FOREGROUND_WINDOW
                             End If
 
                             result = MsgBox(arrArguments(1), CType(style + iconStyle + defaultButtonStyle + modalityStyle, MsgBoxStyle), arrArguments(2))
@@ -791,11 +791,11 @@ Public Class BMSServer
                     "&NSDir=" & mobNSBrowser.GetNSFavoritesDir.ToString & _
                     "&MZDir=" & mobMZBrowser.GetMZFavoritesDir.ToString & _
                     "&OPDir=" & mobOPBrowser.GetOPFavoritesDir.ToString & _
-                    "&IEVer=" & GetBrowserVersionString(1) & _
-                    "&FFVer=" & GetBrowserVersionString(2) & _
-                    "&NSVer=" & GetBrowserVersionString(3) & _
-                    "&MZVer=" & GetBrowserVersionString(4) & _
-                    "&OPVer=" & GetBrowserVersionString(5) & _
+                    "&IEVer=" & GetBrowserVersionString(BrowserType.IE) & _
+                    "&FFVer=" & GetBrowserVersionString(BrowserType.Firefox) & _
+                    "&NSVer=" & GetBrowserVersionString(BrowserType.Netscape) & _
+                    "&MZVer=" & GetBrowserVersionString(BrowserType.Mozilla) & _
+                    "&OPVer=" & GetBrowserVersionString(BrowserType.Opera) & _
                     "&DBR=" & gintDefaultBrowser.ToString & _
                     "&VER=" & System.Environment.OSVersion.ToString & _
                     "&LNG=" & GetRegistryKey("Language").ToString & _
@@ -866,8 +866,8 @@ Public Class BMSServer
 
         Catch ex As WebException
             If CType(GetRegistryKey("ProxyEnable"), Integer) = 1 Then
-                Dim frmPorxy As New frmProxy
-                frmPorxy.ShowDialog()
+                Dim oProxyForm As New frmProxy
+                oProxyForm.ShowDialog()
             End If
             Return My.Resources.Language.FailedToConnectToBookmarksSyncServer
         Catch x As Exception
@@ -978,7 +978,7 @@ Public Class BMSServer
                 strCommands = strCommands & "F,""""" & ControlChars.CrLf
             End If
             For Each Entry In mobAddBookmarks
-                If Entry.Value Is Nothing Then GoTo explode
+                If Entry.Value Is Nothing Then GoTo NextAdd
                 oBookmark = CType(Entry.Value, BMSBookmark)
                 If oBookmark.Name Is Nothing Or oBookmark.Path Is Nothing Or oBookmark.URL Is Nothing Then
                     strName = oBookmark.Name
@@ -1000,12 +1000,12 @@ Public Class BMSServer
                     strPath = AddLeading(strPath, "\"c)
                     strCommands = strCommands & "A,""" & strPath & strName & """,""" & oBookmark.URL & """" & ControlChars.CrLf
                 End If
-explode:
+NextAdd:
             Next
 
             ' Did someone delete a bookmark back here waiting to go to the server?
             For Each Entry In mobDeleteBookmarks
-                If Entry.Value Is Nothing Then GoTo implode
+                If Entry.Value Is Nothing Then GoTo NextDelete
                 oBookmark = CType(Entry.Value, BMSBookmark)
                 If oBookmark.Name Is Nothing Or oBookmark.Path Is Nothing Or oBookmark.URL Is Nothing Then
                     strPath = CType(Entry.Key, String)
@@ -1019,7 +1019,7 @@ explode:
                     strPath = AddLeading(strPath, "\"c)
                     strCommands = strCommands & "D,""" & strPath & strName & """,""" & oBookmark.URL & """" & ControlChars.CrLf
                 End If
-implode:
+NextDelete:
             Next
 
 
@@ -1029,7 +1029,7 @@ implode:
         Try
 
             For Each Entry In mobIllegalAddBookmarks
-                If Entry.Value Is Nothing Then GoTo explodeIllegal
+                If Entry.Value Is Nothing Then GoTo NextIllegalAdd
                 oBookmark = CType(Entry.Value, BMSBookmark)
                 If oBookmark.Name Is Nothing Or oBookmark.Path Is Nothing Or oBookmark.URL Is Nothing Then
                     strPath = CType(Entry.Key, String)
@@ -1043,12 +1043,12 @@ implode:
                     strPath = AddLeading(strPath, "\"c)
                     strCommands = strCommands & "A,""" & strPath & strName & """,""" & oBookmark.URL & """" & ControlChars.CrLf
                 End If
-explodeIllegal:
+NextIllegalAdd:
             Next
 
             ' Did someone delete a bookmark back here waiting to go to the server?
             For Each Entry In mobIllegalDeleteBookmarks
-                If Entry.Value Is Nothing Then GoTo implodeIllegal
+                If Entry.Value Is Nothing Then GoTo NextIllegalDelete
                 oBookmark = CType(Entry.Value, BMSBookmark)
 
                 If oBookmark.Name Is Nothing Or oBookmark.Path Is Nothing Or oBookmark.URL Is Nothing Then
@@ -1064,7 +1064,7 @@ explodeIllegal:
                     strPath = AddLeading(strPath, "\"c)
                     strCommands = strCommands & "D,""" & strPath & strName & """,""" & oBookmark.URL & """" & ControlChars.CrLf
                 End If
-implodeIllegal:
+NextIllegalDelete:
             Next
 
             Return strCommands
