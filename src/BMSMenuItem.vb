@@ -90,7 +90,7 @@ Public Class BMSMenuItem
                 LI.TextColor = SystemColors.MenuText
             End If
 
-            LI.TextTopPosition = LI.MenuItem.Index * 20
+            LI.TextTopPosition = LI.MenuItem.Index * NORMALITEMHEIGHT
 
             TextPosX = e.Bounds.Left + 18
             LI.TextLeft = TextPosX
@@ -252,7 +252,7 @@ Public Class BMSMenuItem
             Dim fontsize As SizeF = e.Graphics.MeasureString(LI.MenuItem.Text, LI.Font)
 
             'Set the height of the MenuItem
-            e.ItemWidth = CType(fontsize.Width + 10, System.Int32)
+            e.ItemWidth = CType(fontsize.Width + EXTRAWIDTH, System.Int32)
 
             If LI.MenuItem.Text = "-" Then
                 e.ItemHeight = SEPITEMHEIGHT

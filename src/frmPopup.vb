@@ -274,23 +274,23 @@ Partial Public Class frmPopup
             ' The image indexes follow gintDefaultBrowser. Any other value keeps the previous
             ' indexes, which start at 0 (Blank).
             Select Case gintDefaultBrowser
-                Case 1
+                Case BrowserType.IE
                     mFolderClosedImage = BrowserCustomImage.IEFolderClosed
                     mFolderOpenImage = BrowserCustomImage.IEFolderOpen
                     mBookmarkImage = BrowserCustomImage.IEBookmark
-                Case 4
+                Case BrowserType.Mozilla
                     mFolderClosedImage = BrowserCustomImage.MZFolderClosed
                     mFolderOpenImage = BrowserCustomImage.MZFolderOpen
                     mBookmarkImage = BrowserCustomImage.MZBookmark
-                Case 3
+                Case BrowserType.Netscape
                     mFolderClosedImage = BrowserCustomImage.NSFolderClosed
                     mFolderOpenImage = BrowserCustomImage.NSFolderOpen
                     mBookmarkImage = BrowserCustomImage.NSBookmark
-                Case 5
+                Case BrowserType.Opera
                     mFolderClosedImage = BrowserCustomImage.OPFolderClosed
                     mFolderOpenImage = BrowserCustomImage.OPFolderOpen
                     mBookmarkImage = BrowserCustomImage.OPBookmark
-                Case 2
+                Case BrowserType.Firefox
                     mFolderClosedImage = BrowserCustomImage.FFFolderClosed
                     mFolderOpenImage = BrowserCustomImage.FFFolderOpen
                     mBookmarkImage = BrowserCustomImage.FFBookmark
@@ -547,7 +547,7 @@ Partial Public Class frmPopup
                     ' Favorites, Synchronizer rejects a character in its name, and
                     ' garrSyncBrowser(1) is set. The parent folder is expanded so the marked
                     ' bookmark is visible.
-                    If Synchronizer.ContainsIllegalCharacter(BookmarkNode.Name) And GetRootParentNode(tmpNode).Equals("Favorites") And garrSyncBrowser(1) Then
+                    If Synchronizer.ContainsIllegalCharacter(BookmarkNode.Name) And GetRootParentNode(tmpNode).Equals("Favorites") And garrSyncBrowser(BrowserType.IE) Then
                         tmpNode.BackColor = Color.Orange
                         tmpNode.ToolTipText = My.Resources.Language.ThisBookmarkContainsNonSupportedChar
                         tmpNode.Parent.Expand()
@@ -955,7 +955,7 @@ Partial Public Class frmPopup
                         ' open, validate, create separator, rename, delete, properties, seperator, whois, iarchive, browse similar
                         Me.tvPopup.ContextMenuStrip.Items(MenuItems.Open).Enabled = True
                         Me.tvPopup.ContextMenuStrip.Items(MenuItems.Validate).Enabled = True
-                        If GetBrowserFlag(1) = CheckState.Unchecked Then
+                        If GetBrowserFlag(BrowserType.IE) = CheckState.Unchecked Then
                             Me.tvPopup.ContextMenuStrip.Items(MenuItems.Rename).Enabled = False
                             Me.tvPopup.ContextMenuStrip.Items(MenuItems.Delete).Enabled = False
                         Else
@@ -974,7 +974,7 @@ Partial Public Class frmPopup
                         Me.tvPopup.ContextMenuStrip.Items(MenuItems.WhoIs).Enabled = True
                         Me.tvPopup.ContextMenuStrip.Items(MenuItems.IArchive).Enabled = True
                     Else
-                        If GetBrowserFlag(1) = CheckState.Unchecked Then
+                        If GetBrowserFlag(BrowserType.IE) = CheckState.Unchecked Then
                             Me.tvPopup.ContextMenuStrip.Items(MenuItems.Rename).Enabled = False
                             Me.tvPopup.ContextMenuStrip.Items(MenuItems.Delete).Enabled = False
                         Else
@@ -1041,7 +1041,7 @@ Partial Public Class frmPopup
         Dim bRet As Boolean = False
         Try
             For Each item In Nodes
-                If Synchronizer.ContainsIllegalCharacter(item.Text) And GetRootParentNode(item).Equals("Favorites") And garrSyncBrowser(1) Then
+                If Synchronizer.ContainsIllegalCharacter(item.Text) And GetRootParentNode(item).Equals("Favorites") And garrSyncBrowser(BrowserType.IE) Then
                     item.BackColor = Color.Orange
                     item.ToolTipText = My.Resources.Language.ThisBookmarkContainsNonSupportedChar
                 Else
@@ -1092,11 +1092,11 @@ Partial Public Class frmPopup
             If FirstBrowser <> -1 Then
                 gintSyncTriggeredBy = FirstBrowser
                 Select Case gintState
-                    Case 6
+                    Case State.IDLE
                         mobIEBrowser.StopWatch()
-                        gintState = 8
-                    Case 8
-                        gintState = 9
+                        gintState = State.SYNC
+                    Case State.SYNC
+                        gintState = State.SYNCW
                     Case Else
                 End Select
                 ConfigTimers()
@@ -1642,7 +1642,7 @@ Partial Public Class frmPopup
                                     ' Then gintState is set to 8 and the timers are reconfigured.
                                     Synchronizer.StopFSWatchers()
                                     Synchronizer.WriteBookmarks()
-                                    gintState = 8
+                                    gintState = State.SYNC
                                     ConfigTimers()
                                     e.Node.BackColor = System.Drawing.SystemColors.Window
                                     e.Node.ForeColor = System.Drawing.SystemColors.MenuText
@@ -1837,23 +1837,23 @@ Partial Public Class frmPopup
         BookmarkNode = bookmark
 
         Select Case gintDefaultBrowser
-            Case 1
+            Case BrowserType.IE
                 mFolderClosedImage = BrowserCustomImage.IEFolderClosed
                 mFolderOpenImage = BrowserCustomImage.IEFolderOpen
                 mBookmarkImage = BrowserCustomImage.IEBookmark
-            Case 4
+            Case BrowserType.Mozilla
                 mFolderClosedImage = BrowserCustomImage.MZFolderClosed
                 mFolderOpenImage = BrowserCustomImage.MZFolderOpen
                 mBookmarkImage = BrowserCustomImage.MZBookmark
-            Case 3
+            Case BrowserType.Netscape
                 mFolderClosedImage = BrowserCustomImage.NSFolderClosed
                 mFolderOpenImage = BrowserCustomImage.NSFolderOpen
                 mBookmarkImage = BrowserCustomImage.NSBookmark
-            Case 5
+            Case BrowserType.Opera
                 mFolderClosedImage = BrowserCustomImage.OPFolderClosed
                 mFolderOpenImage = BrowserCustomImage.OPFolderOpen
                 mBookmarkImage = BrowserCustomImage.OPBookmark
-            Case 2
+            Case BrowserType.Firefox
                 mFolderClosedImage = BrowserCustomImage.FFFolderClosed
                 mFolderOpenImage = BrowserCustomImage.FFFolderOpen
                 mBookmarkImage = BrowserCustomImage.FFBookmark
