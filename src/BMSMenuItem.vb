@@ -187,7 +187,7 @@ Public Class BMSMenuItem
                     'is not vert centered, this offset centers the image vert
                     rIcon.Height = ICONSIZE16
                     rIcon.Width = 79
-                    Dim mLoc As Point = New Point(CType(e.Bounds.Left, System.Int32), CType(e.Bounds.Top + 2, System.Int32))
+                    Dim mLoc As Point = New Point(e.Bounds.Left, e.Bounds.Top + 2)
                     rIcon.Location = mLoc
                     g.DrawImage(LI.Banner, rIcon)
                     isBanner = True
@@ -198,7 +198,7 @@ Public Class BMSMenuItem
                     'is not vert centered, this offset centers the image vert
                     rIcon.Height = ICONSIZE16
                     rIcon.Width = ICONSIZE16
-                    Dim mLoc As Point = New Point(CType(e.Bounds.Left, System.Int32), CType(e.Bounds.Top + 2, System.Int32))
+                    Dim mLoc As Point = New Point(e.Bounds.Left, e.Bounds.Top + 2)
                     rIcon.Location = mLoc
                     Using objIcon As New Icon(LI.Icon, ICONSIZE16, ICONSIZE16)
                         g.DrawIcon(objIcon, rIcon)

@@ -154,7 +154,7 @@ Partial Public Class frmPopup
             If Not Me.tvPopup Is Nothing AndAlso Not Me.tvPopup.Nodes Is Nothing Then
                 Dim inodes As Integer = Me.tvPopup.Nodes(0).GetNodeCount(False) + Me.tvPopup.GetNodeCount(False)
                 If Me.tvPopup.Nodes.Count > 1 Then inodes += Me.tvPopup.Nodes(1).Nodes.Count
-                Dim TotalItemHeight As Integer = CInt(inodes * Me.tvPopup.ItemHeight)
+                Dim TotalItemHeight As Integer = inodes * Me.tvPopup.ItemHeight
 
                 Me.Height = TotalItemHeight + SystemInformation.HorizontalScrollBarHeight + SystemInformation.CaptionHeight + SystemInformation.MenuHeight + Me.tvPopup.Top + Me.SplitContainer.Panel1MinSize
 
@@ -231,7 +231,7 @@ Partial Public Class frmPopup
             spacingheight2 = 0
         End If
 
-        Dim TotalItemHeight As Integer = CInt(totnodes * Me.tvPopup.ItemHeight)
+        Dim TotalItemHeight As Integer = totnodes * Me.tvPopup.ItemHeight
         Me.Height = TotalItemHeight + SystemInformation.HorizontalScrollBarHeight + SystemInformation.CaptionHeight + SystemInformation.MenuHeight + Me.tvPopup.Top + spacingheight2
 
         Dim ScreenX As Integer = System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Width - Me.Width
@@ -590,9 +590,9 @@ Partial Public Class frmPopup
         Try
             ' Opacity is kept just under 1 here and elsewhere; a value below 1 keeps the form a
             ' layered window.
-            mdblFrmTransparency = CDbl(0.9999)
+            mdblFrmTransparency = 0.9999
             Me.Visible = True
-            Me.Opacity = CDbl(0.9999)
+            Me.Opacity = 0.9999
             Me.Show()
             Me.BringToFront()
             Me.txtbSearch.Text = "<" & My.Resources.Language.Search & ">"
@@ -662,7 +662,6 @@ Partial Public Class frmPopup
                     If item.Text.ToUpper.IndexOf(SearchString.ToUpper) <> -1 Then
                         item.BackColor = System.Drawing.SystemColors.Highlight
                         item.ForeColor = System.Drawing.SystemColors.HighlightText
-                        Bookmark = New BMSBookmark
                         Bookmark = CType(item.Tag, BMSBookmark)
 
                         If Not Bookmark Is Nothing Then
@@ -733,7 +732,6 @@ Partial Public Class frmPopup
             For Each item In Nodes
                 If bookmark.Name.Length > 0 Then
                     If item.Text.ToUpper.IndexOf(bookmark.Name.ToUpper) <> -1 Then
-                        BookmarkKeyword = New BMSBookmark
                         BookmarkKeyword = CType(item.Tag, BMSBookmark)
                         If Not BookmarkKeyword Is Nothing Then
                             If BookmarkKeyword.URL = bookmark.URL Then
@@ -798,7 +796,7 @@ Partial Public Class frmPopup
             For Each item In Nodes
                 If Not item.Tag Is Nothing AndAlso (Not item.Text Is Nothing And item.Text.Length >= 1) Then
                     If AscW(item.Text) <> AscW(chrSortCode) Then
-                        item.Text = CStr(chrSortCode & item.Text)
+                        item.Text = chrSortCode & item.Text
                     End If
                 End If
                 If item.Nodes.Count > 0 Then
@@ -1083,7 +1081,7 @@ Partial Public Class frmPopup
     ''' </summary>
     Private Sub frmPopup_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         Me.TmrPopup.Enabled = True
-        mdblDeltaTransparency = CDbl(0.8)
+        mdblDeltaTransparency = 0.8
         mblnFrmState = FrmState.Closing
         mCloseRequested = True
         If Not gblnSyncCurrent Then
@@ -1130,8 +1128,8 @@ Partial Public Class frmPopup
         Me.TmrPopup.Enabled = True
         Me.TmrDisplay.Enabled = False
         mblnFrmState = FrmState.Closing
-        mdblFrmTransparency = CDbl(0.9999)
-        mdblDeltaTransparency = CDbl(0.02)
+        mdblFrmTransparency = 0.9999
+        mdblDeltaTransparency = 0.02
     End Sub
 
     ''' <summary>
@@ -1147,7 +1145,7 @@ Partial Public Class frmPopup
             Select Case mblnFrmState
                 Case FrmState.Opening
                     mdblDeltaTransparency = 0.5
-                    If mdblFrmTransparency < CDbl(0.9999) Then
+                    If mdblFrmTransparency < 0.9999 Then
                         If mdblFrmTransparency > 0.5 Then
                             mdblFrmTransparency += mdblDeltaTransparency / 2
                         Else
@@ -1155,7 +1153,7 @@ Partial Public Class frmPopup
                         End If
                         Me.Opacity = mdblFrmTransparency
                     Else
-                        Me.Opacity = CDbl(0.9999)
+                        Me.Opacity = 0.9999
                     End If
                 Case FrmState.Closing
                     If mdblFrmTransparency > 0.0 Then
@@ -1275,8 +1273,6 @@ Partial Public Class frmPopup
                 If result = MsgBoxResult.Yes Then
                     Dim strFavorites As String = AddTrailing(Environment.GetFolderPath(Environment.SpecialFolder.Favorites), "\"c)
                     Dim localpath As String = strFavorites & AddTrailing(CurrentBookmark.Path, "\"c) & CurrentBookmark.Name & ".url"
-                    Dim tmpBookmark As BMSBookmark
-                    tmpBookmark = New BMSBookmark
 
                     Dim key As String = AddTrailing(CurrentBookmark.Path, "\"c) & CurrentBookmark.Name & CurrentBookmark.URL
 
@@ -1500,7 +1496,7 @@ Partial Public Class frmPopup
     Private Sub ResetTimer()
         If Not mCloseRequested Then
             Me.tvPopup.ResumeLayout()
-            Me.Opacity = CDbl(0.9999)
+            Me.Opacity = 0.9999
             mdblFrmTransparency = Me.Opacity
             Me.TmrDisplay.Enabled = False
             Me.TmrPopup.Enabled = False
@@ -1614,11 +1610,10 @@ Partial Public Class frmPopup
                                 OldPath = AddTrailing(Environment.GetFolderPath(Environment.SpecialFolder.Favorites), "\"c) & AddTrailing(CurrentBookmark.Path, "\"c) & CurrentBookmark.Name & ".url"
                                 Dim NewPath As String = AddTrailing(Environment.GetFolderPath(Environment.SpecialFolder.Favorites), "\"c) & AddTrailing(CurrentBookmark.Path, "\"c) & sNewPath & ".url"
                                 Dim NewBookmark As BMSBookmark
-                                NewBookmark = New BMSBookmark
                                 NewBookmark = CurrentBookmark.DeepClone
                                 NewBookmark.Name = sNewPath
                                 Dim OldEntry As String = AddTrailing(CurrentBookmark.Path, "\"c) & CurrentBookmark.Name & CurrentBookmark.URL
-                                Dim NewEntry As String = AddTrailing(NewBookmark.Path, "\"c) & CStr(NewBookmark.Name & NewBookmark.URL)
+                                Dim NewEntry As String = AddTrailing(NewBookmark.Path, "\"c) & NewBookmark.Name & NewBookmark.URL
                                 mobBookmarks.Remove(OldEntry)
                                 mobBookmarks(NewEntry) = NewBookmark
                                 e.Node.Tag = NewBookmark
@@ -1885,7 +1880,7 @@ Partial Public Class frmPopup
             Else ' parent node is present
 
                 ' This label carries no sort prefix; UpdateSearchTree adds one before sorting.
-                tmpNode = childnode.Nodes.Add(CStr(BookmarkNode.Name))
+                tmpNode = childnode.Nodes.Add(BookmarkNode.Name)
                 tmpNode.Name = AddTrailing(BookmarkNode.Path, "\"c) & BookmarkNode.Name & BookmarkNode.URL
                 If GetIconIndex(tmpNode) > -1 Then
                     tmpNode.SelectedImageIndex = GetIconIndex(tmpNode)
