@@ -63,7 +63,7 @@ Public Class BMSContextMenu
         End Try
     End Sub
     'recursive function to load all menu node items
-    Private Function LoadMenuNodes(ByVal Nodes As TreeNodeCollection, ByVal MenuItem As Menu.MenuItemCollection) As Boolean
+    Private Function LoadMenuNodes(ByVal Nodes As TreeNodeCollection, ByVal Items As Menu.MenuItemCollection) As Boolean
         Dim intFolderCount, intBookmarkCount As Integer
         'get screen height
         Dim scrHeight As Integer = CType(My.Computer.Screen.WorkingArea.Height / SystemInformation.MenuHeight, System.Int32)
@@ -99,24 +99,24 @@ Public Class BMSContextMenu
             For Each mNode As TreeNode In Nodes
                 Dim mMenuItem As BMSMenuItem
                 Dim DisplayName As String
-                Dim mParent As BMSBookmark
-                mParent = New BMSBookmark
+                Dim mBookmark As BMSBookmark
+                mBookmark = New BMSBookmark
                 If Not mNode.Tag Is Nothing Then
                     If TypeOf mNode.Tag Is BMSBookmark Then
-                        mParent = CType(mNode.Tag, BMSBookmark)
+                        mBookmark = CType(mNode.Tag, BMSBookmark)
                     Else
                         LogIT(My.Resources.Language.CannotProperlyCast & " " & mNode.Text & "URL:" & mNode.Tag.ToString, EventLogEntryType.Warning)
                     End If
-                    If mParent.Name.Length >= scrWidth Then
-                        DisplayName = mParent.Name.Substring(0, scrWidth - 3) & "... "
+                    If mBookmark.Name.Length >= scrWidth Then
+                        DisplayName = mBookmark.Name.Substring(0, scrWidth - 3) & "... "
                     Else
-                        DisplayName = mParent.Name
+                        DisplayName = mBookmark.Name
                     End If
                     intBookmarkCount += 1
                     mMenuItem = New BMSMenuItem(DisplayName, AddressOf MenuItemClick)
 
-                    mMenuItem.URL = mParent.URL
-                    Dim Server As String = DeleteTrailing(GetServerRoot(mParent.URL), CChar("/"))
+                    mMenuItem.URL = mBookmark.URL
+                    Dim Server As String = DeleteTrailing(GetServerRoot(mBookmark.URL), CChar("/"))
                     Dim mIconPath As String = AddTrailing(Environment.CurrentDirectory, CType("\", Char)) & "Icons\" & Server & ".ico"
                     If System.IO.File.Exists(mIconPath) Then
                         Try
@@ -149,8 +149,8 @@ Public Class BMSContextMenu
                                 If System.IO.File.Exists(tBanner) Then
                                     Try
                                         Try
-                                            Dim SmallIcon As New System.Drawing.Bitmap(tBanner)
-                                            mMenuItem.Banner = SmallIcon
+                                            Dim BannerImage As New System.Drawing.Bitmap(tBanner)
+                                            mMenuItem.Banner = BannerImage
                                         Catch ex As Exception
                                         End Try
                                     Catch ex1 As Exception
@@ -163,7 +163,7 @@ Public Class BMSContextMenu
                     mMenuItem.IsSubscription = False
                 End If
                 'add the menu item
-                MenuItem.Add(mMenuItem)
+                Items.Add(mMenuItem)
                 If (intFolderCount + intBookmarkCount) > intTotalItems Then
                     'reset counters for next column
                     intFolderCount = 0

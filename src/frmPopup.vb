@@ -16,7 +16,7 @@ Partial Public Class frmPopup
     Private oForeColor As New Color
     Private mdblFrmTransparency As Double
     Private mdblDeltaTransparency As Double = 0.05
-    Private mblnFrmState As Integer
+    Private mintFrmState As Integer
     Private mFolderClosedImage As Integer
     Private mFolderOpenImage As Integer
     Private mBookmarkImage As Integer
@@ -67,7 +67,7 @@ Partial Public Class frmPopup
     End Enum
 
     ''' <summary>
-    ''' The current state is stored in the Integer mblnFrmState, whose default 0 is Opening.
+    ''' The current state is stored in the Integer mintFrmState, whose default 0 is Opening.
     ''' </summary>
     Private Enum FrmState
         Opening
@@ -409,11 +409,11 @@ Partial Public Class frmPopup
         Dim icon As System.Drawing.Icon
         Dim sPath As String = ""
         Dim strName As String = ""
-        Dim IconImage As BMSBookmark
+        Dim NodeBookmark As BMSBookmark
         Try
-            IconImage = CType(node.Tag, BMSBookmark)
-            If Not IconImage Is Nothing Then
-                strName = DeleteTrailing(GetServerRoot(IconImage.URL), "/"c)
+            NodeBookmark = CType(node.Tag, BMSBookmark)
+            If Not NodeBookmark Is Nothing Then
+                strName = DeleteTrailing(GetServerRoot(NodeBookmark.URL), "/"c)
             Else
                 strName = DeleteTrailing(GetServerRoot(BookmarkNode.URL), "/"c)
             End If
@@ -1082,7 +1082,7 @@ Partial Public Class frmPopup
     Private Sub frmPopup_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         Me.TmrPopup.Enabled = True
         mdblDeltaTransparency = 0.8
-        mblnFrmState = FrmState.Closing
+        mintFrmState = FrmState.Closing
         mCloseRequested = True
         If Not gblnSyncCurrent Then
             SetSequenceNumber(gintToken + 1L)
@@ -1127,7 +1127,7 @@ Partial Public Class frmPopup
     Private Sub tmrDisplay_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TmrDisplay.Tick
         Me.TmrPopup.Enabled = True
         Me.TmrDisplay.Enabled = False
-        mblnFrmState = FrmState.Closing
+        mintFrmState = FrmState.Closing
         mdblFrmTransparency = 0.9999
         mdblDeltaTransparency = 0.02
     End Sub
@@ -1142,7 +1142,7 @@ Partial Public Class frmPopup
     ''' </summary>
     Private Sub TmrPopup_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TmrPopup.Tick
         Try
-            Select Case mblnFrmState
+            Select Case mintFrmState
                 Case FrmState.Opening
                     mdblDeltaTransparency = 0.5
                     If mdblFrmTransparency < 0.9999 Then
@@ -1541,7 +1541,7 @@ Partial Public Class frmPopup
         ResetTimer()
     End Sub
 
-    Private Sub GroupBox1_MouseHover(ByVal sender As Object, ByVal e As System.EventArgs) Handles gbTop.MouseHover
+    Private Sub gbTop_MouseHover(ByVal sender As Object, ByVal e As System.EventArgs) Handles gbTop.MouseHover
         ResetTimer()
     End Sub
 

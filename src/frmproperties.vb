@@ -1,7 +1,7 @@
 Imports System.IO
 Public Class frmProperties
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmProperties_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Place form at the mouse position, kept inside the working area
         With Me
             ' Puts the form's bottom-right corner at the pointer; a pointer at (500,400) with a
@@ -59,7 +59,7 @@ Public Class frmProperties
         End Try
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClose.Click
+    Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClose.Click
         Me.Close()
     End Sub
 
