@@ -16,7 +16,7 @@ Partial Public Class frmPopup
     Private oForeColor As New Color
     Private mdblFrmTransparency As Double
     Private mdblDeltaTransparency As Double = 0.05
-    Private mblnFrmState As Integer
+    Private mintFrmState As Integer
     Private mFolderClosedImage As Integer
     Private mFolderOpenImage As Integer
     Private mBookmarkImage As Integer
@@ -67,7 +67,7 @@ Partial Public Class frmPopup
     End Enum
 
     ''' <summary>
-    ''' The current state is stored in the Integer mblnFrmState, whose default 0 is Opening.
+    ''' The current state is stored in the Integer mintFrmState, whose default 0 is Opening.
     ''' </summary>
     Private Enum FrmState
         Opening
@@ -154,7 +154,7 @@ Partial Public Class frmPopup
             If Not Me.tvPopup Is Nothing AndAlso Not Me.tvPopup.Nodes Is Nothing Then
                 Dim inodes As Integer = Me.tvPopup.Nodes(0).GetNodeCount(False) + Me.tvPopup.GetNodeCount(False)
                 If Me.tvPopup.Nodes.Count > 1 Then inodes += Me.tvPopup.Nodes(1).Nodes.Count
-                Dim TotalItemHeight As Integer = CInt(inodes * Me.tvPopup.ItemHeight)
+                Dim TotalItemHeight As Integer = inodes * Me.tvPopup.ItemHeight
 
                 Me.Height = TotalItemHeight + SystemInformation.HorizontalScrollBarHeight + SystemInformation.CaptionHeight + SystemInformation.MenuHeight + Me.tvPopup.Top + Me.SplitContainer.Panel1MinSize
 
@@ -231,7 +231,7 @@ Partial Public Class frmPopup
             spacingheight2 = 0
         End If
 
-        Dim TotalItemHeight As Integer = CInt(totnodes * Me.tvPopup.ItemHeight)
+        Dim TotalItemHeight As Integer = totnodes * Me.tvPopup.ItemHeight
         Me.Height = TotalItemHeight + SystemInformation.HorizontalScrollBarHeight + SystemInformation.CaptionHeight + SystemInformation.MenuHeight + Me.tvPopup.Top + spacingheight2
 
         Dim ScreenX As Integer = System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Width - Me.Width
@@ -274,23 +274,23 @@ Partial Public Class frmPopup
             ' The image indexes follow gintDefaultBrowser. Any other value keeps the previous
             ' indexes, which start at 0 (Blank).
             Select Case gintDefaultBrowser
-                Case 1
+                Case BrowserType.IE
                     mFolderClosedImage = BrowserCustomImage.IEFolderClosed
                     mFolderOpenImage = BrowserCustomImage.IEFolderOpen
                     mBookmarkImage = BrowserCustomImage.IEBookmark
-                Case 4
+                Case BrowserType.Mozilla
                     mFolderClosedImage = BrowserCustomImage.MZFolderClosed
                     mFolderOpenImage = BrowserCustomImage.MZFolderOpen
                     mBookmarkImage = BrowserCustomImage.MZBookmark
-                Case 3
+                Case BrowserType.Netscape
                     mFolderClosedImage = BrowserCustomImage.NSFolderClosed
                     mFolderOpenImage = BrowserCustomImage.NSFolderOpen
                     mBookmarkImage = BrowserCustomImage.NSBookmark
-                Case 5
+                Case BrowserType.Opera
                     mFolderClosedImage = BrowserCustomImage.OPFolderClosed
                     mFolderOpenImage = BrowserCustomImage.OPFolderOpen
                     mBookmarkImage = BrowserCustomImage.OPBookmark
-                Case 2
+                Case BrowserType.Firefox
                     mFolderClosedImage = BrowserCustomImage.FFFolderClosed
                     mFolderOpenImage = BrowserCustomImage.FFFolderOpen
                     mBookmarkImage = BrowserCustomImage.FFBookmark
@@ -409,11 +409,11 @@ Partial Public Class frmPopup
         Dim icon As System.Drawing.Icon
         Dim sPath As String = ""
         Dim strName As String = ""
-        Dim IconImage As BMSBookmark
+        Dim NodeBookmark As BMSBookmark
         Try
-            IconImage = CType(node.Tag, BMSBookmark)
-            If Not IconImage Is Nothing Then
-                strName = DeleteTrailing(GetServerRoot(IconImage.URL), "/"c)
+            NodeBookmark = CType(node.Tag, BMSBookmark)
+            If Not NodeBookmark Is Nothing Then
+                strName = DeleteTrailing(GetServerRoot(NodeBookmark.URL), "/"c)
             Else
                 strName = DeleteTrailing(GetServerRoot(BookmarkNode.URL), "/"c)
             End If
@@ -547,7 +547,7 @@ Partial Public Class frmPopup
                     ' Favorites, Synchronizer rejects a character in its name, and
                     ' garrSyncBrowser(1) is set. The parent folder is expanded so the marked
                     ' bookmark is visible.
-                    If Synchronizer.ContainsIllegalCharacter(BookmarkNode.Name) And GetRootParentNode(tmpNode).Equals("Favorites") And garrSyncBrowser(1) Then
+                    If Synchronizer.ContainsIllegalCharacter(BookmarkNode.Name) And GetRootParentNode(tmpNode).Equals("Favorites") And garrSyncBrowser(BrowserType.IE) Then
                         tmpNode.BackColor = Color.Orange
                         tmpNode.ToolTipText = My.Resources.Language.ThisBookmarkContainsNonSupportedChar
                         tmpNode.Parent.Expand()
@@ -590,9 +590,9 @@ Partial Public Class frmPopup
         Try
             ' Opacity is kept just under 1 here and elsewhere; a value below 1 keeps the form a
             ' layered window.
-            mdblFrmTransparency = CDbl(0.9999)
+            mdblFrmTransparency = 0.9999
             Me.Visible = True
-            Me.Opacity = CDbl(0.9999)
+            Me.Opacity = 0.9999
             Me.Show()
             Me.BringToFront()
             Me.txtbSearch.Text = "<" & My.Resources.Language.Search & ">"
@@ -662,7 +662,6 @@ Partial Public Class frmPopup
                     If item.Text.ToUpper.IndexOf(SearchString.ToUpper) <> -1 Then
                         item.BackColor = System.Drawing.SystemColors.Highlight
                         item.ForeColor = System.Drawing.SystemColors.HighlightText
-                        Bookmark = New BMSBookmark
                         Bookmark = CType(item.Tag, BMSBookmark)
 
                         If Not Bookmark Is Nothing Then
@@ -733,7 +732,6 @@ Partial Public Class frmPopup
             For Each item In Nodes
                 If bookmark.Name.Length > 0 Then
                     If item.Text.ToUpper.IndexOf(bookmark.Name.ToUpper) <> -1 Then
-                        BookmarkKeyword = New BMSBookmark
                         BookmarkKeyword = CType(item.Tag, BMSBookmark)
                         If Not BookmarkKeyword Is Nothing Then
                             If BookmarkKeyword.URL = bookmark.URL Then
@@ -798,7 +796,7 @@ Partial Public Class frmPopup
             For Each item In Nodes
                 If Not item.Tag Is Nothing AndAlso (Not item.Text Is Nothing And item.Text.Length >= 1) Then
                     If AscW(item.Text) <> AscW(chrSortCode) Then
-                        item.Text = CStr(chrSortCode & item.Text)
+                        item.Text = chrSortCode & item.Text
                     End If
                 End If
                 If item.Nodes.Count > 0 Then
@@ -955,7 +953,7 @@ Partial Public Class frmPopup
                         ' open, validate, create separator, rename, delete, properties, seperator, whois, iarchive, browse similar
                         Me.tvPopup.ContextMenuStrip.Items(MenuItems.Open).Enabled = True
                         Me.tvPopup.ContextMenuStrip.Items(MenuItems.Validate).Enabled = True
-                        If GetBrowserFlag(1) = CheckState.Unchecked Then
+                        If GetBrowserFlag(BrowserType.IE) = CheckState.Unchecked Then
                             Me.tvPopup.ContextMenuStrip.Items(MenuItems.Rename).Enabled = False
                             Me.tvPopup.ContextMenuStrip.Items(MenuItems.Delete).Enabled = False
                         Else
@@ -974,7 +972,7 @@ Partial Public Class frmPopup
                         Me.tvPopup.ContextMenuStrip.Items(MenuItems.WhoIs).Enabled = True
                         Me.tvPopup.ContextMenuStrip.Items(MenuItems.IArchive).Enabled = True
                     Else
-                        If GetBrowserFlag(1) = CheckState.Unchecked Then
+                        If GetBrowserFlag(BrowserType.IE) = CheckState.Unchecked Then
                             Me.tvPopup.ContextMenuStrip.Items(MenuItems.Rename).Enabled = False
                             Me.tvPopup.ContextMenuStrip.Items(MenuItems.Delete).Enabled = False
                         Else
@@ -1041,7 +1039,7 @@ Partial Public Class frmPopup
         Dim bRet As Boolean = False
         Try
             For Each item In Nodes
-                If Synchronizer.ContainsIllegalCharacter(item.Text) And GetRootParentNode(item).Equals("Favorites") And garrSyncBrowser(1) Then
+                If Synchronizer.ContainsIllegalCharacter(item.Text) And GetRootParentNode(item).Equals("Favorites") And garrSyncBrowser(BrowserType.IE) Then
                     item.BackColor = Color.Orange
                     item.ToolTipText = My.Resources.Language.ThisBookmarkContainsNonSupportedChar
                 Else
@@ -1083,8 +1081,8 @@ Partial Public Class frmPopup
     ''' </summary>
     Private Sub frmPopup_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         Me.TmrPopup.Enabled = True
-        mdblDeltaTransparency = CDbl(0.8)
-        mblnFrmState = FrmState.Closing
+        mdblDeltaTransparency = 0.8
+        mintFrmState = FrmState.Closing
         mCloseRequested = True
         If Not gblnSyncCurrent Then
             SetSequenceNumber(gintToken + 1L)
@@ -1092,11 +1090,11 @@ Partial Public Class frmPopup
             If FirstBrowser <> -1 Then
                 gintSyncTriggeredBy = FirstBrowser
                 Select Case gintState
-                    Case 6
+                    Case State.IDLE
                         mobIEBrowser.StopWatch()
-                        gintState = 8
-                    Case 8
-                        gintState = 9
+                        gintState = State.SYNC
+                    Case State.SYNC
+                        gintState = State.SYNCW
                     Case Else
                 End Select
                 ConfigTimers()
@@ -1129,9 +1127,9 @@ Partial Public Class frmPopup
     Private Sub tmrDisplay_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TmrDisplay.Tick
         Me.TmrPopup.Enabled = True
         Me.TmrDisplay.Enabled = False
-        mblnFrmState = FrmState.Closing
-        mdblFrmTransparency = CDbl(0.9999)
-        mdblDeltaTransparency = CDbl(0.02)
+        mintFrmState = FrmState.Closing
+        mdblFrmTransparency = 0.9999
+        mdblDeltaTransparency = 0.02
     End Sub
 
     ''' <summary>
@@ -1144,10 +1142,10 @@ Partial Public Class frmPopup
     ''' </summary>
     Private Sub TmrPopup_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TmrPopup.Tick
         Try
-            Select Case mblnFrmState
+            Select Case mintFrmState
                 Case FrmState.Opening
                     mdblDeltaTransparency = 0.5
-                    If mdblFrmTransparency < CDbl(0.9999) Then
+                    If mdblFrmTransparency < 0.9999 Then
                         If mdblFrmTransparency > 0.5 Then
                             mdblFrmTransparency += mdblDeltaTransparency / 2
                         Else
@@ -1155,7 +1153,7 @@ Partial Public Class frmPopup
                         End If
                         Me.Opacity = mdblFrmTransparency
                     Else
-                        Me.Opacity = CDbl(0.9999)
+                        Me.Opacity = 0.9999
                     End If
                 Case FrmState.Closing
                     If mdblFrmTransparency > 0.0 Then
@@ -1275,8 +1273,6 @@ Partial Public Class frmPopup
                 If result = MsgBoxResult.Yes Then
                     Dim strFavorites As String = AddTrailing(Environment.GetFolderPath(Environment.SpecialFolder.Favorites), "\"c)
                     Dim localpath As String = strFavorites & AddTrailing(CurrentBookmark.Path, "\"c) & CurrentBookmark.Name & ".url"
-                    Dim tmpBookmark As BMSBookmark
-                    tmpBookmark = New BMSBookmark
 
                     Dim key As String = AddTrailing(CurrentBookmark.Path, "\"c) & CurrentBookmark.Name & CurrentBookmark.URL
 
@@ -1500,7 +1496,7 @@ Partial Public Class frmPopup
     Private Sub ResetTimer()
         If Not mCloseRequested Then
             Me.tvPopup.ResumeLayout()
-            Me.Opacity = CDbl(0.9999)
+            Me.Opacity = 0.9999
             mdblFrmTransparency = Me.Opacity
             Me.TmrDisplay.Enabled = False
             Me.TmrPopup.Enabled = False
@@ -1545,7 +1541,7 @@ Partial Public Class frmPopup
         ResetTimer()
     End Sub
 
-    Private Sub GroupBox1_MouseHover(ByVal sender As Object, ByVal e As System.EventArgs) Handles gbTop.MouseHover
+    Private Sub gbTop_MouseHover(ByVal sender As Object, ByVal e As System.EventArgs) Handles gbTop.MouseHover
         ResetTimer()
     End Sub
 
@@ -1614,11 +1610,10 @@ Partial Public Class frmPopup
                                 OldPath = AddTrailing(Environment.GetFolderPath(Environment.SpecialFolder.Favorites), "\"c) & AddTrailing(CurrentBookmark.Path, "\"c) & CurrentBookmark.Name & ".url"
                                 Dim NewPath As String = AddTrailing(Environment.GetFolderPath(Environment.SpecialFolder.Favorites), "\"c) & AddTrailing(CurrentBookmark.Path, "\"c) & sNewPath & ".url"
                                 Dim NewBookmark As BMSBookmark
-                                NewBookmark = New BMSBookmark
                                 NewBookmark = CurrentBookmark.DeepClone
                                 NewBookmark.Name = sNewPath
                                 Dim OldEntry As String = AddTrailing(CurrentBookmark.Path, "\"c) & CurrentBookmark.Name & CurrentBookmark.URL
-                                Dim NewEntry As String = AddTrailing(NewBookmark.Path, "\"c) & CStr(NewBookmark.Name & NewBookmark.URL)
+                                Dim NewEntry As String = AddTrailing(NewBookmark.Path, "\"c) & NewBookmark.Name & NewBookmark.URL
                                 mobBookmarks.Remove(OldEntry)
                                 mobBookmarks(NewEntry) = NewBookmark
                                 e.Node.Tag = NewBookmark
@@ -1642,7 +1637,7 @@ Partial Public Class frmPopup
                                     ' Then gintState is set to 8 and the timers are reconfigured.
                                     Synchronizer.StopFSWatchers()
                                     Synchronizer.WriteBookmarks()
-                                    gintState = 8
+                                    gintState = State.SYNC
                                     ConfigTimers()
                                     e.Node.BackColor = System.Drawing.SystemColors.Window
                                     e.Node.ForeColor = System.Drawing.SystemColors.MenuText
@@ -1837,23 +1832,23 @@ Partial Public Class frmPopup
         BookmarkNode = bookmark
 
         Select Case gintDefaultBrowser
-            Case 1
+            Case BrowserType.IE
                 mFolderClosedImage = BrowserCustomImage.IEFolderClosed
                 mFolderOpenImage = BrowserCustomImage.IEFolderOpen
                 mBookmarkImage = BrowserCustomImage.IEBookmark
-            Case 4
+            Case BrowserType.Mozilla
                 mFolderClosedImage = BrowserCustomImage.MZFolderClosed
                 mFolderOpenImage = BrowserCustomImage.MZFolderOpen
                 mBookmarkImage = BrowserCustomImage.MZBookmark
-            Case 3
+            Case BrowserType.Netscape
                 mFolderClosedImage = BrowserCustomImage.NSFolderClosed
                 mFolderOpenImage = BrowserCustomImage.NSFolderOpen
                 mBookmarkImage = BrowserCustomImage.NSBookmark
-            Case 5
+            Case BrowserType.Opera
                 mFolderClosedImage = BrowserCustomImage.OPFolderClosed
                 mFolderOpenImage = BrowserCustomImage.OPFolderOpen
                 mBookmarkImage = BrowserCustomImage.OPBookmark
-            Case 2
+            Case BrowserType.Firefox
                 mFolderClosedImage = BrowserCustomImage.FFFolderClosed
                 mFolderOpenImage = BrowserCustomImage.FFFolderOpen
                 mBookmarkImage = BrowserCustomImage.FFBookmark
@@ -1885,7 +1880,7 @@ Partial Public Class frmPopup
             Else ' parent node is present
 
                 ' This label carries no sort prefix; UpdateSearchTree adds one before sorting.
-                tmpNode = childnode.Nodes.Add(CStr(BookmarkNode.Name))
+                tmpNode = childnode.Nodes.Add(BookmarkNode.Name)
                 tmpNode.Name = AddTrailing(BookmarkNode.Path, "\"c) & BookmarkNode.Name & BookmarkNode.URL
                 If GetIconIndex(tmpNode) > -1 Then
                     tmpNode.SelectedImageIndex = GetIconIndex(tmpNode)
