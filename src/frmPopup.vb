@@ -1366,7 +1366,7 @@ Partial Public Class frmPopup
             Else
                 If Me.tvPopup.SelectedNode.Nodes.Count > 10 Then
                     Dim result As MsgBoxResult
-                    result = MsgBox("Checking all of the links in this folder may take a while..." & Chr(10) & Chr(13) & "Do you want to continue?", MsgBoxStyle.OkCancel Or MsgBoxStyle.Question Or MsgBoxStyle.AbortRetryIgnore)
+                    result = MsgBox("Checking all of the links in this folder may take a while..." & Chr(10) & Chr(13) & "Do you want to continue?", MsgBoxStyle.YesNoCancel Or MsgBoxStyle.Question)
                     If result = MsgBoxResult.Yes Then GetSiteIcons(tvPopup.SelectedNode)
                 Else
                     GetSiteIcons(tvPopup.SelectedNode)

@@ -699,7 +699,7 @@ End Sub
             My.Resources.Language.bmsTools_RestoreMsg_Line5 & vbCrLf & vbCrLf & _
             My.Resources.Language.bmsTools_RestoreMsg_AreYouSure
 
-            resResponse = MsgBox(myMessage, MsgBoxStyle.OkCancel Or MsgBoxStyle.AbortRetryIgnore Or MsgBoxStyle.Critical Or MsgBoxStyle.Question, My.Resources.Language.bmsTools_RestoreMsg_DataOverWritten)
+            resResponse = MsgBox(myMessage, MsgBoxStyle.YesNoCancel Or MsgBoxStyle.Exclamation, My.Resources.Language.bmsTools_RestoreMsg_DataOverWritten)
             If resResponse <> MsgBoxResult.Yes Then
                 Exit Sub
             End If
